@@ -1,0 +1,737 @@
+using System;
+using System.Drawing;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Windows.Forms;
+using System.Xml;
+using System.Windows.Forms.Design;
+using System.Xml.XPath;
+using System.Drawing.Design;
+using System.Security.Permissions;
+using System.Reflection;
+
+namespace OpenPGrid {
+    /// <summary>
+    /// Contract a host implements so grid items can read and write property values, get the
+    /// controls to parent their labels and values on, and open drop-downs or dialogs. The "new"
+    /// members take the place of the IServiceProvider and IWindowsFormsEditorService ones of the
+    /// same signature.
+    /// </summary>
+    public interface OPGridContainer : IServiceProvider, IWindowsFormsEditorService {
+        bool setPropertyValue(PropertyDescriptor prop, object value);
+        object getPropertyValue(PropertyDescriptor prop);
+        Control getCategoryParent(GridItem item);
+        Control getLabelParent(GridItem item);
+        Control getValueParent(GridItem item);
+        void Refresh();
+        void RequestRedraw();
+        void SelectGridItem(GridItem value);
+        new object GetService(Type serviceType);
+        new void DropDownControl(Control control);
+        new void CloseDropDown();
+        new DialogResult ShowDialog(Form dialog);
+    }
+
+
+    /// <summary>
+    /// A composite row: a header row for the property itself plus one row per child property, shown
+    /// below it and indented by 5 pixels. It acts as the container for its children and passes
+    /// their requests up to its own parent.
+    /// </summary>
+    internal class NestedGrid : GridItem {
+        private Button btnExpand;
+        private SingleItem parentItem;
+        private List<GridItem> mChildren;
+
+        private OPGridContainer mParent;
+        private bool mCollapsed;
+        private bool refreshing;
+        private bool mDisposed;
+
+        public NestedGrid() {
+            mCollapsed = false;
+            btnExpand = new Button();
+            mChildren = new List<GridItem>();
+            mDisposed = false;
+        }
+
+        public override  void initialize(ref PropertyDescriptor newProp, OPGridContainer container) {
+            PropertyDescriptorCollection props;
+            GridItem control = null;
+            ImageList imgList = new ImageList();
+
+            // The icons are loaded as embedded resources found through this type's namespace. The
+            // keys "Collapsed" and "Expanded" must match the ImageKey values set in Collapsed and
+            // Draw.
+            imgList.Images.Add("Collapsed", new Icon(GetType(), "icoCollapsed.ico"));
+            imgList.Images.Add("Expanded", new Icon(GetType(), "icoExpanded.ico"));
+
+            mParent = container;
+            parentItem = new SingleItem();
+            // The header row is given this object as its container, so its value lookups also come
+            // through getPropertyValue below.
+            parentItem.initialize(ref newProp, this);
+
+            // This must run after mParent is set, because getLabelParent passes the request to
+            // mParent.
+            btnExpand.Parent = getLabelParent(this);
+            btnExpand.FlatStyle = FlatStyle.Flat;
+            btnExpand.ImageAlign = ContentAlignment.MiddleCenter;
+            btnExpand.ImageList = imgList;
+            btnExpand.Click += new EventHandler(btnExpandClick);
+
+            props = newProp.GetChildProperties();
+            if (props != null) {
+                for (int i = 0; i < props.Count; i++) {
+                    // A child that throws while initializing is dropped, and the rest are still
+                    // added. The item is added to the list before initialize, so the catch has to
+                    // take it out again and dispose of it.
+                    try {
+                        PropertyDescriptor desc = props[i];
+                        control = new SingleItem();
+                        mChildren.Add(control);
+
+                        control.initialize(ref desc, this);
+                    }
+                    catch {
+                        if (control != null && mChildren.Contains(control)) {
+                            mChildren.Remove(control);
+                            control.Dispose();
+                        }
+                    }
+                }
+            }
+
+            // Children are put in ascending DisplayName order, which is the order Draw stacks them
+            // in.
+            this.qSort();
+        }
+
+        public override void Dispose() {
+            mDisposed = true;
+            if (parentItem != null) {
+                parentItem.Dispose();
+                parentItem = null;
+            }
+            if (btnExpand != null) {
+                btnExpand.Dispose();
+                btnExpand = null;
+            }
+            // The children are disposed before the list is cleared; after that Draw and Refresh do
+            // nothing because mDisposed is set.
+            for (int i = 0; i < mChildren.Count; i++) {
+                mChildren[i].Dispose();
+            }
+            mChildren.Clear();
+        }
+
+        public override bool Disposed() {
+            return mDisposed;
+        }
+        public override string DisplayName {
+            get {
+                if (parentItem != null)
+                    return parentItem.DisplayName;
+                else
+                    return "";
+            }
+            set {
+                if (parentItem != null)
+                    parentItem.DisplayName = value;
+            }
+        }
+        /// <summary>
+        /// Always null, so a parent looking for a child by Property will not match this composite.
+        /// </summary>
+        public override PropertyDescriptor Property {
+            get {
+                return null;
+            }
+        }
+        public override int Bottom {
+            get {
+                // Throws once Dispose has set parentItem to null.
+                int bottom = parentItem.Bottom;
+                bottom += getChildHeight();
+                return bottom;
+            }
+        }
+
+        public override int Height {
+            get {
+                if (Hidden)
+                    return 0;
+                else
+                    return getChildHeight() + parentItem.Height;
+            }
+            // Any value of zero or less collapses the row and any positive value expands it; the
+            // value itself is not stored.
+            set {
+                if (value <= 0) {
+                    Collapsed = true;
+                } else
+                    Collapsed = false;
+            }
+        }
+
+
+        /**
+            * Collapsed is the property that determines if we are showing
+            * our children or not.
+            *
+            * Collapsed = Hiding children
+            * Expanded = ** NOT ** Hiding children
+            */
+        public bool Collapsed {
+            set {
+                if (value)
+                    btnExpand.ImageKey = "Collapsed";
+                else
+                    btnExpand.ImageKey = "Expanded";
+
+                // Hiding the children is what takes them out of getChildHeight and the layout, so
+                // the new value goes to every child before the redraw.
+                for (int i = 0; i < mChildren.Count; i++) {
+                    mChildren[i].Hidden = value;
+                }
+
+                mCollapsed = value;
+                RequestRedraw();
+            }
+            get {
+                return mCollapsed;
+            }
+        }
+        public int NumChildren {
+            get {
+                return mChildren.Count;
+            }
+        }
+
+        public override bool Selected {
+            set {
+                // Deselecting the composite also deselects every child; selecting it leaves the
+                // children as they are.
+                if (!value) {
+                    for (int i = 0; i < mChildren.Count; i++) {
+                        mChildren[i].Selected = false;
+                    }
+                }
+
+                base.Selected = value;
+            }
+            get {
+                return base.Selected;
+            }
+        }
+        /// <summary>
+        /// Called by the child so that they can open a dialog to change their values
+        /// </summary>
+        public override void DropDownControl(Control control) {
+            mParent.DropDownControl(control);
+        }
+        public override void CloseDropDown() {
+            mParent.CloseDropDown();
+        }
+
+        public override DialogResult ShowDialog(Form dialog) {
+            return mParent.ShowDialog(dialog);
+        }
+        public override Control getCategoryParent(GridItem item) {
+            return mParent.getCategoryParent(item);
+        }
+        public override Control getLabelParent(GridItem item) {
+            return mParent.getLabelParent(item);
+        }
+        public override Control getValueParent(GridItem item) {
+            return mParent.getValueParent(item);
+        }
+
+        //Get the current value of a property.
+        public override object getPropertyValue(PropertyDescriptor prop) {
+            //If we are a child, get our value
+            for (int i = 0; i < mChildren.Count; i++) {
+                // A child's descriptor works on the composite value, so that value is read from
+                // the parent first and the child's value is taken from it. Any other descriptor is
+                // passed up unchanged.
+                if (mChildren[i].Property == prop) {
+                    object value = mParent.getPropertyValue(parentItem.Property);
+                    return prop.GetValue(value);
+                }
+            }
+
+            return mParent.getPropertyValue(prop);
+        }
+
+        //routs property changes to the scrolling panel.
+        public override bool setPropertyValue(PropertyDescriptor prop, object value) {
+            return mParent.setPropertyValue(prop, value);
+        }
+
+        public override Object GetService(Type serviceType) {
+            // Gives back this object when the caller asks for a type it satisfies, for example
+            // IWindowsFormsEditorService, so editors opened by children come here before the outer
+            // host.
+            if (serviceType.IsAssignableFrom(GetType()))
+                return this;
+            return mParent.GetService(serviceType);
+        }
+
+        public override void SelectGridItem(GridItem value) {
+            mParent.SelectGridItem(value);
+        }
+
+        public override void Draw(int top, int left, int lblWidth, int valWidth) {
+            if (mDisposed)
+                return;
+
+            btnExpand.Top = top;
+            btnExpand.Left = left;
+            // The header row gets the label width less these 16 pixels, so its label sits to the
+            // right of the button.
+            btnExpand.Width = 16;
+            if (Collapsed)
+                btnExpand.ImageKey = "Collapsed";
+            else
+                btnExpand.ImageKey = "Expanded";
+
+            if (Hidden) {
+                btnExpand.Visible = false;
+                btnExpand.Height = 0;
+                parentItem.Hidden = true;
+            } else {
+                btnExpand.Visible = true;
+                // Matches the height of one row of text, so the button lines up with the header
+                // row.
+                btnExpand.Height = OpenPGrid.charHeight + OpenPGrid.charPadding;
+                parentItem.Hidden = false;
+            }
+
+            parentItem.Draw(top, left, lblWidth - btnExpand.Width, valWidth);
+
+            // Each child is drawn at the bottom of the one before it, and the first at the bottom
+            // of the header row. This chain only lines up if Bottom of a hidden child equals its
+            // top.
+            for (int i = 0; i < mChildren.Count; i++) {
+                if (i == 0) { //First child
+                    mChildren[i].Draw(parentItem.Bottom, left + 5, lblWidth - 5, valWidth - 5);
+                } else {
+                    mChildren[i].Draw(mChildren[i - 1].Bottom, left + 5, lblWidth - 5, valWidth - 5);
+                }
+            }
+        }
+
+        public override void Refresh() {
+            if (mDisposed)
+                return;
+
+            // Guards against re-entry if a child's refresh calls back into Refresh on this object.
+            if (!refreshing) {
+                refreshing = true;
+
+                parentItem.Refresh();
+
+                for (int i = 0; i < mChildren.Count; i++) {
+                    mChildren[i].Refresh();
+                }
+
+                refreshing = false;
+            }
+        }
+
+        public override void RequestRedraw() {
+            mParent.RequestRedraw();
+        }
+
+
+        /// <summary>
+        /// Add a child grid item to us
+        /// </summary>
+        public void addChild(ref GridItem newChild) {
+            mChildren.Add(newChild);
+        }
+
+        /// <summary>
+        /// Return the indexed child memeber. Null if not there
+        /// </summary>
+        public GridItem getChild(int index) {
+            if (index < mChildren.Count && index >= 0) {
+                return mChildren[index];
+            }
+            return null;
+        }
+
+        /// <summary>
+        /// Remove a specific child memeber. Return the item removed. Null if it wasn't there.
+        /// </summary>
+        public GridItem removeChild(int index) {
+            if (index < mChildren.Count && index >= 0) {
+                GridItem item = mChildren[index];
+                mChildren.RemoveAt(index);
+                return item;
+            }
+            return null;
+        }
+
+        /// <summary>
+        /// Do a quick sort on the item names
+        /// </summary>
+        public void qSort() {
+            mChildren = qSort(mChildren);
+        }
+
+        /// <summary>
+        /// Do a quick sort from a given start point
+        /// </summary>
+        public void qSort(int start) {
+            // With start equal to Count or beyond, length is zero or less and nothing is sorted.
+            int length = mChildren.Count - start;
+            if (length > 0)
+                this.qSort(start, length);
+        }
+
+        /// <summary>
+        /// Do a quick sort from the given start point and only do the number of items specified by length
+        /// </summary>
+        public void qSort(int start, int length) {
+            // Only the range from start to start + length is reordered; the items before and after
+            // keep their place. An out-of-range start or length makes GetRange throw.
+            int end;
+            List<GridItem> sorted = new List<GridItem>();
+            if (start > 0)
+                sorted.AddRange(mChildren.GetRange(0, start));
+
+            sorted.AddRange(qSort(mChildren.GetRange(start, length)));
+                
+            end = start + length;
+            if (end < mChildren.Count)
+                sorted.AddRange(mChildren.GetRange(end, mChildren.Count - end));
+
+            mChildren = sorted;
+        }
+
+        /// <summary>
+        /// Sort a list of GridItems
+        /// From Wikipedia - http://en.wikipedia.org/wiki/Quicksort
+        /// </summary>
+        public static List<GridItem> qSort(List<GridItem> values) {
+            int pivot;
+            GridItem tmp;
+            int cnt = 0;
+            if (values == null || values.Count <= 1)
+                return values;
+
+            //Get the list sorted into less and more than the pivot
+            pivot = values.Count / 2;
+            GridItem pivotValue = values[pivot];
+            values.RemoveAt(pivot);
+            values.Add(pivotValue);
+            for (int j = 0; j < values.Count - 1; j++) {
+                // The order is culture-sensitive string CompareTo on DisplayName; a null
+                // DisplayName throws here.
+                if (values[cnt].DisplayName.CompareTo(pivotValue.DisplayName) > 0) {
+                    tmp = values[cnt];
+                    values.RemoveAt(cnt);
+                    values.Add(tmp);
+                } else
+                    cnt++;
+            }
+            pivot = values.IndexOf(pivotValue);
+            List<GridItem> less;
+            if (pivot != 0) {
+                less = values.GetRange(0, pivot);
+                values.RemoveRange(0, pivot);
+                less = qSort(less);
+            } else
+                less = new List<GridItem>();
+            // After the "less" part is taken off, the pivot is at index 0; what remains after it
+            // is the "more" part.
+            values.RemoveAt(0);
+
+            //Sort the more than group
+            List<GridItem> more = qSort(values);
+
+            //Add them all together to make a sorted list
+            List<GridItem> sorted = new List<GridItem>();
+            sorted.AddRange(less);
+            sorted.Add(pivotValue);
+            sorted.AddRange(more);
+
+            return sorted;
+        }
+
+        /// <summary>
+        /// Get the total height of the children
+        /// </summary>
+        private int getChildHeight() {
+            int height = 0;
+
+            if (Collapsed || Hidden)
+                return 0;
+
+            for (int i = 0; i < mChildren.Count; i++) {
+                height += mChildren[i].Height;
+            }
+            return height;
+        }
+
+
+        private void btnExpandClick(object sender, EventArgs e) {
+            if (Collapsed)
+                Collapsed = false;
+            else
+                Collapsed = true;
+        }
+    }
+    /// <summary>
+    /// Builds grid items from an XML layout: the Sorter element chosen by class and name holds
+    /// Category elements and loose Property elements, and each holds Description and Default text.
+    /// </summary>
+    internal class XMLSorter : PropertySorter {
+        #region CategoryData
+        private class CategoryData {
+            private string categoryName;
+            private List<string[]> data;
+
+            public CategoryData(string name) {
+                categoryName = name;
+                data = new List<string[]>();
+            }
+
+            public void addData(string name, string displayName, string description, string defaultValue) {
+                string[] tmp = new string[4];
+                tmp[0] = name;
+                tmp[1] = displayName;
+                tmp[2] = description;
+                tmp[3] = defaultValue;
+
+                data.Add(tmp);
+            }
+
+            /// <summary>
+            /// Consumes what it matches: each property it places is removed from values, so a later
+            /// category cannot claim it and values passed in shrink.
+            /// </summary>
+            public List<GridItem> makeCategory(List<PropertyDescriptor> values, OPGridContainer parent) {
+                List<GridItem> items = new List<GridItem>();
+                GridItem item;
+                GridPanel cat = null;
+
+                //create a category panel and add it to the list if we have a name
+                if (categoryName != "") {
+                    cat = new GridPanel();
+                    cat.initialize(parent);
+                    cat.DisplayName = categoryName;
+                    items.Add(cat);
+                }
+
+
+                for (int i = 0; i < data.Count; i++) {
+                    PropertyDescriptor currProperty = null;
+                    item = null;
+                    // The loop keeps going after a Remove, so the item that moves into slot j is
+                    // skipped. With duplicate names only some of the matches are removed.
+                    for (int j = 0; j < values.Count; j++) {
+                        if (values[j].Name == data[i][0]) {
+                            currProperty = values[j];
+                            values.Remove(currProperty);
+                        }
+                    }
+                    if (currProperty != null) {
+                        item = new SingleItem();
+
+                        //If we have a category, put the new item as a child, ohterwise add it as its own thing.
+                        if (cat != null) {
+                            item.initialize(ref currProperty, cat);
+                            cat.addChild(ref item);
+                        } else {
+                            item.initialize(ref currProperty, parent);
+                            items.Add(item);
+                        }
+
+                        // These overwrite what initialize set up; an attribute or element left out
+                        // in the XML comes through as an empty string.
+                        item.DisplayName = data[i][1];
+                        item.Description = data[i][2];
+                        item.DefaultValue = data[i][3];
+                    }
+
+                }
+
+                return items;
+
+            }
+
+            public int Count {
+                get {
+                    return data.Count;
+                }
+            }
+        }
+        #endregion
+
+        private List<CategoryData> data;
+
+        /// <summary>
+        /// args must hold exactly three values: the class to match, the path of the XML file, and
+        /// the sorter name. On any failure DisplayName is set to "(Error)" or a message box is
+        /// shown, and false is returned.
+        /// </summary>
+        public override bool initialize(OPGridContainer owner, string[] args) {
+
+            XmlDocument doc = null;
+            XPathNavigator iter = null;
+            bool retVal = false;
+            bool foundType = false;
+
+            data = new List<CategoryData>();
+
+            mParent = owner;
+
+            //Ensure we have the correct number of params, and that the xml file exists
+            if (args == null || args.Length != 3) {
+                DisplayName = "(Error)";
+                return false;
+            } else if (!System.IO.File.Exists(args[1])) {
+                DisplayName = "(Error)";
+                return false;
+            }
+
+            try {
+                doc = new XmlDocument();
+                // With no resolver the loader does not fetch external entities or DTDs named in
+                // the file.
+                doc.XmlResolver = null;
+                doc.Load(args[1]);
+                iter = doc.CreateNavigator();
+
+                iter.MoveToRoot();
+                // The first move goes to the document element; the second goes to its first child,
+                // where the search for Sorter elements begins.
+                foundType = iter.MoveToFirstChild();
+
+                //Find the right sorter element
+                foundType = iter.MoveToFirstChild();
+                while (foundType) {
+                    if (iter.Name == "Sorter" &&
+                        iter.GetAttribute("Class", "") == args[0] &&
+                        iter.GetAttribute("Name", "") == args[2]) {
+                        DisplayName = args[2];
+                        TargetType = args[0];
+                        getProperties(ref iter);
+                        break;
+                    }
+                    foundType = iter.MoveToNext();
+                }
+
+                if (data == null)
+                    return false;
+
+                // Returns true even when no Sorter matched; data is then empty and sort gives back
+                // no items.
+                retVal = true;
+
+            } catch (Exception e) {
+                MessageBox.Show(e.Message, "XML Load Error", MessageBoxButtons.OK);
+                retVal = false;
+            } finally {
+                iter = null;
+                doc = null;
+            }
+            return retVal;
+        }
+
+        private void getProperties(ref XPathNavigator iter) {
+            bool found = false;
+
+            if (iter.Name != "Sorter")
+                return;
+
+            found = iter.MoveToFirstChild();
+
+            //Loop through and get category names
+            string name;
+            CategoryData tmpData = null;
+            while (found) {
+                if (iter.Name == "Category") {
+                    // Only reached while a run of loose properties is still open; they are saved
+                    // before the category starts.
+                    if (tmpData != null && tmpData.Count > 0) {
+                        data.Add(tmpData);
+                        tmpData = null;
+                    }
+                    name = iter.GetAttribute("Name", "");
+                    tmpData = new CategoryData(name);
+                    found = iter.MoveToFirstChild();
+
+                    while (found) {
+                        if (iter.Name == "Property") {
+                            getProperty(ref tmpData, ref iter);
+                        }
+                        found = iter.MoveToNext();
+                    }
+
+                    data.Add(tmpData);
+                    tmpData = null;
+
+                    // After the inner loop the navigator is on the category's last child, so it
+                    // has to go up one level before MoveToNext can find the next sibling.
+                    found = iter.MoveToParent(); //step back up the tree because getProperty() messed with it
+
+                } else if (iter.Name == "Property") {
+                    // Loose properties in a row share one nameless CategoryData, but it is added
+                    // to data again for each one; makeCategory copes with this because it removes
+                    // properties it has already used.
+                    if (tmpData == null)
+                        tmpData = new CategoryData("");
+                    getProperty(ref tmpData, ref iter);
+                    data.Add(tmpData);
+                }
+
+                found = iter.MoveToNext();
+            }
+
+            iter.MoveToParent();
+        }
+
+        private void getProperty(ref CategoryData tmpData, ref XPathNavigator iter) {
+            //Assumes we are pointing at the property element
+            bool found = false;
+            string name = "";
+            string displayName = "";
+            string description = "";
+            string defaultValue = "";
+
+            name = iter.GetAttribute("Name", "");
+            displayName = iter.GetAttribute("DisplayName", "");
+            
+            found = iter.MoveToFirstChild();
+
+            while (found) {
+                if (iter.Name == "Description")
+                    description = iter.Value.Trim();
+                else if (iter.Name == "Default")
+                    defaultValue = iter.Value.Trim();
+                
+                found = iter.MoveToNext();
+            }
+            //If we didn't advance through any children, don't do the extra move to parent at the end.
+            if (iter.Name != "Property")
+                iter.MoveToParent();
+            tmpData.addData(name, displayName, description, defaultValue);
+        }
+
+        public override List<GridItem> sort(List<PropertyDescriptor> values) {
+            List<GridItem> items = new List<GridItem>();
+            List<GridItem> tmp = new List<GridItem>();
+            // Categories come out in file order; properties not named in the XML are not turned
+            // into grid items.
+            for (int i = 0; i < data.Count; i++) {
+                tmp = data[i].makeCategory(values, mParent);
+                if (tmp != null && tmp.Count > 0)
+                    items.AddRange(tmp);
+            }
+            return items;
+        }
+    }
+}
