@@ -32,9 +32,9 @@ Public MustInherit Class InputPrinter
 
     Protected MyPrintDocument As Printing.PrintDocument
     Protected Initalized As Boolean
-    Protected MyAttachedSystem As MELNEDORSystem
+    Protected MyAttachedSystem As FSASystem
 
-    Public Function Initalize(ByVal OwnerSystem As MELNEDORSystem) As Printing.PrintDocument
+    Public Function Initalize(ByVal OwnerSystem As FSASystem) As Printing.PrintDocument
         ' A second call without Dispose would leave the first document's handlers attached, so it
         ' is refused.
         If Initalized Then

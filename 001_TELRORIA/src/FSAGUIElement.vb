@@ -40,7 +40,7 @@ Public MustInherit Class FSAGUIElement
 
     Protected m_Name As String
     Protected m_Key As String
-    Protected m_Container As MELNEDORSystem
+    Protected m_Container As FSASystem
     Protected m_line_weight As Integer = 2
     Protected m_Selected As Boolean
     Protected m_Color As System.Drawing.Color = SystemColors.WindowText
@@ -89,11 +89,11 @@ Public MustInherit Class FSAGUIElement
     End Property
 
     <Browsable(False)> _
-    Public Overridable Property Container() As MELNEDORSystem
+    Public Overridable Property Container() As FSASystem
         Get
             Return m_Container
         End Get
-        Set(ByVal Value As MELNEDORSystem)
+        Set(ByVal Value As FSASystem)
             m_Container = Value
         End Set
     End Property

@@ -7,7 +7,7 @@ Public Class FSAGUIElementCollection
     Inherits DictionaryBase
 
     Protected m_SystemRandom As New Random()
-    Protected m_Container As MELNEDORSystem
+    Protected m_Container As FSASystem
 
     ''' <summary>
     ''' Throws on a duplicate key and leaves Container unset; AddElement does neither.
@@ -66,16 +66,16 @@ Public Class FSAGUIElementCollection
         Return builder.ToString
     End Function
 
-    Public Property Container(Optional ByVal quiet As Boolean = True) As MELNEDORSystem
+    Public Property Container(Optional ByVal quiet As Boolean = True) As FSASystem
         Get
             Return m_Container
         End Get
-        Set(ByVal Value As MELNEDORSystem)
+        Set(ByVal Value As FSASystem)
             m_Container = Value
         End Set
     End Property
 
-    Public Sub New(ByVal NewContainer As MELNEDORSystem)
+    Public Sub New(ByVal NewContainer As FSASystem)
         m_Container = NewContainer
     End Sub
 

@@ -91,6 +91,10 @@ Imports System.ComponentModel
     Protected m_ccpSize As RectangleF
     Protected m_image_list As Image_Subsystem
 
+    Public Sub New()
+        m_image_list = New Image_Subsystem(Me, 9)
+    End Sub
+
     <System.ComponentModel.Browsable(True)> _
     Public Overridable Property Name As String
         Get
@@ -261,7 +265,7 @@ Imports System.ComponentModel
                             ' Skips an element that is both parent and child, so it cannot
                             ' attach to itself.
                             If FSAGUIParent Is FSAGUIChild Then Continue For
-                            Distance = Math.Sqrt((Math.Pow(FSAGUIChild.ParentConnectPoint.X - FSAGUIParent.ChildConnectPoint.X, 2) + Math.Pow(FSAGUIChild.ParentConnectPoint.Y - FSAGUIParent.ChildConnectPoint.Y, 2)))
+                            Distance = Math.Sqrt((Math.Pow(CType(FSAGUIChild, IFSAGUITwinPointObject).ParentConnectPoint.X - CType(FSAGUIParent, IFSAGUITwinPointObject).ChildConnectPoint.X, 2) + Math.Pow(CType(FSAGUIChild, IFSAGUITwinPointObject).ParentConnectPoint.Y - CType(FSAGUIParent, IFSAGUITwinPointObject).ChildConnectPoint.Y, 2)))
                             If Distance < MinDistance Then
                                 MinDistance = Distance
                                 ClosestParent = FSAGUIParent

@@ -2,6 +2,14 @@ Imports System.Drawing.Drawing2D
 
 Public Module GraphicsTools
 
+    ' Clipping outcode bits: which side of the viewport a point lies beyond.
+    Public Enum ViewportPoints
+        bottom = &H1
+        top = &H2
+        right = &H4
+        left = &H8
+    End Enum
+
 #Region "Drawing Functions"
 
     ''' -----------------------------------------------------------------------------

@@ -227,11 +227,11 @@ Imports System.ComponentModel
     End Property
 
     ' Remove FSAGUIElement's Container Property.
-    <Browsable(False)> Public Overrides Property Container() As MELNEDORSystem
+    <Browsable(False)> Public Overrides Property Container() As FSASystem
         Get
             Return m_Container
         End Get
-        Set(ByVal Value As MELNEDORSystem)
+        Set(ByVal Value As FSASystem)
             m_Container = Value
         End Set
     End Property

@@ -21,9 +21,9 @@ Public MustInherit Class Model
 
 ' ########## MELNEDORSimulator  INTERACTION MEMBERS ###########
 
-Protected MustOverride Sub RunModel(ByVal TargetSystem As MELNEDORSystem, ByVal SourceFilename As String, ByRef Output As Object) 'Allows progress reports to sender during run.
+Protected MustOverride Sub RunModel(ByVal TargetSystem As FSASystem, ByVal SourceFilename As String, ByRef Output As Object) 'Allows progress reports to sender during run.
 
-Public MustOverride Function GetResultProcessingReader(ByVal TargetSystem As MELNEDORSystem, ByVal Results As Object) As System.IO.TextReader
+Public MustOverride Function GetResultProcessingReader(ByVal TargetSystem As FSASystem, ByVal Results As Object) As System.IO.TextReader
 
 '##### State Changed Code ########
 Public Event StateChanged(ByVal Completion As Integer, ByVal Stage As String, ByVal Message As String, ByVal NewLedState As LightStates)
@@ -78,7 +78,7 @@ Public Structure ModelStateReturn
         End Set
     End Property
 End Structure
-Public Function BeginRunModel(ByRef TargetSystem As MELNEDORSystem, ByVal Filename As String) As Model.ModelStateReturn
+Public Function BeginRunModel(ByRef TargetSystem As FSASystem, ByVal Filename As String) As Model.ModelStateReturn
     Dim ReturnValue As New Model.ModelStateReturn
     Dim ModelResult As Object = Nothing
     ' Any exception from RunModel becomes Success False with the exception's message. Nothing
@@ -99,7 +99,7 @@ Public Function BeginRunModel(ByRef TargetSystem As MELNEDORSystem, ByVal Filena
 
     Return ReturnValue
 End Function
-Protected Function GenerateOutput(ByVal TargetSystem As MELNEDORSystem, ByVal SourceFilename As String, ByVal ReturnedData As Object) As String
+Protected Function GenerateOutput(ByVal TargetSystem As FSASystem, ByVal SourceFilename As String, ByVal ReturnedData As Object) As String
     Dim Output As String = ""
     ChangeStateDialog(0, "Preparing Output Generation Engine", "Setting parameters.")
 

@@ -27,14 +27,14 @@ Public Class ModuleManager
         End Try
 
         ' Only the master assembly is in the array at this point, so the search covers it alone.
-        Classes = GetClassesFromModules(GetType(TELRORIA.MELNEDORSystem))
+        Classes = GetClassesFromModules(GetType(TELRORIA.FSASystem))
 
         If Classes Is Nothing Then
             Throw New ApplicationException("Failed to load master object graph from the master module.")
         End If
 
 
-        Dim ClassObject As TELRORIA.MELNEDORSystem
+        Dim ClassObject As TELRORIA.FSASystem
 
         For Each ClassObject In Classes
             Try

@@ -17,6 +17,11 @@ Imports System.Drawing.Drawing2D
         Right = 5
     End Enum
 
+    Public Sub New()
+        m_key = "tgimg0"
+        Clear(Me)
+    End Sub
+
     Protected m_key As String
     Public Property Key() As String
         Get

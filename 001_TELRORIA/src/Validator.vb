@@ -25,7 +25,7 @@ Public MustInherit Class Validator
 '''           For this reason I'm using XMLModel.FSAGUIDesignerObject.  This allows for a user to create a (for example)
 '''           drill down Exception Class that validates a whole bunch of Derived class interfaces.  The SWMMSystem.GraphUI Does this,
 '''           among a few other important tasks.</remarks>
-Public MustOverride Function Validate(ByVal ObjectGraph As MELNEDORSystem) As ValidationError()
+Public MustOverride Function Validate(ByVal ObjectGraph As FSASystem) As ValidationError()
 
 #Region " Validation Error Handling "
 

@@ -153,13 +153,13 @@ Public Class Tool
         End Set
     End Property
 
-    Public Delegate Function VisibilityHandler(ByVal ActiveModuleManager As ModuleManager, ByVal CurrentSystem As MELNEDORSystem) As ToolVisibilityModes
+    Public Delegate Function VisibilityHandler(ByVal ActiveModuleManager As ModuleManager, ByVal CurrentSystem As FSASystem) As ToolVisibilityModes
 
     ''' <summary>
     ''' CurrentSystem is ByRef, so the handler can hand a different system object back to the
     ''' caller.
     ''' </summary>
-    Public Delegate Function ToolHandler(ByVal ActiveModuleManager As ModuleManager, ByRef CurrentSystem As MELNEDORSystem, ByVal SystemFilename As String) As ToolResponseFlags
+    Public Delegate Function ToolHandler(ByVal ActiveModuleManager As ModuleManager, ByRef CurrentSystem As FSASystem, ByVal SystemFilename As String) As ToolResponseFlags
 
     Public Property ToolFunction() As ToolHandler
         Get

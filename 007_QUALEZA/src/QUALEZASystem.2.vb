@@ -38,13 +38,13 @@ Partial Public Class QUALEZASystem
         If Name.Length > 60 Then
             st = "Name is longer than 60 characters. Names longer than 60 characters will be truncated."
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.LOW)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
             err_count = err_count + 1
         End If
         If Description.Length > 60 Then
             st = "Description is longer than 60 characters. Descriptions longer than 60 characters will be truncated."
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.LOW)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
             err_count = err_count + 1
         End If
 
@@ -56,7 +56,7 @@ Partial Public Class QUALEZASystem
             st = "Unrecognized Rainfall Type!"
 
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
 
             st = "  Rainfall Type: "
@@ -75,7 +75,7 @@ Partial Public Class QUALEZASystem
         If retPd.as_integer < 0 Then
             st = "Rainfall return period must be greater than 0! Expected values are 2, 5, 10, 25, 50, and 100."
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
         If (Me.IType = IntensityMethod.Formula) Then
@@ -84,7 +84,7 @@ Partial Public Class QUALEZASystem
             If IForm_P1.as_single(0) < 0.00000001 Then
                 st = "One hour rainfall depth must be greater than 0!"
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             End If
 
@@ -93,36 +93,36 @@ Partial Public Class QUALEZASystem
             If IForm_A.as_single < 0.00000001 Then
                 st = "Rainfall Coefficent, A, must be greater than 0! Expected value is " & CSng(28.5).ToString
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             ElseIf IForm_A.as_single <> 28.5F Then
                 st = "Rainfall Coefficent, A, is non standard! Expected value is " & CSng(28.5).ToString
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.LOW)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
             If IForm_B.as_single < 0.00000001 Then
                 st = "Rainfall Coefficent, B, must be greater than 0! Expected value is " & CSng(10).ToString
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             ElseIf IForm_B.as_single <> 10.0F Then
                 st = "Rainfall Coefficent, B, is non standard! Expected value is " & CSng(10).ToString
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.LOW)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
             If IForm_C.as_single < 0.00000001 Then
                 st = "Rainfall Coefficent, C, must be greater than 0! Expected value is " & CSng(0.786).ToString
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             ElseIf IForm_C.as_single <> 0.786F Then
                 st = "Rainfall Coefficent, C, is non standard! Expected value is " & CSng(0.786).ToString
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.LOW)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
@@ -131,78 +131,78 @@ Partial Public Class QUALEZASystem
             If ITable_005.as_single < 0 Then
                 st = "Rainfall intensity at 5 minutes must be greater than 0!"
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             End If
             If ITable_010.as_single < 0 Then
                 st = "Rainfall intensity at 10 minutes must be greater than 0!"
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             ElseIf ITable_010.as_single > ITable_005.as_single Then
                 st = "Rainfall intensity at 10 minutes is expected to be less than the rainfall intensity at 5 minutes."
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.LOW)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
             If ITable_020.as_single < 0 Then
                 st = "Rainfall intensity at 20 minutes must be greater than 0!"
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             ElseIf ITable_020.as_single > ITable_010.as_single Then
                 st = "Rainfall intensity at 20 minutes is expected to be less than the rainfall intensity at 10 minutes."
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.LOW)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
             If ITable_030.as_single < 0 Then
                 st = "Rainfall intensity at 30 minutes must be greater than 0!"
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             ElseIf ITable_030.as_single > ITable_020.as_single Then
                 st = "Rainfall intensity at 30 minutes is expected to be less than the rainfall intensity at 20 minutes."
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.LOW)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
             If ITable_040.as_single < 0 Then
                 st = "Rainfall intensity at 40 minutes must be greater than 0!"
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             ElseIf ITable_040.as_single > ITable_030.as_single Then
                 st = "Rainfall intensity at 40 minutes is expected to be less than the rainfall intensity at 30 minutes."
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.LOW)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
             If ITable_060.as_single < 0 Then
                 st = "Rainfall intensity at 60 minutes must be greater than 0!"
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             ElseIf ITable_060.as_single > ITable_040.as_single Then
                 st = "Rainfall intensity at 60 minutes is expected to be less than the rainfall intensity at 40 minutes."
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.LOW)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
             If ITable_120.as_single < 0 Then
                 st = "Rainfall intensity at 120 minutes must be greater than 0!"
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             ElseIf ITable_120.as_single > ITable_060.as_single Then
                 st = "Rainfall intensity at 120 minutes is expected to be less than the rainfall intensity at 60 minutes."
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.LOW)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
@@ -214,65 +214,65 @@ Partial Public Class QUALEZASystem
         If Not Cu.is_single(0, 1) Then
             st = "Minimum Urban runoff coefficient cutoff must be between 0 and 1!"
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
 
         If Not Lmax_r.is_single(0, 2006400) Then
             st = "Maximum rural overland length must be between " & CStr(0.0) & " and " & CStr(2006400.0) & "."
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
         If Not Lmax_u.is_single(0, 2006400) Then
             st = "Maximum urban overland length must be between " & CStr(0.0) & " and " & CStr(2006400.0) & "."
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
         If Not Dmin.is_single(0, 360) Then
             st = "Minimum sewer size must be between " & CDbl(0).ToString & " and " & CDbl(360).ToString
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
         If Not Kd.is_single(0, 1) Then
             st = "Maximum depth to size ratio must be between 0 and 1!"
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
 
         If Not Vmax.is_single(0, 100) Then
             st = "Maximum flow velocity must be between " & CStr(0.0) & " and " & CStr(100.0)
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
         If Not Vmin.is_single(0, 100) Then
             st = "Minimum flow velocity must be between " & CStr(0.0) & " and " & CStr(100.0)
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
 
         If Not MinBuriedFt.is_single(0, 1056000) Then
             st = "Minimum sewer crown depth must be between " & CStr(0) & " and " & CStr(1056000.0)
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
 
         If Not exInfo_Ss.is_single(0, 10000000) Then
             st = "Trench side slope must be between " & CStr(0.0) & " and " & CStr(10000000.0)
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
         If Not exInfo_Wmin.is_single(0, 360) Then
             st = "Minimum trench excavation width must be between " & CStr(0.0) & " and " & CStr(360.0)
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
 
@@ -293,7 +293,7 @@ Partial Public Class QUALEZASystem
             st = st & CInt(100).ToString
             st = st & " manholes!"
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         Else
             st = " Number of Manholes: "
@@ -325,7 +325,7 @@ Partial Public Class QUALEZASystem
                     If other_element.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) AndAlso Not CType(other_element, QUALEZASystem.ManholeSewer).is_busy AndAlso CType(other_element, QUALEZASystem.ManholeSewer).ManholeNumber = i Then
                         st = "Manhole Number " & i.ToString & " (" & CType(other_element, QUALEZASystem.ManholeSewer).Name & ") is a duplicate!"
                         ReDim Preserve Validate(err_count)
-                        Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+                        Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                         err_count = err_count + 1
                     End If
                 Next
@@ -335,7 +335,7 @@ Partial Public Class QUALEZASystem
                 st = "Invalid Element: " & element.Name
 
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             End If
         Next
@@ -354,7 +354,7 @@ Partial Public Class QUALEZASystem
             st = st & CInt(100).ToString
             st = st & " sewers!"
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         Else
             st = " Number of sewers: "
@@ -374,7 +374,7 @@ Partial Public Class QUALEZASystem
                     If other_element.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) AndAlso Not CType(other_element, QUALEZASystem.ManholeSewer).is_busy AndAlso CType(other_element, QUALEZASystem.ManholeSewer).SewerNumber = i Then
                         st = "Sewer Number " & i.ToString & " (" & CType(other_element, QUALEZASystem.ManholeSewer).Name & ") is a duplicate!"
                         ReDim Preserve Validate(err_count)
-                        Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+                        Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                         err_count = err_count + 1
                     End If
                 Next
@@ -384,7 +384,7 @@ Partial Public Class QUALEZASystem
                 st = "Invalid Element: " & element.Name
 
                 ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             End If
         Next
@@ -422,7 +422,7 @@ Partial Public Class QUALEZASystem
         If total_tree_total <> Elements.Count Then
             st = "Not all elements are attached to root nodes. Check for loops. Found: " + total_tree_total.ToString + " Expected: " + Elements.Count.ToString
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
 
@@ -431,12 +431,12 @@ Partial Public Class QUALEZASystem
         If root_counter < 1 Then
             st = "Too Few Root Nodes! Nodes Found: " + root_counter.ToString + " Nodes Required: " + CInt(1).ToString
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         ElseIf root_counter > 1 Then
             st = "Too Many Root Nodes! Nodes Found: " + root_counter.ToString + " Max Nodes: " + CInt(1).ToString
             ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.MEDIUM)
+            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
     End Function

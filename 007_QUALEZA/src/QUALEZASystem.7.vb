@@ -190,20 +190,20 @@ Partial Public Class QUALEZASystem
                                         error_string = "Calculated Tc was less than the minimum of 10 minutes for rural areas. QUALEZA will use the minimum reccomended value." & _
        "Please verify this manholes area and average runoff coefficent, the system wide rainfall depth, and Rational Method Coefficents A,B and C."
                                         ReDim Preserve outvals(count)
-                                        outvals(count) = New Validator.ValidationError(current_element, error_string, Validator.ValidationError.PriorityLevels.Suggestion)
+                                        outvals(count) = New Validator.ValidationError(current_element, error_string, Validator.ValidationError.PriorityLevels.Info)
                                         count += 1
                                     End If
                                 ElseIf tmptc < 5.0 Then
                                     error_string = "Calculated Tc was less than the minimum of 5 minutes for urban areas. QUALEZA will use the minimum reccomended value." & _
     "Please verify this manholes area and average runoff coefficent, the system wide rainfall depth, and Rational Method Coefficents A,B and C."
                                     ReDim Preserve outvals(count)
-                                    outvals(count) = New Validator.ValidationError(current_element, error_string, Validator.ValidationError.PriorityLevels.Suggestion)
+                                    outvals(count) = New Validator.ValidationError(current_element, error_string, Validator.ValidationError.PriorityLevels.Info)
                                     count += 1
                                 End If
                             Catch ex As Exception
                                 Dim error_string As String = "Error Calculating Tc. Please verify this manhole's area and average runoff coefficent, the system wide rainfall depth, and Rational Method Coefficents A,B and C."
                                 ReDim Preserve outvals(count)
-                                outvals(count) = New Validator.ValidationError(current_element, error_string, Validator.ValidationError.PriorityLevels.Suggestion)
+                                outvals(count) = New Validator.ValidationError(current_element, error_string, Validator.ValidationError.PriorityLevels.Info)
                                 count += 1
                             End Try
                         End If
@@ -258,7 +258,7 @@ Partial Public Class QUALEZASystem
                     If Math.Abs(Single.Parse(current_element.Sewer_Kb)) > 0.00000001 Then
                         Dim msg As String = "Bend Loss only applies if there is an outgoing sewer."
                         ReDim Preserve outvals(count)
-                        outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Suggestion)
+                        outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Info)
 
                     End If
 
@@ -266,7 +266,7 @@ Partial Public Class QUALEZASystem
                     If Math.Abs(Single.Parse(current_element.Sewer_Kb)) > 0.00000001 Then
                         Dim msg As String = "Bend Loss only applies if there is an outgoing sewer (Sewer 0 is not treated like a sewer)."
                         ReDim Preserve outvals(count)
-                        outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Suggestion)
+                        outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Info)
 
                     End If
 
@@ -285,7 +285,7 @@ Partial Public Class QUALEZASystem
                     If Math.Abs(Single.Parse(current_element.Sewer_Km)) > 0.00000001 Then
                         Dim msg As String = "Lateral Losses only apply if there is an outgoing sewer."
                         ReDim Preserve outvals(count)
-                        outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Suggestion)
+                        outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Info)
 
                     End If
 
@@ -293,7 +293,7 @@ Partial Public Class QUALEZASystem
                     If Math.Abs(Single.Parse(current_element.Sewer_Km)) > 0.00000001 Then
                         Dim msg As String = "Lateral Losses only apply if there is an outgoing sewer (Sewer 0 is not treated like a sewer)."
                         ReDim Preserve outvals(count)
-                        outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Suggestion)
+                        outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Info)
 
                     End If
 

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 Partial Public Class QUALEZASystem
-    Inherits TELRORIA.MELNEDORSystem
+    Inherits TELRORIA.FSASystem
 
 
 
@@ -284,7 +284,7 @@ End Class
     Private m_size As Integer = 0  ' total elements including head
     Private m_collection As ICollection
 
-    Public Sub New(ByRef root_system As TELRORIA.MELNEDORSystem)
+    Public Sub New(ByRef root_system As TELRORIA.FSASystem)
         head_node = New Double_Link_Node
         head_node.m_key = ""
         current_node = head_node

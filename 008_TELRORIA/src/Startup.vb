@@ -157,7 +157,7 @@ Module Startup
                         InterruptedBehavior = MsgBox("Editing of a new file was appearently interrupted. Do you wish to restore from the temporary backup?", MsgBoxStyle.YesNo Or MsgBoxStyle.MsgBoxSetForeground, "QUALEZA 2009 Autosave")
                     End If
                     If InterruptedBehavior = MsgBoxResult.Yes Then
-                        Dim InitalSys As MELNEDORSystem = Autosave.LoadAutoSave()
+                        Dim InitalSys As FSASystem = Autosave.LoadAutoSave()
                         Dim TargetFileName As String
                         ' "NEW" maps to an empty name, so the restored system has no file
                         ' attached.

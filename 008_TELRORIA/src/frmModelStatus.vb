@@ -18,7 +18,7 @@ Friend Class frmModelStatus
     ''' <summary>
     ''' The sign carries the blink phase, because BlinkMe negates it on every pass.
     ''' </summary>
-    Private IndicatorState As LightStates = LightStates.Off
+    Private IndicatorState As LightStates = LightStates.MultiOff
 
     Private Stopping As Boolean
     Private BlinkerThread As System.Threading.Thread
@@ -37,19 +37,19 @@ Friend Class frmModelStatus
     ''' </summary>
     Private Sub UpdateLED(ByVal g As System.Drawing.Graphics)
         Select Case IndicatorState
-            Case LightStates.Off 'Off
+            Case LightStates.MultiOff 'Off
                 g.DrawImageUnscaled(BlinkingLED.Images(LightIndexes.MultiOff), lblMAI.Left + lblMAI.Width + 2, lblMAI.Top)
-            Case LightStates.On 'On
+            Case LightStates.Green 'On
                 g.DrawImageUnscaled(BlinkingLED.Images(LightIndexes.Green), lblMAI.Left + lblMAI.Width + 2, lblMAI.Top)
-            Case LightStates.yFs 'Solid Yellow Error Light
+            Case LightStates.Yellow 'Solid Yellow Error Light
                 g.DrawImageUnscaled(BlinkingLED.Images(LightIndexes.Yellow), lblMAI.Left + lblMAI.Width + 2, lblMAI.Top)
-            Case LightStates.rFs 'Solid Red Error Light
+            Case LightStates.Red 'Solid Red Error Light
                 g.DrawImageUnscaled(BlinkingLED.Images(LightIndexes.Red), lblMAI.Left + lblMAI.Width + 2, lblMAI.Top)
-            Case LightStates.y1Fs2
+            Case LightStates.DarkYellow
                 g.DrawImageUnscaled(BlinkingLED.Images(LightIndexes.DarkYellow), lblMAI.Left + lblMAI.Width + 2, lblMAI.Top)
-            Case LightStates.y3Fs1
+            Case LightStates.DarkRed
                 g.DrawImageUnscaled(BlinkingLED.Images(LightIndexes.DarkRed), lblMAI.Left + lblMAI.Width + 2, lblMAI.Top)
-            Case LightStates.y1Sf2
+            Case LightStates.DarkGreen
                 g.DrawImageUnscaled(BlinkingLED.Images(LightIndexes.DarkGreen), lblMAI.Left + lblMAI.Width + 2, lblMAI.Top)
         End Select
         g.Flush()
@@ -61,7 +61,7 @@ Friend Class frmModelStatus
             While Not Stopping
                 UpdateLED(g)
                 ' A drawn value at or above Off holds for 100 ms, one below holds for 500 ms.
-                If IndicatorState >= LightStates.Off Then
+                If IndicatorState >= LightStates.MultiOff Then
                     System.Threading.Thread.Sleep(100)
                 Else
                     System.Threading.Thread.Sleep(500)

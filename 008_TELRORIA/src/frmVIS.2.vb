@@ -655,7 +655,7 @@ Partial Friend Class frmVIS
         Else
             For Each vCurrentError In vValidationInfo
                 ' Warnings fail validation only when WarningsAreErrors is set.
-                If vCurrentError.Priority = Validator.ValidationError.PriorityLevels.Errors Or (WarningsAreErrors And vCurrentError.Priority = Validator.ValidationError.PriorityLevels.Warnings) Then
+                If vCurrentError.Priority = Validator.ValidationError.PriorityLevels.Error Or (WarningsAreErrors And vCurrentError.Priority = Validator.ValidationError.PriorityLevels.Warning) Then
                     Return False
                 End If
             Next

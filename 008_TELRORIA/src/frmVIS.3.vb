@@ -225,7 +225,7 @@ Partial Friend Class frmVIS
 
                 Me.ModelRunningForm = New frmModelStatus
                 Me.ModelRunningForm.Owner = Me
-                Me.ModelRunningForm.SetIndicatorState(LightStates.GreenLight)
+                Me.ModelRunningForm.SetIndicatorState(LightStates.Green)
                 ' DoEvents lets the status form paint before the model starts working.
                 Me.ModelRunningForm.Show()
                 Windows.Forms.Application.DoEvents()
@@ -251,7 +251,7 @@ Partial Friend Class frmVIS
                 ' changed.
                 If Not Model.CausesIntentionalSideEffects Then
                     tempmsm.Seek(0, SeekOrigin.Begin)
-                    Me.CurrentSystem = CType(formatter.Deserialize(tempmsm), MELNEDORGraph.MELNEDORSystem)
+                    Me.CurrentSystem = CType(formatter.Deserialize(tempmsm), MELNEDORGraph.FSASystem)
                     tempmsm.Close()
                 Else
                     Me.Dirty = True
@@ -561,7 +561,7 @@ FoundError:
                     Me.CurrentSystem.GUIWillMaintainPositions = False
                     Try
                         Me.CurrentSystem.RefreshConnections()
-                    Catch InelLoopEx As MELNEDORSystem.ElementLoopException
+                    Catch InelLoopEx As FSASystem.ElementLoopException
                         MessageBox.Show("You cannot move that here. Doing so results in a loop.")
                         Me.SecondaryUndoBuffer.Seek(0, SeekOrigin.Begin)
                         Me.RestoreFromBuffer(Me.SecondaryUndoBuffer, True)
@@ -596,7 +596,7 @@ FoundError:
                 ' buffer, which drops the line.
                 Try
                     Me.CurrentSystem.RefreshConnections()
-                Catch ex As MELNEDORSystem.ElementLoopException
+                Catch ex As FSASystem.ElementLoopException
                     MessageBox.Show("You cannot create that here. Doing so results in a loop.")
                     Me.SecondaryUndoBuffer.Seek(0, SeekOrigin.Begin)
                     Me.RestoreFromBuffer(Me.SecondaryUndoBuffer, True)

@@ -106,19 +106,19 @@ Partial Friend Class frmVIS
       'Try and find a loader.
 
       Dim LoaderType As System.Type
-      Dim LoadedMELNEDORSystem As MELNEDORSystem
+      Dim LoadedMELNEDORSystem As FSASystem
 
 
       Try
         Dim Val As IFSAModuleClass()
-        Dim ValEL As MELNEDORSystem
-        Val = MyModuleManager.GetClassesFromModules(GetType(MELNEDORSystem))
+        Dim ValEL As FSASystem
+        Val = MyModuleManager.GetClassesFromModules(GetType(FSASystem))
         If Val Is Nothing Then
         ElseIf Val.Length = 0 Then
         Else
 
           For Each I As IFSAModuleClass In Val
-            ValEL = CType(I, MELNEDORSystem)
+            ValEL = CType(I, FSASystem)
             LoaderType = ValEL.PreferedLoader
             If LoaderType Is Nothing Then
             Else
@@ -202,7 +202,7 @@ Partial Friend Class frmVIS
         ' above brings it back.
         CreateNewSystem(True, True, Nothing)
 
-        LoadedMELNEDORSystem = SelectedLoader.LoadMELNEDORSystem(Chosen)
+        LoadedMELNEDORSystem = SelectedLoader.LoadFSASystem(Chosen)
 
         ' A Nothing result counts as failure. GoTo leaves the Try, so Finally runs first and
         ' restores the snapshot.
@@ -400,7 +400,7 @@ Finished:
             End If
           Loop
           Dim Val As Boolean
-          Val = SAVETHIS.SaveMELNEDORSystem(ChoosenFile, CurrentSystem)
+          Val = SAVETHIS.SaveFSASystem(ChoosenFile, CurrentSystem)
           ' The selection is cleared both before and after saving, so nothing is left selected
           ' whichever way the save goes.
           SelectElement(Nothing, True, True)
@@ -446,7 +446,7 @@ Finished:
       Dim MenuDeclaration As Text.StringBuilder
       Dim SelectedLoader As Loader
       Dim Loaders() As Loader = Nothing
-      Dim LoadedMELNEDORSystem As MELNEDORSystem
+      Dim LoadedMELNEDORSystem As FSASystem
 
       Try
 
@@ -523,7 +523,7 @@ Finished:
         Chosen = codOpen.FileName
         CreateNewSystem(True, True, Nothing)
 
-        LoadedMELNEDORSystem = SelectedLoader.LoadMELNEDORSystem(Chosen)
+        LoadedMELNEDORSystem = SelectedLoader.LoadFSASystem(Chosen)
 
         If LoadedMELNEDORSystem Is Nothing Then GoTo Finished
 

@@ -55,7 +55,7 @@ Partial Friend Class frmVIS
     ''' Dim at class level declares a Private field, the same as the others.
     ''' </summary>
     Dim paletteActive As Boolean
-    Private CurrentSystem As MELNEDORSystem
+    Private CurrentSystem As FSASystem
     Private CurrentMouseState As MouseState
 
 
@@ -97,7 +97,7 @@ Partial Friend Class frmVIS
     Private SystemFileName As String
     Private Dirty As Boolean
 
-    Private InitalSystem As MELNEDORSystem
+    Private InitalSystem As FSASystem
     Private InitalFilename As String
 
 

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 
 Namespace SWMMIO
-    ''' <summary> Base Class for an output module for a MELNEDORSystem class used by various TELRORIA Applications.
+    ''' <summary> Base Class for an output module for a FSASystem class used by various TELRORIA Applications.
     ''' </summary>
     ''' <remarks> Implementations of an Saver class are expected to implement a data format and a way to interact with said data  via the accessors
     ''' defined in this interface.  Note that a Saver assumes that the object graph it's working on is static and recognized
@@ -24,7 +24,7 @@ Namespace SWMMIO
         Public MustOverride ReadOnly Property Functionality() As Integer 'Returns how defailed of a save it can perform.. usully returns the FSAGUIElement Count.
         Public MustOverride Function CanSaveType(ByVal TargetType As Type) As Boolean 'Returns whether or not the loader can save the ObjectGraphType provided.  Should be the same "ObjectGraphType," that's passed to the Validator and Operating Engine.
 
-        Public MustOverride Function SaveMELNEDORSystem(ByVal FileName As String, ByVal TargetSystem As MELNEDORSystem) As Boolean 'Writes input data based on TargetResources to FileName.
+        Public MustOverride Function SaveFSASystem(ByVal FileName As String, ByVal TargetSystem As FSASystem) As Boolean 'Writes input data based on TargetResources to FileName.
         Protected Sub New()
 
         End Sub
@@ -65,7 +65,7 @@ Namespace SWMMIO
 
     End Class
 
-    ''' <summary> Base Class for an input module for a MELNEDORSystem class used by various TELRORIA Applications.
+    ''' <summary> Base Class for an input module for a FSASystem class used by various TELRORIA Applications.
     ''' </summary>
     ''' <remarks> Implementations of an MELNEDORSystemloader class are expected to implement a data format and a way to interact with said model data via the accessors
     ''' defined in this interface.  Note that a Loader assumes that the object graph it's working on is static and recognized
@@ -94,14 +94,14 @@ Namespace SWMMIO
         End Property
         Public MustOverride ReadOnly Property Filter() As String 'The file filter for this Loader.  ie: *.inp
         Public MustOverride ReadOnly Property Functionality() As Integer 'Detirmines sort order for the Loaders.  Returns 0 for automatic un-ranked position.
-        Public MustOverride ReadOnly Property AssociatedObjectGraph() As Type 'Represents the MELNEDORSystem.Type derived class that this Loader requests.
+        Public MustOverride ReadOnly Property AssociatedObjectGraph() As Type 'Represents the FSASystem.Type derived class that this Loader requests.
 
 #End Region
 
 #Region "Functions"
 
         ''' <summary> Should only be called after the Validator is called against the return value.  </summary>
-        Public MustOverride Function LoadMELNEDORSystem(ByVal FileName As String) As MELNEDORSystem 'Returns the object graph that's defined in the AssociatedObjectGraph property.
+        Public MustOverride Function LoadFSASystem(ByVal FileName As String) As FSASystem 'Returns the object graph that's defined in the AssociatedObjectGraph property.
 #End Region
 
 #Region "IComparable"

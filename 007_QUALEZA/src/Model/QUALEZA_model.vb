@@ -107,7 +107,7 @@ Public Class QUALEZA_model
         ' rethrowing.
         Try
             ChangeStateDialog(2, "Waiting for user input...", "Initialization")
-            ChangeLedColor(TELRORIA.LightStates.Clear)
+            ChangeLedColor(TELRORIA.LightStates.MultiOff)
             ' When HGL_o is empty the dialog keeps its own default depth. A non-numeric HGL_o
             ' makes CDec throw, which ends the run in the Catch.
             If CType(TargetSystem, QUALEZASystem).HGL_o <> "" Then
@@ -117,7 +117,7 @@ Public Class QUALEZA_model
             Dim Result As MsgBoxResult = inputForm.ShowDialog()
             If Result <> MsgBoxResult.Ok Then
                 ChangeStateDialog(100, "Canceled...")
-                ChangeLedColor(TELRORIA.LightStates.Alert)
+                ChangeLedColor(TELRORIA.LightStates.Red)
                 Exit Sub
             End If
             ' Every dialog value is read before Dispose below. The form must not be touched after
@@ -130,7 +130,7 @@ Public Class QUALEZA_model
             Dim commitSizes As Boolean = inputForm.chkCommitSize.Checked()
             inputForm.Dispose()
             ChangeStateDialog(5, "Initializing Math Engine...")
-            ChangeLedColor(TELRORIA.LightStates.Good)
+            ChangeLedColor(TELRORIA.LightStates.Green)
             ' Every engine call returns 0 on success. Any other value is turned into text by
             ' getErrorMessage and thrown.
             Dim ResultCode As Integer = uds_initialize()
@@ -139,7 +139,7 @@ Public Class QUALEZA_model
             End If
 
             ChangeStateDialog(6, "Populating Math Engine...")
-            ChangeLedColor(TELRORIA.LightStates.Good)
+            ChangeLedColor(TELRORIA.LightStates.Green)
             'Store all the data from the Sewer object into the math engine
             Dim SysPar As UDSMathStructures.UDSGlobalParam = CType(TargetSystem, QUALEZASystem).getMathObj
             ' System parameters are set before any element is added.
@@ -158,7 +158,7 @@ Public Class QUALEZA_model
 
 
             ChangeStateDialog(10, "Running Rational Method Solver...", "Running")
-            ChangeLedColor(TELRORIA.LightStates.Good)
+            ChangeLedColor(TELRORIA.LightStates.Green)
 
             ' The four solver calls run in this fixed order, and the first failure stops the rest.
             ResultCode = uds_calcLocalContrib()
@@ -169,12 +169,12 @@ Public Class QUALEZA_model
             ' after excavation overwrites them again.
             retrieveElementTree(RootElement)
             ChangeStateDialog(25, "Running Sewer Sizer...")
-            ChangeLedColor(TELRORIA.LightStates.Good)
+            ChangeLedColor(TELRORIA.LightStates.Green)
 
             ResultCode = uds_sizeSewers()
             If ResultCode <> 0 Then Throw New Exception(getErrorMessage(ResultCode))
             ChangeStateDialog(40, "Running Backwater Calculations...")
-            ChangeLedColor(TELRORIA.LightStates.Good)
+            ChangeLedColor(TELRORIA.LightStates.Green)
 
             ResultCode = uds_calcBackwater()
             If ResultCode <> 0 Then
@@ -182,7 +182,7 @@ Public Class QUALEZA_model
             End If
 
             ChangeStateDialog(55, "Running Excavation Estimate...")
-            ChangeLedColor(TELRORIA.LightStates.Good)
+            ChangeLedColor(TELRORIA.LightStates.Green)
 
             ResultCode = uds_calcExcavaton()
             If ResultCode <> 0 Then
@@ -191,7 +191,7 @@ Public Class QUALEZA_model
 
             'Retrieve the results
             ChangeStateDialog(70, "Retrieving Results...")
-            ChangeLedColor(TELRORIA.LightStates.Good)
+            ChangeLedColor(TELRORIA.LightStates.Green)
 
 
             ' SysPar is passed ByRef, so the engine overwrites the values sent in earlier with its
@@ -205,20 +205,20 @@ Public Class QUALEZA_model
             QUALEZA_Constants.ChangeHash(CType(TargetSystem, QUALEZASystem).computeHash())
 
             ChangeStateDialog(100, "Model Finished!", "Finished!")
-            ChangeLedColor(TELRORIA.LightStates.Good)
+            ChangeLedColor(TELRORIA.LightStates.Green)
 
             ' The report is written before the commit below. An error while writing or opening the
             ' report jumps to the Catch and skips commitModelResults. The system still holds the
             ' engine results copied in above.
             If Not QUALEZA_Constants.ManageModelOpts(QUALEZA_Constants.rpt_option_index.NoReport) Then
                 ChangeStateDialog(80, "Generating Output Report...")
-                ChangeLedColor(TELRORIA.LightStates.Good)
+                ChangeLedColor(TELRORIA.LightStates.Green)
                 make_HTML(TargetSystem, fname)
                 ' With suppress_output set, the report is still written, but it is neither checked
                 ' for existence nor opened.
                 If Not (suppress_output) Then
                     ChangeStateDialog(90, "Launching Web Browser...")
-                    ChangeLedColor(TELRORIA.LightStates.Good)
+                    ChangeLedColor(TELRORIA.LightStates.Green)
                     If IO.File.Exists(fname) Then
                         ' Process.Start on a file path opens it with the program associated with
                         ' its extension.
@@ -242,12 +242,12 @@ Public Class QUALEZA_model
             ' results were read back.
             QUALEZA_Constants.ChangeHash(CType(TargetSystem, QUALEZASystem).computeHash())
             ChangeStateDialog(100, "Model Finished!", "Finished!")
-            ChangeLedColor(TELRORIA.LightStates.Good)
+            ChangeLedColor(TELRORIA.LightStates.Green)
 
 
         Catch ex As Exception
             'Report the Failure
-            ChangeLedColor(TELRORIA.LightStates.Alert)
+            ChangeLedColor(TELRORIA.LightStates.Red)
             MsgBox("Model Run Failed: " & ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, "Model Failed")
         End Try
 

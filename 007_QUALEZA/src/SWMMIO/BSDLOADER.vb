@@ -103,7 +103,7 @@ Public Class BSDLoader
                             ' This parses as (Priority = Fatal) = True, so valid becomes True once
                             ' any result is Fatal; the dialog appears only then, listing every
                             ' result including non-fatal ones.
-                            If onError.Priority = TELRORIA.Validator.ValidationError.PriorityLevels.Fatal = True AndAlso valid = False Then
+                            If onError.Priority = TELRORIA.Validator.ValidationError.PriorityLevels.Error = True AndAlso valid = False Then
                                 valid = True
                             End If
                         Next

@@ -84,7 +84,7 @@ Public Class BSDSaver
             For Each error_info In Warns
                 ' A single ErrorLevel entry is enough to force the XML-only save. Lower priorities
                 ' still allow the full binary layout.
-                If error_info.Priority = TELRORIA.Validator.ValidationError.PriorityLevels.ErrorLevel Then flag_nonsaveable = True
+                If error_info.Priority = TELRORIA.Validator.ValidationError.PriorityLevels.Error Then flag_nonsaveable = True
             Next
         End If
         ' The UsesXML option forces this path even for a design with no errors.

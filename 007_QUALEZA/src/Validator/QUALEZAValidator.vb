@@ -192,7 +192,7 @@ Public Class QUALEZAValidator
 
 
             ErrorString = " Validation Complete! "
-            AddValidationError(ErrorString, ValidationError.PriorityLevels.Notice)
+            AddValidationError(ErrorString, ValidationError.PriorityLevels.Info)
 
             Return ValidationErrorArray
 
@@ -202,7 +202,7 @@ Public Class QUALEZAValidator
             msg += ex.Message + " in " + ex.TargetSite.Name + ". Please contact technical support."
             ' This is logged as a Notice, so check_and_display does not return False because of
             ' it.
-            AddValidationError(msg, ValidationError.PriorityLevels.Notice)
+            AddValidationError(msg, ValidationError.PriorityLevels.Info)
 
             Return ValidationErrorArray
 
