@@ -6,7 +6,7 @@ Option Strict On
 Public Class FSAGUIElementCollection
     Inherits DictionaryBase
 
-    Protected m_SystemRandom As New Random()
+    <NonSerialized()> Protected m_SystemRandom As New Random()
     Protected m_Container As FSASystem
 
     ''' <summary>
@@ -60,6 +60,8 @@ Public Class FSAGUIElementCollection
     ''' existing keys.
     ''' </summary>
     Public Function GenerateKey() As String
+        ' Mono's Random is not serializable, so a deserialized copy (undo buffer) makes a new one.
+        If m_SystemRandom Is Nothing Then m_SystemRandom = New Random()
         Dim builder As New System.Text.StringBuilder(30)
         builder.Append(Now.ToString)
         builder.Append(m_SystemRandom.NextDouble.ToString())

@@ -93,6 +93,8 @@ Imports System.ComponentModel
 
     Public Sub New()
         m_image_list = New Image_Subsystem(Me, 9)
+        ' A system starts unzoomed: Draw and the ScalePointTo functions divide by this.
+        m_ScaleMultiplier = 1
     End Sub
 
     <System.ComponentModel.Browsable(True)> _
@@ -435,8 +437,9 @@ Imports System.ComponentModel
         g.TranslateTransform(-m_PanFactor.X, -m_PanFactor.Y)
 
         ' Background images are drawn before the elements so they sit underneath. image_list
-        ' must be set before Draw is called.
-        image_list.Draw_Images(g, Rectangle.Round(TargetRectF))
+        ' must be set before Draw is called. Is_Visible maps each image onto the screen, so it is
+        ' given the screen rectangle.
+        image_list.Draw_Images(g, TargetRect)
 
         For Each FSAGUIElement In m_Elements.Values
             ' With AllowSelected False, each element is drawn unselected and its flag is

@@ -1,11 +1,13 @@
+Namespace FsaStringExtension
 <System.Serializable()> _
-Public Class MelnedorStringExtension
+Public Module MelnedorStringExtension
 
     ''' <summary>
     ''' True only for text that parses as an Integer within min_extent to max_extent. Text with a
     ''' period, unparseable text and Nothing all give False, since any exception is caught.
     ''' </summary>
-    Public Shared Function is_integer(ByRef m_string As String, Optional ByVal min_extent As Integer = Integer.MinValue, Optional ByVal max_extent As Integer = Integer.MaxValue) As Boolean
+    <System.Runtime.CompilerServices.Extension()> _
+    Public Function is_integer(ByVal m_string As String, Optional ByVal min_extent As Integer = Integer.MinValue, Optional ByVal max_extent As Integer = Integer.MaxValue) As Boolean
         Try
             If m_string.IndexOf(".") >= 0 Then Return False
             Dim my_int As Integer = Integer.Parse(m_string)
@@ -21,7 +23,8 @@ Public Class MelnedorStringExtension
     ''' <summary>
     ''' Gives the same result as the overload without name.
     ''' </summary>
-    Public Shared Function is_integer(ByRef m_string As String, ByVal name As String, Optional ByVal min_extent As Integer = Integer.MinValue, Optional ByVal max_extent As Integer = Integer.MaxValue) As Boolean
+    <System.Runtime.CompilerServices.Extension()> _
+    Public Function is_integer(ByVal m_string As String, ByVal name As String, Optional ByVal min_extent As Integer = Integer.MinValue, Optional ByVal max_extent As Integer = Integer.MaxValue) As Boolean
         Try
             If m_string.IndexOf(".") >= 0 Then Return False
 
@@ -43,14 +46,16 @@ Public Class MelnedorStringExtension
     ''' Rejected text yields Integer.MinValue, which equals the result for a valid "-2147483648", so
     ''' check with is_integer first when that value is allowed.
     ''' </summary>
-    Public Shared Function as_integer(ByRef m_string As String, Optional ByVal min_extent As Integer = Integer.MinValue, Optional ByVal max_extent As Integer = Integer.MaxValue) As Integer
+    <System.Runtime.CompilerServices.Extension()> _
+    Public Function as_integer(ByVal m_string As String, Optional ByVal min_extent As Integer = Integer.MinValue, Optional ByVal max_extent As Integer = Integer.MaxValue) As Integer
         If is_integer(m_string, min_extent, max_extent) Then
             Return System.Int32.Parse(m_string)
         End If
         Return Integer.MinValue
     End Function
 
-    Public Shared Function as_integer(ByRef m_string As String, ByVal name As String, Optional ByVal min_extent As Integer = Integer.MinValue, Optional ByVal max_extent As Integer = Integer.MaxValue) As Integer
+    <System.Runtime.CompilerServices.Extension()> _
+    Public Function as_integer(ByVal m_string As String, ByVal name As String, Optional ByVal min_extent As Integer = Integer.MinValue, Optional ByVal max_extent As Integer = Integer.MaxValue) As Integer
         If is_integer(m_string, name, min_extent, max_extent) Then
             Return System.Int32.Parse(m_string)
         End If
@@ -60,7 +65,8 @@ Public Class MelnedorStringExtension
     End Function
     'single
 
-    Public Shared Function is_single(ByRef m_string As String, Optional ByVal min_extent As Single = Single.MinValue, Optional ByVal max_extent As Single = Single.MaxValue) As Boolean
+    <System.Runtime.CompilerServices.Extension()> _
+    Public Function is_single(ByVal m_string As String, Optional ByVal min_extent As Single = Single.MinValue, Optional ByVal max_extent As Single = Single.MaxValue) As Boolean
         Try
             Dim my_single As Single = Single.Parse(m_string)
             ' NaN fails every comparison, so without this check it would pass the range test
@@ -76,7 +82,8 @@ Public Class MelnedorStringExtension
 
     End Function
 
-    Public Shared Function is_single(ByRef m_string As String, ByVal name As String, Optional ByVal min_extent As Single = Single.MinValue, Optional ByVal max_extent As Single = Single.MaxValue) As Boolean
+    <System.Runtime.CompilerServices.Extension()> _
+    Public Function is_single(ByVal m_string As String, ByVal name As String, Optional ByVal min_extent As Single = Single.MinValue, Optional ByVal max_extent As Single = Single.MaxValue) As Boolean
         Try
             Dim my_single As Single = Single.Parse(m_string)
 
@@ -96,14 +103,16 @@ Public Class MelnedorStringExtension
     ''' <summary>
     ''' Rejected text yields Single.NaN. Test for it with Single.IsNaN, because NaN = NaN is False.
     ''' </summary>
-    Public Shared Function as_single(ByRef m_string As String, Optional ByVal min_extent As Single = Single.MinValue, Optional ByVal max_extent As Single = Single.MaxValue) As Single
+    <System.Runtime.CompilerServices.Extension()> _
+    Public Function as_single(ByVal m_string As String, Optional ByVal min_extent As Single = Single.MinValue, Optional ByVal max_extent As Single = Single.MaxValue) As Single
         If is_single(m_string, min_extent, max_extent) Then
             Return System.Single.Parse(m_string)
         End If
         Return Single.NaN
     End Function
 
-    Public Shared Function as_single(ByRef m_string As String, ByVal name As String, Optional ByVal min_extent As Single = Single.MinValue, Optional ByVal max_extent As Single = Single.MaxValue) As Single
+    <System.Runtime.CompilerServices.Extension()> _
+    Public Function as_single(ByVal m_string As String, ByVal name As String, Optional ByVal min_extent As Single = Single.MinValue, Optional ByVal max_extent As Single = Single.MaxValue) As Single
         If is_single(m_string, name, min_extent, max_extent) Then
             Return System.Single.Parse(m_string)
         End If
@@ -112,4 +121,5 @@ Public Class MelnedorStringExtension
         Return Single.NaN
     End Function
 
-End Class
+End Module
+End Namespace

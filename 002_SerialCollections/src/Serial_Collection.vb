@@ -7,7 +7,7 @@ Public Class Serial_Collection(Of ElementType)
     Inherits System.Collections.DictionaryBase
 
 
-    Protected m_SystemRandom As System.Random
+    <System.NonSerialized()> Protected m_SystemRandom As System.Random
 
     Public Sub New()
         ' The seed is the seconds part of the time of day, so it is always 0 to 59.
@@ -57,6 +57,8 @@ Public Class Serial_Collection(Of ElementType)
     ''' stored key matches.
     ''' </summary>
     Public Function generatekey() As String
+        ' Mono's Random is not serializable, so a deserialized copy (undo buffer) makes a new one.
+        If m_SystemRandom Is Nothing Then m_SystemRandom = New System.Random(DateTime.Now.TimeOfDay.Seconds)
         generatekey = m_SystemRandom.Next.ToString
         Do While Contains(generatekey)
 

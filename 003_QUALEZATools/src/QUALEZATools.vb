@@ -40,12 +40,18 @@ Public Class QUALEZATools
 
             t = New Tool("Tools", "Options", "Advanced Save/Load Options...", False, New Tool.VisibilityHandler(AddressOf visible), New Tool.ToolHandler(AddressOf call_adv_save))
             tc.Add(t)
+            t = New Tool("Tools", "Options", "Advanced Model Options...", False, New Tool.VisibilityHandler(AddressOf visible), New Tool.ToolHandler(AddressOf call_adv_model))
+            tc.Add(t)
+            t = New Tool("Tools", "Options", "Defaults Wizard...", False, New Tool.VisibilityHandler(AddressOf visible), New Tool.ToolHandler(AddressOf call_default_mgr))
+            tc.Add(t)
 
             t = New Tool("Tools", "", "Pan/Zoom to Fit", False, New Tool.VisibilityHandler(AddressOf visible), New Tool.ToolHandler(AddressOf ZoomToFit))
             tc.Add(t)
             t = New Tool("Tools", "", "Rearrange Elements into Hierarchical Tree", False, New Tool.VisibilityHandler(AddressOf visible), New Tool.ToolHandler(AddressOf ResetGraphics))
             tc.Add(t)
             t = New Tool("Tools", "", "Validate System", False, New Tool.VisibilityHandler(AddressOf visible), New Tool.ToolHandler(AddressOf call_dynamic_validator))
+            tc.Add(t)
+            t = New Tool("Tools", "", "List Validation Errors", False, New Tool.VisibilityHandler(AddressOf visible), New Tool.ToolHandler(AddressOf Validate_tool))
             tc.Add(t)
 
             ' This is a menu separator. It has no handler and uses the Spacer visibility mode.
@@ -68,7 +74,7 @@ Public Class QUALEZATools
         End If
     End Function
     Function visible(ByVal ActiveModuleManager As ModuleManager, ByVal CurrentSystem As FSASystem) As Tool.ToolVisibilityModes
-        Return Tool.ToolVisibilityModes.Visible
+        Return Tool.ToolVisibilityModes.VisibleAndEnabled
     End Function
     Function spacer(ByVal ActiveModuleManager As ModuleManager, ByVal CurrentSystem As FSASystem) As Tool.ToolVisibilityModes
         Return Tool.ToolVisibilityModes.Spacer
@@ -126,7 +132,7 @@ Public Class QUALEZATools
         Else
             frm.Dispose()
             frm = Nothing
-            Return Tool.ToolResponseFlags.HandledByProvider
+            Return Tool.ToolResponseFlags.Success
         End If
         If any_select = True Then
             'scale to fit
@@ -137,7 +143,7 @@ Public Class QUALEZATools
             s = "Could Not Find element " & elem_num.ToString
             MsgBox(s)
         End If
-        Return Tool.ToolResponseFlags.HandledByProvider
+        Return Tool.ToolResponseFlags.Success
     End Function
 
     Public Function get_by_parent(ByVal ActiveModuleManager As ModuleManager, ByRef Current_System As FSASystem, ByVal SystemFilename As String) As Tool.ToolResponseFlags
@@ -171,7 +177,7 @@ Public Class QUALEZATools
                                 w.Selected = True
                                 any_select = True
                             End If
-                        ElseIf type = QUALEZASystem.ElementTypes.ManholeSewer Then
+                        ElseIf type = QUALEZASystem.ElementTypes.Indeterminate Then
                             If up.ManholeNumber = elem_num Or w.SewerNumber = elem_num Then
                                 w.Selected = True
                                 any_select = True
@@ -183,7 +189,7 @@ Public Class QUALEZATools
         Else
             frm.Dispose()
             frm = Nothing
-            Return Tool.ToolResponseFlags.HandledByProvider
+            Return Tool.ToolResponseFlags.Success
         End If
         If any_select = True Then
             'scale to fit
@@ -194,7 +200,7 @@ Public Class QUALEZATools
             s = "Could Not Find element " & elem_num.ToString
             MsgBox(s)
         End If
-        Return Tool.ToolResponseFlags.HandledByProvider
+        Return Tool.ToolResponseFlags.Success
     End Function
 
     Public Function get_by_name(ByVal ActiveModuleManager As ModuleManager, ByRef Current_System As FSASystem, ByVal SystemFilename As String) As Tool.ToolResponseFlags
@@ -226,14 +232,14 @@ Public Class QUALEZATools
                 MsgBox("The Specified name was not found")
             End If
         End If
-        Return Tool.ToolResponseFlags.HandledByProvider
+        Return Tool.ToolResponseFlags.Success
     End Function
 
     Public Function ZoomToFit(ByVal ActiveModuleManager As ModuleManager, ByRef Current_System As FSASystem, ByVal SystemFilename As String) As Tool.ToolResponseFlags
         Dim currentsystem As QUALEZA.QUALEZASystem = Current_System
         Dim newframe As New RectangleF(0, 0, Screen.PrimaryScreen.WorkingArea.Height * 0.75, Screen.PrimaryScreen.WorkingArea.Height * 0.75)
         currentsystem.scale_system(newframe, False)
-        Return Tool.ToolResponseFlags.HandledByProvider
+        Return Tool.ToolResponseFlags.Success
     End Function
     Public Function ResetGraphics(ByVal ActiveModuleManager As ModuleManager, ByRef Current_System As FSASystem, ByVal SystemFilename As String) As Tool.ToolResponseFlags
         Dim msg As String = "WARNING: Continuing will rearrange all elements into a tree based on element hierarchy, with the most downstream manhole in the upper left. " & _
@@ -247,9 +253,9 @@ Public Class QUALEZATools
             ' Earlier icon positions are lost.
             currentsystem.generate_graphics()
             currentsystem.scale_system(newframe, False)
-
+            Return Tool.ToolResponseFlags.Success Or Tool.ToolResponseFlags.ChangedData
         End If
-        Return Tool.ToolResponseFlags.HandledByProvider
+        Return Tool.ToolResponseFlags.Success
     End Function
     Public Function SelectColor(ByVal ActiveModuleManager As ModuleManager, ByRef Current_System As FSASystem, ByVal SystemFilename As String) As Tool.ToolResponseFlags
         Dim cs As New ColorDialog()
@@ -287,12 +293,12 @@ Public Class QUALEZATools
                 End If
             End If
         End If
-        Return Tool.ToolResponseFlags.HandledByProvider
+        Return Tool.ToolResponseFlags.Success
     End Function
     Public Function Validate_tool(ByVal ActiveModuleManager As ModuleManager, ByRef Current_System As FSASystem, ByVal SystemFilename As String) As Tool.ToolResponseFlags
         If Not Current_System.GetType.IsAssignableFrom(GetType(QUALEZA.QUALEZASystem)) Then
             MsgBox("Not a QualeZa Sytem!")
-            Return Tool.ToolResponseFlags.HandledByProvider
+            Return Tool.ToolResponseFlags.Failure
         End If
         Dim ve As TELRORIA.Validator.ValidationError
 
@@ -311,14 +317,14 @@ Public Class QUALEZATools
             output.Close()
             MsgBox(sb.ToString)
         End If
-        Return Tool.ToolResponseFlags.HandledByProvider
+        Return Tool.ToolResponseFlags.Success
     End Function
     Public Function call_dynamic_validator(ByVal activeModulemanager As ModuleManager, ByRef current_system As FSASystem, ByVal systemfilename As String) As Tool.ToolResponseFlags
         If current_system.GetType.IsAssignableFrom(GetType(QUALEZA.QUALEZASystem)) Then
             Dim dv As New Dynamic_Validator()
             dv.Show(CType(current_system, QUALEZA.QUALEZASystem))
         End If
-        Return Tool.ToolResponseFlags.HandledByProvider
+        Return Tool.ToolResponseFlags.Success
     End Function
     Public Function Generate_Report(ByVal activeModulemanager As ModuleManager, ByRef current_system As FSASystem, ByVal systemfilename As String) As Tool.ToolResponseFlags
         If GetType(QUALEZA.QUALEZASystem).IsAssignableFrom(current_system.GetType) Then
@@ -329,10 +335,10 @@ Public Class QUALEZATools
             sfd.InitialDirectory = docs
             sfd.Filter = "HTML File|*.HTM;*.htm;*.html"
             sfd.DefaultExt = "htm"
-            ' When results are not ValidResults, this branch only offers to validate and rerun the
+            ' When Valid_Model_Run is not Yes, this branch only offers to validate and rerun the
             ' model, and no save dialog is shown. The HTML is only written from the Else branch,
             ' so the user has to run the tool again after a successful run.
-            If CInt(currentsystem.Valid_Model_Run) <> QUALEZASystem.ModelStatusCodes.ValidResults Then
+            If CInt(currentsystem.Valid_Model_Run) <> QUALEZASystem.YesNo.Yes Then
                 If MsgBox("The Model has either not been run, or its results have been invalidated through system changes. Run the model again?", MsgBoxStyle.YesNo, "Invalid Results") = MsgBoxResult.Yes Then
                     Dim validator As New QUALEZA.Validator.QUALEZAValidator
                     Dim s() As TELRORIA.Validator.ValidationError = validator.Validate(current_system)
@@ -341,6 +347,7 @@ Public Class QUALEZATools
                     If QUALEZA.Validator.QUALEZAValidator.check_and_display(s, False) Then
                         Dim qmodel As New QUALEZA.Model.QUALEZA_model
                         qmodel.BeginRunModel(current_system, "report_file")
+                        Return Tool.ToolResponseFlags.Success Or Tool.ToolResponseFlags.ChangedData
                     End If
                 End If
             Else
@@ -358,21 +365,21 @@ Public Class QUALEZATools
         Else
             MsgBox("QualeZa Reports can only be generated for QualeZa Systems")
         End If
-        Return Tool.ToolResponseFlags.HandledByProvider
+        Return Tool.ToolResponseFlags.Success
     End Function
     Public Function call_dynamic_profiler(ByVal activeModulemanager As ModuleManager, ByRef current_system As FSASystem, ByVal systemfilename As String) As Tool.ToolResponseFlags
         If current_system.GetType.IsAssignableFrom(GetType(QUALEZA.QUALEZASystem)) Then
             Dim frmElevations As New frmElevations2()
             frmElevations.import(CType(current_system, QUALEZA.QUALEZASystem))
-            ' Unlike the other tools, this returns Cancel when the dialog is not confirmed or the
-            ' system type check fails.
+            ' The profiles are edited in place, so when the dialog is not confirmed this returns
+            ' Failure and the host rolls the edits back.
             If frmElevations.ShowDialog = Windows.Forms.DialogResult.OK Then
-                Return Tool.ToolResponseFlags.HandledByProvider
+                Return Tool.ToolResponseFlags.Success Or Tool.ToolResponseFlags.ChangedData
             Else
-                Return Tool.ToolResponseFlags.Cancel
+                Return Tool.ToolResponseFlags.Failure
             End If
         Else
-            Return Tool.ToolResponseFlags.Cancel
+            Return Tool.ToolResponseFlags.Failure
         End If
     End Function
     Public Function call_adv_save(ByVal activeModulemanager As ModuleManager, ByRef current_system As FSASystem, ByVal systemfilename As String) As Tool.ToolResponseFlags
@@ -387,7 +394,7 @@ Public Class QUALEZATools
             End If
             adv.Dispose()
         End If
-        Return Tool.ToolResponseFlags.HandledByProvider
+        Return Tool.ToolResponseFlags.Success
     End Function
     Public Function call_adv_model(ByVal activeModulemanager As ModuleManager, ByRef current_system As FSASystem, ByVal systemfilename As String) As Tool.ToolResponseFlags
         If current_system.GetType.IsAssignableFrom(GetType(QUALEZA.QUALEZASystem)) Then
@@ -400,12 +407,21 @@ Public Class QUALEZATools
             End If
             advm.Dispose()
         End If
-        Return Tool.ToolResponseFlags.HandledByProvider
+        Return Tool.ToolResponseFlags.Success
+    End Function
+    Public Function call_default_mgr(ByVal activeModulemanager As ModuleManager, ByRef current_system As FSASystem, ByVal systemfilename As String) As Tool.ToolResponseFlags
+        Dim dm As New frm_default_mgr
+        ' The wizard edits the system in place, so Cancel returns Failure and the host rolls it back.
+        dm.Import(current_system)
+        Dim result As DialogResult = dm.ShowDialog()
+        current_system = dm.Export()
+        dm.Dispose()
+        If result = DialogResult.OK Then Return Tool.ToolResponseFlags.Success Or Tool.ToolResponseFlags.ChangedData
+        Return Tool.ToolResponseFlags.Failure
     End Function
     Public Function commit_model_results(ByVal activeModulemanager As ModuleManager, ByRef current_system As FSASystem, ByVal systemfilename As String) As Tool.ToolResponseFlags
-        ' Every status other than No_Results passes this check, so results flagged as invalidated
-        ' can still be written. The report tool instead requires ValidResults.
-        If CInt(DirectCast(current_system, QUALEZASystem).Valid_Model_Run) <> QUALEZASystem.ModelStatusCodes.No_Results Then
+        ' Results are written only while Valid_Model_Run is Yes, as the report tool requires.
+        If CInt(DirectCast(current_system, QUALEZASystem).Valid_Model_Run) <> QUALEZASystem.YesNo.No Then
             Dim wf As Boolean
             Dim ws As Boolean
             Dim result As MsgBoxResult
@@ -419,10 +435,11 @@ Public Class QUALEZATools
                 DirectCast(current_system, QUALEZASystem).commitModelResults(wf, ws)
             End If
             frmCommitResults.Dispose()
+            If result = MsgBoxResult.Ok Then Return Tool.ToolResponseFlags.Success Or Tool.ToolResponseFlags.ChangedData
         Else
             MsgBox("No valid model results to write!")
         End If
-        Return Tool.ToolResponseFlags.HandledByProvider
+        Return Tool.ToolResponseFlags.Success
     End Function
     Public Function revert_model_results(ByVal activeModulemanager As ModuleManager, ByRef current_system As FSASystem, ByVal systemfilename As String) As Tool.ToolResponseFlags
         Dim result As MsgBoxResult
@@ -435,7 +452,8 @@ Public Class QUALEZATools
             DirectCast(current_system, QUALEZASystem).revertModelResults(wf, ws)
         End If
         frmRevertResults.Dispose()
-        Return Tool.ToolResponseFlags.HandledByProvider
+        If result = MsgBoxResult.Ok Then Return Tool.ToolResponseFlags.Success Or Tool.ToolResponseFlags.ChangedData
+        Return Tool.ToolResponseFlags.Success
     End Function
     Public Function resetElementNames(ByVal activeModulemanager As ModuleManager, ByRef current_system As FSASystem, ByVal systemfilename As String) As Tool.ToolResponseFlags
         Dim any_selected As Integer = 0
@@ -455,8 +473,9 @@ Public Class QUALEZATools
             MsgBox("Nothing is selected- No names were changed.")
         Else
             MsgBox("Changed " & any_selected.ToString & " element names.")
+            Return Tool.ToolResponseFlags.Success Or Tool.ToolResponseFlags.ChangedData
         End If
-        Return Tool.ToolResponseFlags.HandledByProvider
+        Return Tool.ToolResponseFlags.Success
     End Function
 #End Region
 End Class

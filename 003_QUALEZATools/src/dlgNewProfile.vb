@@ -34,15 +34,15 @@ Public Class dlgNewProfile
         'If we are editing an existing profile set initial data
         If Not Me.profile Is Nothing Then
             Me.Text = "Edit Profile"
-            If Not Me.profile.start Is Nothing Then
+            If Not Me.profile.get_start Is Nothing Then
                 ' Setting the start fires lstStartElement_SelectedIndexChanged, which rebuilds the
                 ' end list, so the start must be selected before the end.
-                lstStartElement.SelectedItem = Me.profile.start
-                initStart = Me.profile.start.Key
+                lstStartElement.SelectedItem = Me.profile.get_start
+                initStart = Me.profile.get_start.Key
             End If
-            If Not Me.profile.end Is Nothing Then
-                lstEndElement.SelectedItem = Me.profile.end
-                initEnd = Me.profile.end.Key
+            If Not Me.profile.get_end Is Nothing Then
+                lstEndElement.SelectedItem = Me.profile.get_end
+                initEnd = Me.profile.get_end.Key
             End If
             txtProfileName.Text = Me.profile.Name
         End If

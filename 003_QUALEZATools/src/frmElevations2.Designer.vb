@@ -35,6 +35,7 @@ Partial Class frmElevations2
         Me.mnuCancel = New System.Windows.Forms.MenuItem
         Me.mnuTools = New System.Windows.Forms.MenuItem
         Me.mnuRedraw = New System.Windows.Forms.MenuItem
+        Me.mnuRecalc = New System.Windows.Forms.MenuItem
         Me.mnuHelp = New System.Windows.Forms.MenuItem
         Me.pnlControls = New System.Windows.Forms.Panel
         Me.btnEdit = New System.Windows.Forms.Button
@@ -129,13 +130,18 @@ Partial Class frmElevations2
         'mnuTools
         '
         Me.mnuTools.Index = 1
-        Me.mnuTools.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuRedraw})
+        Me.mnuTools.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuRedraw, Me.mnuRecalc})
         Me.mnuTools.Text = "Tools"
         '
         'mnuRedraw
         '
         Me.mnuRedraw.Index = 0
         Me.mnuRedraw.Text = "Redraw"
+        '
+        'mnuRecalc
+        '
+        Me.mnuRecalc.Index = 1
+        Me.mnuRecalc.Text = "Recalculate"
         '
         'mnuHelp
         '
@@ -264,6 +270,7 @@ Partial Class frmElevations2
     Friend WithEvents mnuClose As System.Windows.Forms.MenuItem
     Friend WithEvents mnuCancel As System.Windows.Forms.MenuItem
     Friend WithEvents mnuRedraw As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuRecalc As System.Windows.Forms.MenuItem
     Friend WithEvents mnuHelp As System.Windows.Forms.MenuItem
     Friend WithEvents lblProfile As System.Windows.Forms.Label
     Friend WithEvents btnRemove As System.Windows.Forms.Button

@@ -6,7 +6,7 @@ Public Class frmElevations2
     '===
     Private thisSystem As QUALEZA.QUALEZASystem 'access to system object
     Private Prof_Graphics As System.Drawing.Graphics
-    Private axes_padding As PointF
+    Private axes_padding As PointF = New PointF(0.15, 0.1) 'room for the axes, their labels and the title
     '===
     'Startup stuff
     '===
@@ -166,7 +166,7 @@ Public Class frmElevations2
                 system_graphics.Clear(Color.White)
 
                 'Draw Profile
-                penpath_data_array = testProfile.Draw(testProfile.start, testProfile.[end])
+                penpath_data_array = testProfile.Draw(testProfile.get_start, testProfile.get_end)
 
                 'Check is values could be drawn
                 If penpath_data_array Is Nothing Then
@@ -192,7 +192,7 @@ Public Class frmElevations2
                                                 TargetRect.Height - 2 * pad_v)
 
                 'Determine the draw matrix
-                Dim phys_ex As RectangleF = testProfile.physical_extents
+                Dim phys_ex As RectangleF = testProfile.get_physical_extents
                 ' The x and y scales are set independently, so the profile fills viewRect and its
                 ' aspect ratio is not kept.
                 drawMat.Scale(viewRect.Width / phys_ex.Width, viewRect.Height / phys_ex.Height)
@@ -208,7 +208,7 @@ Public Class frmElevations2
                 Next i
 
                 'Draw window here
-                testProfile.draw_window(system_graphics, TargetRect, viewRect)
+                testProfile.Draw_Window(system_graphics, TargetRect, viewRect)
 
                 Draw = True
             Else
@@ -244,7 +244,7 @@ Public Class frmElevations2
         pbViewport.Invalidate()
     End Sub
 
-    Private Sub mnuRecalc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuRecalc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuRecalc.Click
         pbViewport.Invalidate()
     End Sub
 

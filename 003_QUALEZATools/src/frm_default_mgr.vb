@@ -277,6 +277,7 @@ Public Class frm_default_mgr
 
         ' Dock Fill takes over the size and position set above.
         CType(extra_controls(1), PropertyGrid).Dock = DockStyle.Fill
+        CType(extra_controls(1), PropertyGrid).SelectedObject = current_system
 
         extra_controls(0).Enabled = True
         extra_controls(0).Visible = True

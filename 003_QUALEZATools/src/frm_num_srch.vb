@@ -14,11 +14,11 @@ Public Class frm_num_srch
 
         Me.Name = _name
 
-        ' Any type other than sewer or man_hl checks Both, replacing the designer's Manholes
+        ' Any type other than Sewer or Manhole checks Both, replacing the designer's Manholes
         ' default.
         If type = ElementTypes.sewer Then
             Me.rdo_sewer.Checked = True
-        ElseIf type = ElementTypes.man_hl Then
+        ElseIf type = ElementTypes.Manhole Then
             Me.rdo_manhls.Checked = True
         Else
             Me.rdo_both.Checked = True
@@ -43,9 +43,9 @@ Public Class frm_num_srch
         If Me.rdo_sewer.Checked = True Then
             Me.type = ElementTypes.sewer
         ElseIf Me.rdo_manhls.Checked = True Then
-            Me.type = ElementTypes.man_hl
+            Me.type = ElementTypes.Manhole
         ElseIf Me.rdo_both.Checked = True Then
-            Me.type = ElementTypes.both
+            Me.type = ElementTypes.Indeterminate
         End If
 
         'Get the num

@@ -33,6 +33,7 @@ Public Class Tool
         VisibleAndEnabled
         VisibleAndDisabled
         Invisible
+        Spacer
     End Enum
 
     ''' <summary>
@@ -88,11 +89,22 @@ Public Class Tool
         Inherits System.Collections.CollectionBase
 
         ''' <summary>
-        ''' CollectionBase rejects Nothing with ArgumentNullException. The return value is the
-        ''' new index.
+        ''' Nothing is rejected with an exception. The collection sorts itself by
+        ''' Group then SubGroup: a tool goes after the ones of its groups already added, so each group
+        ''' keeps its tools, separators included, in the order given. The return value is the new index.
         ''' </summary>
         Public Function Add(ByVal Value As Tool) As Integer
-            Return List.Add(Value)
+            Dim Index As Integer = List.Count
+            Do While Index > 0 AndAlso Compare(Item(Index - 1), Value) > 0
+                Index -= 1
+            Loop
+            List.Insert(Index, Value)
+            Return Index
+        End Function
+
+        Private Shared Function Compare(ByVal A As Tool, ByVal B As Tool) As Integer
+            If String.Compare(A.Group, B.Group) <> 0 Then Return String.Compare(A.Group, B.Group)
+            Return String.Compare(A.SubGroup, B.SubGroup)
         End Function
 
         ''' <summary>

@@ -218,7 +218,7 @@ namespace OpenPGrid
 		#region Label -> Property
 		/// <summary>
 		/// Reading a value also rewrites the control text. Setting the text fires TextChanged,
-		/// which can write the same value back.
+		/// which writes nothing back while Refresh runs.
 		/// </summary>
 		public override object getPropertyValue(PropertyDescriptor prop)
 		{
@@ -706,7 +706,8 @@ namespace OpenPGrid
 		}
 		private void UpdatePropHandler(object sender, EventArgs a)
 		{
-			this.setPropertyValue(prop);
+			// Text set by Refresh only shows the value; only the user's edits are written back.
+			if (!refreshing) this.setPropertyValue(prop);
 		}
 	}  // end class SingleItem
 }  // end namespace

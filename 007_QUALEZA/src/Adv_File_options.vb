@@ -17,18 +17,18 @@ Public Class Adv_File_options
                 ' Only an array exactly as long as blk_option_index is accepted. A null or
                 ' other-length array returns False before any control is touched.
                 If data_array.Length = size Then
-                    ' The save radio is stored as two flags. USE_XML wins over REQ_ONLY, and both
+                    ' The save radio is stored as two flags. UsesXML wins over SaveReqdOnly, and both
                     ' False means required data and selected options.
-                    If data_array(blk_option_index.USE_XML) Then
+                    If data_array(blk_option_index.UsesXML) Then
                         ' Checking this radio fires Handle_Save_Radio, which sets every save box
                         ' True. Only the four values below are then taken from the array.
                         rdo_UseXML.Checked = True
 
-                        chk_SaveFSAP.Checked = data_array(blk_option_index.SAVE_OPT_FSAP)
-                        chk_SaveGDSP.Checked = data_array(blk_option_index.SAVE_OPT_GDSP)
-                        chk_SaveEDSP.Checked = data_array(blk_option_index.SAVE_OPT_EDSP)
-                        chk_SaveIMGL.Checked = data_array(blk_option_index.SAVE_OPT_IMGL)
-                    ElseIf data_array(blk_option_index.REQ_ONLY) Then
+                        chk_SaveFSAP.Checked = data_array(blk_option_index.SaveFSAP)
+                        chk_SaveGDSP.Checked = data_array(blk_option_index.SaveGDSP)
+                        chk_SaveEDSP.Checked = data_array(blk_option_index.SaveEDSP)
+                        chk_SaveIMGL.Checked = data_array(blk_option_index.SaveIMGL)
+                    ElseIf data_array(blk_option_index.SaveReqdOnly) Then
                         ' The handler fired by this radio clears every save option and disables
                         ' their panel, so the array's option values are not read here.
                         rdo_SaveReqOnly.Checked = True
@@ -37,39 +37,39 @@ Public Class Adv_File_options
                         ' Setting FSAP first fires its handler, which enables or clears and
                         ' disables the other save boxes. The values below are then written over
                         ' that.
-                        chk_SaveFSAP.Checked = data_array(blk_option_index.SAVE_OPT_FSAP)
-                        chk_SaveGDSP.Checked = data_array(blk_option_index.SAVE_OPT_GDSP)
-                        chk_SaveEDSP.Checked = data_array(blk_option_index.SAVE_OPT_EDSP)
+                        chk_SaveFSAP.Checked = data_array(blk_option_index.SaveFSAP)
+                        chk_SaveGDSP.Checked = data_array(blk_option_index.SaveGDSP)
+                        chk_SaveEDSP.Checked = data_array(blk_option_index.SaveEDSP)
 
-                        chk_SaveFMOD.Checked = data_array(blk_option_index.SAVE_OPT_FMOD)
-                        chk_SavePROF.Checked = data_array(blk_option_index.SAVE_OPT_PROF)
-                        chk_SaveIMGL.Checked = data_array(blk_option_index.SAVE_OPT_IMGL)
+                        chk_SaveFMOD.Checked = data_array(blk_option_index.SaveFMOD)
+                        chk_SavePROF.Checked = data_array(blk_option_index.SavePROF)
+                        chk_SaveIMGL.Checked = data_array(blk_option_index.SaveIMGL)
                     End If
 
-                    If data_array(blk_option_index.VALIDATE_DATA) Then
+                    If data_array(blk_option_index.ValidateLoad) Then
                         ' Checking this first enables the verbose box through its handler before
                         ' its value is assigned.
                         chk_ValidateLoad.Checked = True
-                        chk_VerboseValidate.Checked = data_array(blk_option_index.VALIDATE_OPT_VERBOSE)
+                        chk_VerboseValidate.Checked = data_array(blk_option_index.VerboseValidate)
 
                     Else
                         chk_ValidateLoad.Checked = False
                         chk_VerboseValidate.Checked = False
                     End If
 
-                    ' Load options follow the same rule. With LOAD_OPT_REQ_ONLY set, the handler
+                    ' Load options follow the same rule. With LoadReqdOnly set, the handler
                     ' clears them and the array's values are not read.
-                    If data_array(blk_option_index.LOAD_OPT_REQ_ONLY) Then
+                    If data_array(blk_option_index.LoadReqdOnly) Then
                         rdo_LoadReqOnly.Checked = True
                     Else
                         rdo_LoadReqAndSel.Checked = True
-                        chk_LoadFSAP.Checked = data_array(blk_option_index.LOAD_OPT_FSAP)
-                        chk_LoadGDSP.Checked = data_array(blk_option_index.LOAD_OPT_GDSP)
-                        chk_LoadEDSP.Checked = data_array(blk_option_index.LOAD_OPT_EDSP)
+                        chk_LoadFSAP.Checked = data_array(blk_option_index.LoadFSAP)
+                        chk_LoadGDSP.Checked = data_array(blk_option_index.LoadGDSP)
+                        chk_LoadEDSP.Checked = data_array(blk_option_index.LoadEDSP)
 
-                        chk_LoadFMOD.Checked = data_array(blk_option_index.LOAD_OPT_FMOD)
-                        chk_LoadProf.Checked = data_array(blk_option_index.LOAD_OPT_PROF)
-                        chk_LoadIMGL.Checked = data_array(blk_option_index.LOAD_OPT_IMGL)
+                        chk_LoadFMOD.Checked = data_array(blk_option_index.LoadFMOD)
+                        chk_LoadProf.Checked = data_array(blk_option_index.LoadProf)
+                        chk_LoadIMGL.Checked = data_array(blk_option_index.LoadIMGL)
                     End If
                 Else
                     Return False
@@ -90,27 +90,27 @@ Public Class Adv_File_options
         ' One slot per blk_option_index value, so the result always has the length Import checks
         ' for.
         Dim rtn(0 To [Enum].GetValues(temp.GetType).Length - 1) As Boolean
-        rtn(blk_option_index.USE_XML) = rdo_UseXML.Checked
+        rtn(blk_option_index.UsesXML) = rdo_UseXML.Checked
         ' There is no flag for the required-and-selected save choice; both radio flags False
         ' encodes it.
-        rtn(blk_option_index.REQ_ONLY) = rdo_SaveReqOnly.Checked
-        rtn(blk_option_index.SAVE_OPT_FSAP) = chk_SaveFSAP.Checked
-        rtn(blk_option_index.SAVE_OPT_GDSP) = chk_SaveGDSP.Checked
-        rtn(blk_option_index.SAVE_OPT_EDSP) = chk_SaveEDSP.Checked
+        rtn(blk_option_index.SaveReqdOnly) = rdo_SaveReqOnly.Checked
+        rtn(blk_option_index.SaveFSAP) = chk_SaveFSAP.Checked
+        rtn(blk_option_index.SaveGDSP) = chk_SaveGDSP.Checked
+        rtn(blk_option_index.SaveEDSP) = chk_SaveEDSP.Checked
 
-        rtn(blk_option_index.SAVE_OPT_FMOD) = chk_SaveFMOD.Checked
-        rtn(blk_option_index.SAVE_OPT_PROF) = chk_SavePROF.Checked
-        rtn(blk_option_index.SAVE_OPT_IMGL) = chk_SaveIMGL.Checked
-        rtn(blk_option_index.VALIDATE_DATA) = chk_ValidateLoad.Checked
-        rtn(blk_option_index.VALIDATE_OPT_VERBOSE) = chk_VerboseValidate.Checked
-        rtn(blk_option_index.LOAD_OPT_REQ_ONLY) = rdo_LoadReqOnly.Checked
-        rtn(blk_option_index.LOAD_OPT_FSAP) = chk_LoadFSAP.Checked
-        rtn(blk_option_index.LOAD_OPT_GDSP) = chk_LoadGDSP.Checked
-        rtn(blk_option_index.LOAD_OPT_EDSP) = chk_LoadEDSP.Checked
+        rtn(blk_option_index.SaveFMOD) = chk_SaveFMOD.Checked
+        rtn(blk_option_index.SavePROF) = chk_SavePROF.Checked
+        rtn(blk_option_index.SaveIMGL) = chk_SaveIMGL.Checked
+        rtn(blk_option_index.ValidateLoad) = chk_ValidateLoad.Checked
+        rtn(blk_option_index.VerboseValidate) = chk_VerboseValidate.Checked
+        rtn(blk_option_index.LoadReqdOnly) = rdo_LoadReqOnly.Checked
+        rtn(blk_option_index.LoadFSAP) = chk_LoadFSAP.Checked
+        rtn(blk_option_index.LoadGDSP) = chk_LoadGDSP.Checked
+        rtn(blk_option_index.LoadEDSP) = chk_LoadEDSP.Checked
 
-        rtn(blk_option_index.LOAD_OPT_FMOD) = chk_LoadFMOD.Checked
-        rtn(blk_option_index.LOAD_OPT_PROF) = chk_LoadProf.Checked
-        rtn(blk_option_index.LOAD_OPT_IMGL) = chk_LoadIMGL.Checked
+        rtn(blk_option_index.LoadFMOD) = chk_LoadFMOD.Checked
+        rtn(blk_option_index.LoadProf) = chk_LoadProf.Checked
+        rtn(blk_option_index.LoadIMGL) = chk_LoadIMGL.Checked
 
         Return rtn
     End Function

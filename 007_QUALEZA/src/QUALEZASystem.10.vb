@@ -481,6 +481,49 @@ Partial Public Class QUALEZASystem
         End Function
 
         ''' <summary>
+        ''' Sets the extents the drawing is scaled by: the width is the length of the profile's pipes
+        ''' (every node but the end element), and the height spans the lowest to the highest elevation
+        ''' drawn (ground, inverts, crowns and, after a valid model run, HGL and EGL), in the units of
+        ''' scale_elevation. m_min_height and m_max_height keep that span in feet.
+        ''' </summary>
+        Private Sub Get_Physical_Bounds()
+            Dim element As ManholeSewer
+            Dim length As Double = 0
+            Dim elevations As New List(Of Double)
+            Dim with_grades As Boolean = CType(Me.Container, QUALEZASystem).Valid_Model_Run = YesNo.Yes
+
+            Me.m_profile_data_list.Goto_Head()
+            Do
+                element = Me.m_profile_data_list.Value
+                elevations.Add(Single.Parse(element.Manhole_Zu))
+                If Me.m_profile_data_list.at_End Then
+                    ' Draw_HGL and Draw_EGL end on the outfall's upstream grade when it is the end.
+                    If with_grades And element.Parent Is Nothing Then
+                        elevations.Add(element.Sewer_WU)
+                        elevations.Add(element.Sewer_EU)
+                    End If
+                    Exit Do
+                End If
+                If element.Sewer_Ls <> "" Then length += Single.Parse(element.Sewer_Ls)
+                elevations.Add(element.upstreamInvert())
+                elevations.Add(element.downstreamInvert())
+                elevations.Add(element.upstreamCrown())
+                elevations.Add(element.downstreamCrown())
+                If with_grades Then
+                    elevations.Add(element.Sewer_WU)
+                    elevations.Add(element.Sewer_WD)
+                    elevations.Add(element.Sewer_EU)
+                    elevations.Add(element.Sewer_ED)
+                End If
+                Me.m_profile_data_list.Goto_Next()
+            Loop
+
+            m_min_height = elevations.Min()
+            m_max_height = elevations.Max()
+            m_Phys_Prof_Area = New RectangleF(0, 0, CSng(length), CSng(scale_elevation(m_max_height)))
+        End Sub
+
+        ''' <summary>
         ''' Maps an elevation to drawing units measured up from m_min_height. For example, with
         ''' m_min_height 5000, a value of 5003.5 and a scale_mult of 1 gives 20 × 3.5 = 70.
         ''' </summary>

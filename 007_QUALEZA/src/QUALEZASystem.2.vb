@@ -19,32 +19,33 @@ Partial Public Class QUALEZASystem
     Inherits TELRORIA.FSASystem
 
     ''' <summary>
-    ''' The function name serves as the result array. It is grown by one slot with ReDim Preserve
-    ''' for every message, and err_count always holds the index of the next free slot. Messages
-    ''' without a priority are section headers or plain information; MEDIUM marks values that break
-    ''' a limit, LOW marks values that are only unusual.
+    ''' outvals is the result array. It is grown by one slot with ReDim Preserve
+    ''' for every message, and err_count always holds the index of the next free slot. Info marks
+    ''' section headers and plain information; Error marks values that break
+    ''' a limit, Warning marks values that are only unusual.
     ''' </summary>
     Public Function Validate(Optional ByVal reduce_output As Boolean = True) As ValidationError()
+        Dim outvals() As ValidationError = Nothing
         Dim err_count As Integer = 0
         Dim st As String
         ' With err_count at 0 this creates a one-element array, so the result always holds at
         ' least the "System Info:" header.
-        ReDim Preserve Validate(err_count)
+        ReDim Preserve outvals(err_count)
         st = "System Info:"
-        Validate(err_count) = New ValidationError(st)
+        outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Info)
 
         err_count = err_count + 1
         ' This only warns. Nothing here shortens the name.
         If Name.Length > 60 Then
             st = "Name is longer than 60 characters. Names longer than 60 characters will be truncated."
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
             err_count = err_count + 1
         End If
         If Description.Length > 60 Then
             st = "Description is longer than 60 characters. Descriptions longer than 60 characters will be truncated."
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
             err_count = err_count + 1
         End If
 
@@ -55,27 +56,27 @@ Partial Public Class QUALEZASystem
         If Not (Me.IType = IntensityMethod.Table) And Not (Me.IType = IntensityMethod.Formula) Then
             st = "Unrecognized Rainfall Type!"
 
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
 
             st = "  Rainfall Type: "
             st = st & IType.ToString
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Info)
             err_count = err_count + 1
         Else
             st = " Rainfall Type: "
             st = st & IType.ToString
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Info)
             err_count = err_count + 1
         End If
 
         If retPd.as_integer < 0 Then
             st = "Rainfall return period must be greater than 0! Expected values are 2, 5, 10, 25, 50, and 100."
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
         If (Me.IType = IntensityMethod.Formula) Then
@@ -83,8 +84,8 @@ Partial Public Class QUALEZASystem
             ' negative ones.
             If IForm_P1.as_single(0) < 0.00000001 Then
                 st = "One hour rainfall depth must be greater than 0!"
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             End If
 
@@ -92,37 +93,37 @@ Partial Public Class QUALEZASystem
 
             If IForm_A.as_single < 0.00000001 Then
                 st = "Rainfall Coefficent, A, must be greater than 0! Expected value is " & CSng(28.5).ToString
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             ElseIf IForm_A.as_single <> 28.5F Then
                 st = "Rainfall Coefficent, A, is non standard! Expected value is " & CSng(28.5).ToString
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
             If IForm_B.as_single < 0.00000001 Then
                 st = "Rainfall Coefficent, B, must be greater than 0! Expected value is " & CSng(10).ToString
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             ElseIf IForm_B.as_single <> 10.0F Then
                 st = "Rainfall Coefficent, B, is non standard! Expected value is " & CSng(10).ToString
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
             If IForm_C.as_single < 0.00000001 Then
                 st = "Rainfall Coefficent, C, must be greater than 0! Expected value is " & CSng(0.786).ToString
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             ElseIf IForm_C.as_single <> 0.786F Then
                 st = "Rainfall Coefficent, C, is non standard! Expected value is " & CSng(0.786).ToString
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
@@ -130,79 +131,79 @@ Partial Public Class QUALEZASystem
             ' Only negative intensities are reported, so a value of zero passes this check.
             If ITable_005.as_single < 0 Then
                 st = "Rainfall intensity at 5 minutes must be greater than 0!"
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             End If
             If ITable_010.as_single < 0 Then
                 st = "Rainfall intensity at 10 minutes must be greater than 0!"
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             ElseIf ITable_010.as_single > ITable_005.as_single Then
                 st = "Rainfall intensity at 10 minutes is expected to be less than the rainfall intensity at 5 minutes."
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
             If ITable_020.as_single < 0 Then
                 st = "Rainfall intensity at 20 minutes must be greater than 0!"
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             ElseIf ITable_020.as_single > ITable_010.as_single Then
                 st = "Rainfall intensity at 20 minutes is expected to be less than the rainfall intensity at 10 minutes."
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
             If ITable_030.as_single < 0 Then
                 st = "Rainfall intensity at 30 minutes must be greater than 0!"
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             ElseIf ITable_030.as_single > ITable_020.as_single Then
                 st = "Rainfall intensity at 30 minutes is expected to be less than the rainfall intensity at 20 minutes."
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
             If ITable_040.as_single < 0 Then
                 st = "Rainfall intensity at 40 minutes must be greater than 0!"
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             ElseIf ITable_040.as_single > ITable_030.as_single Then
                 st = "Rainfall intensity at 40 minutes is expected to be less than the rainfall intensity at 30 minutes."
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
             If ITable_060.as_single < 0 Then
                 st = "Rainfall intensity at 60 minutes must be greater than 0!"
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             ElseIf ITable_060.as_single > ITable_040.as_single Then
                 st = "Rainfall intensity at 60 minutes is expected to be less than the rainfall intensity at 40 minutes."
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
             If ITable_120.as_single < 0 Then
                 st = "Rainfall intensity at 120 minutes must be greater than 0!"
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             ElseIf ITable_120.as_single > ITable_060.as_single Then
                 st = "Rainfall intensity at 120 minutes is expected to be less than the rainfall intensity at 60 minutes."
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
@@ -213,66 +214,66 @@ Partial Public Class QUALEZASystem
         ' written into its message. Any failure is reported at MEDIUM.
         If Not Cu.is_single(0, 1) Then
             st = "Minimum Urban runoff coefficient cutoff must be between 0 and 1!"
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
 
         If Not Lmax_r.is_single(0, 2006400) Then
             st = "Maximum rural overland length must be between " & CStr(0.0) & " and " & CStr(2006400.0) & "."
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
         If Not Lmax_u.is_single(0, 2006400) Then
             st = "Maximum urban overland length must be between " & CStr(0.0) & " and " & CStr(2006400.0) & "."
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
         If Not Dmin.is_single(0, 360) Then
             st = "Minimum sewer size must be between " & CDbl(0).ToString & " and " & CDbl(360).ToString
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
         If Not Kd.is_single(0, 1) Then
             st = "Maximum depth to size ratio must be between 0 and 1!"
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
 
         If Not Vmax.is_single(0, 100) Then
             st = "Maximum flow velocity must be between " & CStr(0.0) & " and " & CStr(100.0)
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
         If Not Vmin.is_single(0, 100) Then
             st = "Minimum flow velocity must be between " & CStr(0.0) & " and " & CStr(100.0)
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
 
         If Not MinBuriedFt.is_single(0, 1056000) Then
             st = "Minimum sewer crown depth must be between " & CStr(0) & " and " & CStr(1056000.0)
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
 
         If Not exInfo_Ss.is_single(0, 10000000) Then
             st = "Trench side slope must be between " & CStr(0.0) & " and " & CStr(10000000.0)
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
         If Not exInfo_Wmin.is_single(0, 360) Then
             st = "Minimum trench excavation width must be between " & CStr(0.0) & " and " & CStr(360.0)
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
 
@@ -280,8 +281,8 @@ Partial Public Class QUALEZASystem
 
 
         st = "Manhole Data: "
-        ReDim Preserve Validate(err_count)
-        Validate(err_count) = New ValidationError(st)
+        ReDim Preserve outvals(err_count)
+        outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Info)
         err_count = err_count + 1
 
         ' The count comes from the Manholes property, not from Elements. Exactly 100 is accepted,
@@ -292,14 +293,14 @@ Partial Public Class QUALEZASystem
             st = st & ", exceedes maximum of "
             st = st & CInt(100).ToString
             st = st & " manholes!"
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         Else
             st = " Number of Manholes: "
             st = st & Me.Manholes.ToString
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Info)
             err_count = err_count + 1
         End If
 
@@ -324,8 +325,8 @@ Partial Public Class QUALEZASystem
                     ' on elements that passed the type test.
                     If other_element.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) AndAlso Not CType(other_element, QUALEZASystem.ManholeSewer).is_busy AndAlso CType(other_element, QUALEZASystem.ManholeSewer).ManholeNumber = i Then
                         st = "Manhole Number " & i.ToString & " (" & CType(other_element, QUALEZASystem.ManholeSewer).Name & ") is a duplicate!"
-                        ReDim Preserve Validate(err_count)
-                        Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+                        ReDim Preserve outvals(err_count)
+                        outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                         err_count = err_count + 1
                     End If
                 Next
@@ -334,16 +335,16 @@ Partial Public Class QUALEZASystem
                 'this check should never through, but just in case it does
                 st = "Invalid Element: " & element.Name
 
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             End If
         Next
         'CHECK ELEMENT SEWER NUMBERS
 
         st = "Sewer Data: "
-        ReDim Preserve Validate(err_count)
-        Validate(err_count) = New ValidationError(st)
+        ReDim Preserve outvals(err_count)
+        outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Info)
         err_count = err_count + 1
         ' As with manholes, exactly 100 sewers is accepted, and the count comes from the Sewers
         ' property.
@@ -353,14 +354,14 @@ Partial Public Class QUALEZASystem
             st = st & ", exceedes maximum of "
             st = st & CInt(100).ToString
             st = st & " sewers!"
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         Else
             st = " Number of sewers: "
             st = st & Me.Sewers.ToString
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Info)
             err_count = err_count + 1
         End If
 
@@ -373,8 +374,8 @@ Partial Public Class QUALEZASystem
                 For Each other_element In Me.Elements.Values
                     If other_element.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) AndAlso Not CType(other_element, QUALEZASystem.ManholeSewer).is_busy AndAlso CType(other_element, QUALEZASystem.ManholeSewer).SewerNumber = i Then
                         st = "Sewer Number " & i.ToString & " (" & CType(other_element, QUALEZASystem.ManholeSewer).Name & ") is a duplicate!"
-                        ReDim Preserve Validate(err_count)
-                        Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+                        ReDim Preserve outvals(err_count)
+                        outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                         err_count = err_count + 1
                     End If
                 Next
@@ -383,8 +384,8 @@ Partial Public Class QUALEZASystem
                 'this check should never through, but just in case it does
                 st = "Invalid Element: " & element.Name
 
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             End If
         Next
@@ -406,12 +407,12 @@ Partial Public Class QUALEZASystem
                 ' Root elements are cast to ManholeSewer here, so a root of any other type makes
                 ' the cast throw.
                 st = "Found Root Node: " + element.Name + " ( Sewer " + CType(element, ManholeSewer).SewerNumber.ToString + ")"
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Info)
                 err_count = err_count + 1
                 st = "Size of " + CType(element, ManholeSewer).Name + "'s (Sewer Number " + CType(element, ManholeSewer).SewerNumber.ToString + ") Tree: " + individual_tree_total.ToString
-                ReDim Preserve Validate(err_count)
-                Validate(err_count) = New ValidationError(st)
+                ReDim Preserve outvals(err_count)
+                outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Info)
                 err_count = err_count + 1
             End If
         Next
@@ -421,8 +422,8 @@ Partial Public Class QUALEZASystem
         ' when every element is reached from a root exactly once.
         If total_tree_total <> Elements.Count Then
             st = "Not all elements are attached to root nodes. Check for loops. Found: " + total_tree_total.ToString + " Expected: " + Elements.Count.ToString
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
 
@@ -430,14 +431,15 @@ Partial Public Class QUALEZASystem
         ' which can only happen when the elements form loops.
         If root_counter < 1 Then
             st = "Too Few Root Nodes! Nodes Found: " + root_counter.ToString + " Nodes Required: " + CInt(1).ToString
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         ElseIf root_counter > 1 Then
             st = "Too Many Root Nodes! Nodes Found: " + root_counter.ToString + " Max Nodes: " + CInt(1).ToString
-            ReDim Preserve Validate(err_count)
-            Validate(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
+            ReDim Preserve outvals(err_count)
+            outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
+        Return outvals
     End Function
 End Class

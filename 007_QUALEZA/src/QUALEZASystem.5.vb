@@ -448,6 +448,14 @@ Partial Public Class QUALEZASystem
 
         End Function
 
+        ''' <summary>
+        ''' Gives a copy made by Clone its own empty children collection, so no collection object is
+        ''' shared with another element.
+        ''' </summary>
+        Private Sub CloneInitialize()
+            m_Children = New TELRORIA.FSAGUIElementCollection(Nothing)
+        End Sub
+
 
 #End Region
 

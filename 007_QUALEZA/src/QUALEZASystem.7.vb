@@ -61,8 +61,8 @@ Partial Public Class QUALEZASystem
         ''' Returns Nothing when no check fails, so callers must handle Nothing as well as an array.
         ''' With reduce_output, more than five counted problems collapse into one summary Warning.
         ''' </summary>
-        Public Shared Function Validate(ByRef current_element As ManholeSewer, Optional ByVal reduce_output As Boolean = True) As Validator.ValidationError()
-            Dim outvals() As Validator.ValidationError = Nothing
+        Public Shared Function Validate(ByRef current_element As ManholeSewer, Optional ByVal reduce_output As Boolean = True) As TELRORIA.Validator.ValidationError()
+            Dim outvals() As TELRORIA.Validator.ValidationError = Nothing
             Dim count As Integer = 0
 
             ' Sewer 0 is the outfall. Only the manhole number and ground elevation apply to it,
@@ -72,20 +72,20 @@ Partial Public Class QUALEZASystem
                    current_element.ManholeNumber < 0 Then
                     Dim msg As String = "Manhole Number must be greater than 0 and less than " & (10000).ToString
                     ReDim Preserve outvals(count)
-                    outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                    outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                     count += 1
                 End If
                 If Not current_element.Manhole_Zu.is_single(-1056000, 1056000) Then
                     Dim msg As String = "Manhole Ground Elevation must be between " & (-1056000.0).ToString & " and " & (1056000.0).ToString
                     ReDim Preserve outvals(count)
-                    outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                    outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                     count += 1
                 End If
                 ' The summary replaces all collected entries, including any Tc suggestions, with a
                 ' single Warning.
                 If reduce_output And count > 5 Then
                     ReDim outvals(0)
-                    outvals(0) = New Validator.ValidationError(current_element, current_element.Name & " has validation errors.", Validator.ValidationError.PriorityLevels.Warning)
+                    outvals(0) = New TELRORIA.Validator.ValidationError(current_element, current_element.Name & " has validation errors.", TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 End If
                 Return outvals
             End If
@@ -94,68 +94,68 @@ Partial Public Class QUALEZASystem
                 current_element.ManholeNumber < 0 Then
                 Dim msg As String = "Manhole Number must be greater than 0 and less than " & (10000).ToString
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
             If Not current_element.Manhole_Zu.is_single(-1056000, 1056000) Then
                 Dim msg As String = "Manhole Ground Elevation must be between " & (-1056000.0).ToString & " and " & (1056000.0).ToString
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
 
             If Not current_element.Sewer_Qtotal.is_single(0, 100000000) Then
                 Dim msg As String = "Manhole Design Flow (Total Known Flow) must be between " & (0).ToString & " and " & (100000000).ToString
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
             If Not current_element.Sewer_Qlocal.is_single(0, 100000000) Then
                 Dim msg As String = "Manhole Local Flow Contribution must be between " & (0).ToString & " and " & (100000000).ToString
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
             If Not current_element.Basin_A.is_single(0, 68096000) Then
                 Dim msg As String = "Manhole Drainage Area must be between " & (0).ToString & " and " & (68096000).ToString
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
             If Not current_element.Basin_C.is_single(0, 1) Then
                 Dim msg As String = "Urban Runoff Coeficient must be between " & (0).ToString & " and " & (1).ToString
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
             If Not current_element.Basin_C5.is_single(0, 1) Then
                 Dim msg As String = "Five Year Flow Coefficent must be between " & (0).ToString & " and " & (1).ToString
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
             If Not current_element.Basin_Lo.is_single(0, 2006400) Then
                 Dim msg As String = "Overland Length must be between " & (0).ToString & " and " & (2006400).ToString
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
             If Not current_element.Basin_So.is_single(0, 10000000) Then
                 Dim msg As String = "Overland Slope must be between " & (0).ToString & " and " & (10000000).ToString
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
             If Not current_element.Basin_Lf.is_single(0, 2006400) Then
                 Dim msg As String = "Gutter Length must be between " & (0).ToString & " and " & (2006400).ToString
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
             If Not current_element.Basin_Vf.is_single(0, 100) Then
                 Dim msg As String = "Gutter Velocity must be between " & (0).ToString & " and " & (100).ToString
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
 
@@ -190,20 +190,20 @@ Partial Public Class QUALEZASystem
                                         error_string = "Calculated Tc was less than the minimum of 10 minutes for rural areas. QUALEZA will use the minimum reccomended value." & _
        "Please verify this manholes area and average runoff coefficent, the system wide rainfall depth, and Rational Method Coefficents A,B and C."
                                         ReDim Preserve outvals(count)
-                                        outvals(count) = New Validator.ValidationError(current_element, error_string, Validator.ValidationError.PriorityLevels.Info)
+                                        outvals(count) = New TELRORIA.Validator.ValidationError(current_element, error_string, TELRORIA.Validator.ValidationError.PriorityLevels.Info)
                                         count += 1
                                     End If
                                 ElseIf tmptc < 5.0 Then
                                     error_string = "Calculated Tc was less than the minimum of 5 minutes for urban areas. QUALEZA will use the minimum reccomended value." & _
     "Please verify this manholes area and average runoff coefficent, the system wide rainfall depth, and Rational Method Coefficents A,B and C."
                                     ReDim Preserve outvals(count)
-                                    outvals(count) = New Validator.ValidationError(current_element, error_string, Validator.ValidationError.PriorityLevels.Info)
+                                    outvals(count) = New TELRORIA.Validator.ValidationError(current_element, error_string, TELRORIA.Validator.ValidationError.PriorityLevels.Info)
                                     count += 1
                                 End If
                             Catch ex As Exception
                                 Dim error_string As String = "Error Calculating Tc. Please verify this manhole's area and average runoff coefficent, the system wide rainfall depth, and Rational Method Coefficents A,B and C."
                                 ReDim Preserve outvals(count)
-                                outvals(count) = New Validator.ValidationError(current_element, error_string, Validator.ValidationError.PriorityLevels.Info)
+                                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, error_string, TELRORIA.Validator.ValidationError.PriorityLevels.Info)
                                 count += 1
                             End Try
                         End If
@@ -213,16 +213,16 @@ Partial Public Class QUALEZASystem
             End If
             ' The lower bound of 0.00000001 rejects a zero sewer length, even though the message
             ' states 0.
-            If Not current_element.Sewer_Ls.is_single(0.00000001, 2006400) Then
+            If Not current_element.Sewer_Ls.is_single(0.00000001F, 2006400) Then
                 Dim msg As String = "Sewer Length must be between " & (0).ToString & " and " & (2006400).ToString
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
             If Not current_element.Sewer_Ss.is_single(-10000000, 10000000) Then
                 Dim msg As String = "Sewer Slope must be between -" & (10000000).ToString & " and " & (10000000).ToString
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
             Dim gr_el As Single
@@ -234,21 +234,21 @@ Partial Public Class QUALEZASystem
                 If Not current_element.Sewer_Zu.is_single(-1056000, gr_el) Then
                     Dim msg As String = "Sewer Upstream Elevation (" & current_element.Sewer_Zu & ") must be less than ground elevation (" & current_element.Manhole_Zu & ")"
                     ReDim Preserve outvals(count)
-                    outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                    outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                     count += 1
                 End If
             End If
             ' The lower bound excludes a Manning's n of exactly zero.
-            If Not current_element.Sewer_N.is_single(0.00000001, 1) Then
+            If Not current_element.Sewer_N.is_single(0.00000001F, 1) Then
                 Dim msg As String = "Mannings Number must be between " & (0.00000001).ToString & " and " & (1).ToString
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
             If Not current_element.Sewer_Kb.is_single(0, 10000) Then 'unknown range.
                 Dim msg As String = "Bend Loss coefficent must be between 0 and 10000"
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             Else
                 ' With no parent, or with the outfall as parent, no outgoing sewer exists. A bend
@@ -258,7 +258,7 @@ Partial Public Class QUALEZASystem
                     If Math.Abs(Single.Parse(current_element.Sewer_Kb)) > 0.00000001 Then
                         Dim msg As String = "Bend Loss only applies if there is an outgoing sewer."
                         ReDim Preserve outvals(count)
-                        outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Info)
+                        outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Info)
 
                     End If
 
@@ -266,7 +266,7 @@ Partial Public Class QUALEZASystem
                     If Math.Abs(Single.Parse(current_element.Sewer_Kb)) > 0.00000001 Then
                         Dim msg As String = "Bend Loss only applies if there is an outgoing sewer (Sewer 0 is not treated like a sewer)."
                         ReDim Preserve outvals(count)
-                        outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Info)
+                        outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Info)
 
                     End If
 
@@ -276,7 +276,7 @@ Partial Public Class QUALEZASystem
             If Not current_element.Sewer_Km.is_single(0, 10000) Then 'unknown range (no  defined max value)
                 Dim msg As String = "Lateral Loss Coefficent must be between 0 and 10000"
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             Else
                 ' This applies the same outgoing-sewer rule as the bend loss, here for the lateral
@@ -285,7 +285,7 @@ Partial Public Class QUALEZASystem
                     If Math.Abs(Single.Parse(current_element.Sewer_Km)) > 0.00000001 Then
                         Dim msg As String = "Lateral Losses only apply if there is an outgoing sewer."
                         ReDim Preserve outvals(count)
-                        outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Info)
+                        outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Info)
 
                     End If
 
@@ -293,7 +293,7 @@ Partial Public Class QUALEZASystem
                     If Math.Abs(Single.Parse(current_element.Sewer_Km)) > 0.00000001 Then
                         Dim msg As String = "Lateral Losses only apply if there is an outgoing sewer (Sewer 0 is not treated like a sewer)."
                         ReDim Preserve outvals(count)
-                        outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Info)
+                        outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Info)
 
                     End If
 
@@ -303,20 +303,20 @@ Partial Public Class QUALEZASystem
             If Not [Enum].IsDefined(GetType(UDSMathStructures.SewerType), current_element.Sewer_Type) Then
                 Dim msg As String = "Cross Section Type must be either Circular (1), Box (2) or Ellipse (3)"
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
 
             If Not current_element.Sewer_Rise.is_single(0, 360) Then
                 Dim msg As String = "Sewer rise must be between " & (0).ToString & " and " & (360).ToString
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
             If Not current_element.Sewer_Span.is_single(0, 360) Then
                 Dim msg As String = "Sewer span must be between " & (0).ToString & " and " & (360).ToString
                 ReDim Preserve outvals(count)
-                outvals(count) = New Validator.ValidationError(current_element, msg, Validator.ValidationError.PriorityLevels.Warning)
+                outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
 
@@ -324,7 +324,7 @@ Partial Public Class QUALEZASystem
             ' measured against that count.
             If reduce_output And count > 5 Then
                 ReDim outvals(0)
-                outvals(0) = New Validator.ValidationError(current_element, current_element.Name & " has validation errors.", Validator.ValidationError.PriorityLevels.Warning)
+                outvals(0) = New TELRORIA.Validator.ValidationError(current_element, current_element.Name & " has validation errors.", TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
             End If
             Return outvals
         End Function
@@ -469,9 +469,9 @@ Partial Public Class QUALEZASystem
                     'put the icon at the childconnect point.
                     If m_Selected Then
                         ' Subtracting half the bitmap size centers the icon on the child point.
-                        g.DrawImage(SelOutfallIcon, m_ChildConnectPoint.X - SelOutfallIcon.Width / 2, m_ChildConnectPoint.Y - SelOutfallIcon.Height / 2)
+                        g.DrawImage(SelOutfallIcon, m_ChildConnectPoint.X - SelOutfallIcon.Width / 2.0F, m_ChildConnectPoint.Y - SelOutfallIcon.Height / 2.0F)
                     Else
-                        g.DrawImage(OutfallIcon, m_ChildConnectPoint.X - OutfallIcon.Width / 2, m_ChildConnectPoint.Y - OutfallIcon.Height / 2)
+                        g.DrawImage(OutfallIcon, m_ChildConnectPoint.X - OutfallIcon.Width / 2.0F, m_ChildConnectPoint.Y - OutfallIcon.Height / 2.0F)
                     End If
                 Else
                     'else draw the manhole icon
@@ -479,11 +479,11 @@ Partial Public Class QUALEZASystem
                     'draw the icon.
                     'put the icon at the childconnect point.
                     If m_Selected Then
-                        g.DrawImage(SelManholeIcon, m_ChildConnectPoint.X - SelManholeIcon.Width / 2, m_ChildConnectPoint.Y - SelManholeIcon.Height / 2)
+                        g.DrawImage(SelManholeIcon, m_ChildConnectPoint.X - SelManholeIcon.Width / 2.0F, m_ChildConnectPoint.Y - SelManholeIcon.Height / 2.0F)
 
 
                     Else
-                        g.DrawImage(ManholeIcon, m_ChildConnectPoint.X - ManholeIcon.Width / 2, m_ChildConnectPoint.Y - ManholeIcon.Height / 2)
+                        g.DrawImage(ManholeIcon, m_ChildConnectPoint.X - ManholeIcon.Width / 2.0F, m_ChildConnectPoint.Y - ManholeIcon.Height / 2.0F)
                     End If
                 End If
 

@@ -76,8 +76,9 @@ Partial Public Class QUALEZASystem
         Private Sub resolveSlopeElevation()
             ' In VB a Static local in an instance method is kept per instance, so this guard
             ' blocks reentry only on the same element. Every exit path must reset it to False, or
-            ' this element never resolves again.
-            Static inProc As Boolean = False
+            ' this element never resolves again. No initializer: its init flag would not serialize,
+            ' and the host serializes the system for undo.
+            Static inProc As Boolean
 
             If inProc Then Exit Sub ' don't reenter
             inProc = True

@@ -644,7 +644,6 @@ Partial Public Class QUALEZASystem
 #Region "Local variables..."
 
         Protected Const m_manhole_radius As Single = 2.0
-        Protected Const m_height_mult As Single = 20.0
 
         Protected m_name As String
 

@@ -2,7 +2,7 @@ Option Strict On
 
 Imports TELRORIA
 Imports System.Text
-Imports UDSMathStructures
+Imports QUALEZA.UDSMathStructures
 
 ''' <summary>
 ''' Builds the plain-text input summary that the base printer pages out.
@@ -468,10 +468,10 @@ Public Class QUALEZA_InputPrinter
                     SW.WriteLine()
                     point_strs(0) = sewer.SewerNumber.ToString
 
-                    If sewer.Sewer_Type = CType(3, UDSMathStructures.SewerType) Then
+                    If sewer.Sewer_Type = UDSMathStructures.SewerType.ELLIPSE Then
 
                         point_strs(1) = "Ellipse"
-                    ElseIf sewer.Sewer_Type = UDSMathStructures.SewerType.ELLIPSE Then
+                    ElseIf sewer.Sewer_Type = UDSMathStructures.SewerType.BOX Then
                         point_strs(1) = "Box"
                     Else
                         point_strs(1) = "Round"

@@ -2,8 +2,8 @@ Imports System.Windows.Forms
 Imports System.IO
 Imports Serial_Collections
 Imports TELRORIA
-Imports UDS
-Imports UDS.UDSMathStructures
+Imports QUALEZA
+Imports QUALEZA.UDSMathStructures
 Imports System.Security.Cryptography
 Imports System
 

@@ -16,6 +16,11 @@ Module Startup
     ''' </summary>
     Private DoneWaiting As Boolean = False
     Private DoneLoading As Boolean = False
+    ''' <summary>
+    ''' Set once the splash has been drawn. Mono's drawing library is not thread-safe, so the main
+    ''' form is built only after this.
+    ''' </summary>
+    Private SplashShown As Boolean = False
     Private MyVis As frmVIS
     Private MyAutosaveWatchdog As AutosaveWatchdog
 
@@ -56,6 +61,9 @@ Module Startup
                 .Priority = ThreadPriority.AboveNormal
                 .Start()
             End With
+            While SplashTh.IsAlive And Not SplashShown
+                Thread.Sleep(10)
+            End While
 
             Console.WriteLine("Creating Main Form")
             MyVis = New frmVIS
@@ -252,6 +260,7 @@ Module Startup
             MySplash.Location = New Point(TargetScreen.WorkingArea.Width \ 2 - MySplash.Width \ 2 + TargetScreen.WorkingArea.Left, TargetScreen.WorkingArea.Height \ 2 - MySplash.Height \ 2 + TargetScreen.WorkingArea.Top)
             MySplash.Show()
             Application.DoEvents()
+            SplashShown = True
             ' The priority is lowered after the splash is painted so the polling loop yields to
             ' the loading on the main thread.
             TimerTh.Priority = ThreadPriority.BelowNormal
@@ -271,7 +280,6 @@ Module Startup
             ASyncTimer = Nothing
             TimerTh = Nothing
         End Try
-        Application.ExitThread()
     End Sub
     ''' <summary>
     ''' The timer is stopped on its first tick, so it fires once.

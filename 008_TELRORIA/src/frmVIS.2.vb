@@ -25,7 +25,7 @@ Partial Friend Class frmVIS
     '               the scroll bars, and blanks a statusbar.
     '************************************************************************
     Private Sub frmVIS_Load(ByVal sender As System.Object, _
-                           ByVal e As System.EventArgs)
+                           ByVal e As System.EventArgs) Handles MyBase.Load
 
         'Load modules
         MyModuleManager.LoadModules(GetModuleDir())
@@ -84,7 +84,7 @@ Partial Friend Class frmVIS
     End Sub
 
     Private Sub frmVIS_Closing(ByVal sender As Object, _
-                             ByVal e As System.ComponentModel.CancelEventArgs)
+                             ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         ' A False result means the user cancelled, so the window stays open.
         If Not SaveBeforeContinuing() Then
             e.Cancel = True
@@ -109,7 +109,7 @@ Partial Friend Class frmVIS
         ClearToolMenus()
     End Sub
 
-    Private Sub frmVIS_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub frmVIS_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         If paletteActive Then
             ' Delete is handled only while the palette is active, so Delete in other controls is
             ' not taken over.
@@ -128,7 +128,7 @@ Partial Friend Class frmVIS
         End If
     End Sub
 
-    Private Sub frmVIS_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub frmVIS_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
         If paletteActive Then
             ' Releasing Shift after a Shift-held multiple create returns to the select tool.
             If e.KeyCode = Keys.ShiftKey And UsedMultiCreate Then
@@ -186,7 +186,7 @@ Partial Friend Class frmVIS
     End Sub
 
     Private Sub frmVIS_SystemColorsChanged(ByVal sender As Object, _
-                                          ByVal e As System.EventArgs)
+                                          ByVal e As System.EventArgs) Handles MyBase.SystemColorsChanged
         If Not CurrentSystem Is Nothing Then
             pbPalette.Invalidate()
             pbPalette.Refresh()
@@ -840,6 +840,9 @@ Partial Friend Class frmVIS
                     cpdPrint.Document = Nothing
                 Case Else
                     pdLayout.PrinterSettings = cpdPrint.PrinterSettings
+                    ' Mono's print dialog leaves a printing controller on the document, which the
+                    ' preview would keep and send the pages to the printer: a plain one is set back.
+                    pdLayout.PrintController = New Printing.StandardPrintController
                     cppdPreview.Document = pdLayout
                     cppdPreview.ShowDialog()
                     cppdPreview.Document = Nothing

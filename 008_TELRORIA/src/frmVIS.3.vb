@@ -30,11 +30,11 @@ Partial Friend Class frmVIS
             ' GetInputPrinter returns a Type. It is created by name from its own assembly, so it
             ' needs a public parameterless constructor. A type that is not an InputPrinter is
             ' ignored without any message.
-            If Not GetType(MELNEDORTools.GUI.InputPrinter).IsAssignableFrom(CurrentSystem.GetInputPrinter()) Then
+            If Not GetType(InputPrinter).IsAssignableFrom(CurrentSystem.GetInputPrinter()) Then
                 Exit Try
             End If
 
-            Dim Printer As MELNEDORTools.GUI.InputPrinter = CType(CurrentSystem.GetInputPrinter().Assembly.CreateInstance(CurrentSystem.GetInputPrinter.FullName), MELNEDORTools.GUI.InputPrinter)
+            Dim Printer As InputPrinter = CType(CurrentSystem.GetInputPrinter().Assembly.CreateInstance(CurrentSystem.GetInputPrinter.FullName), InputPrinter)
 
             Try
                 Me.pdProperties = Printer.Initalize(CurrentSystem)
@@ -52,6 +52,8 @@ Partial Friend Class frmVIS
                 ' The settings chosen in the dialog are copied onto the document before the
                 ' preview, and each dialog's Document is cleared after use.
                 Me.pdProperties.PrinterSettings = cpdPrint.PrinterSettings
+                ' As in mnuPrintLayout_Click: the preview must not keep the dialog's controller.
+                Me.pdProperties.PrintController = New StandardPrintController
                 cpdPrint.Document = Nothing
 
                 cppdPreview.Document = Me.pdProperties
@@ -72,9 +74,9 @@ Partial Friend Class frmVIS
     Private Sub mnuSelectAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSelectAll.Click
 
         ' The array is sized to the element count so that every slot is filled.
-        Dim Elements(Me.CurrentSystem.Elements.Values.Count - 1) As MELNEDORGraph.FSAGUIElement
+        Dim Elements(Me.CurrentSystem.Elements.Values.Count - 1) As FSAGUIElement
         Dim index As Integer = 0
-        For Each o As MELNEDORGraph.FSAGUIElement In Me.CurrentSystem.Elements.Values
+        For Each o As FSAGUIElement In Me.CurrentSystem.Elements.Values
             Elements(index) = o
             index += 1
         Next
@@ -83,9 +85,9 @@ Partial Friend Class frmVIS
 
     Private Sub mnuSelectLikeCurrent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSelectLikeCurrent.Click
         Dim ti As New ArrayList()
-        Dim Elements() As MELNEDORGraph.FSAGUIElement
+        Dim Elements() As FSAGUIElement
         Dim index As Integer
-        For Each o As MELNEDORGraph.FSAGUIElement In Me.CurrentSystem.Elements.Values()
+        For Each o As FSAGUIElement In Me.CurrentSystem.Elements.Values()
             If o.Selected Then
                 Dim t As Type = o.GetType
                 If Not ti.Contains(t) Then
@@ -95,7 +97,7 @@ Partial Friend Class frmVIS
         Next
         Elements = Nothing
         index = 0
-        For Each o As MELNEDORGraph.FSAGUIElement In Me.CurrentSystem.Elements.Values
+        For Each o As FSAGUIElement In Me.CurrentSystem.Elements.Values
             ' The types are matched exactly, so a subclass of a selected element's type is not
             ' picked up. With nothing selected, Elements stays Nothing when it is passed on.
             If ti.Contains(o.GetType) Then
@@ -124,7 +126,7 @@ Partial Friend Class frmVIS
             Exit Sub
         End If
 
-        Dim Models() As MELNEDORGraph.IFSAModuleClass = Me.MyModuleManager.GetClassesFromModules(GetType(MELNEDORGraph.Model))
+        Dim Models() As IFSAModuleClass = Me.MyModuleManager.GetClassesFromModules(GetType(Model))
 
         ' With no model classes at all, the menu shows one disabled placeholder item.
         If Models Is Nothing Then
@@ -135,11 +137,11 @@ Partial Friend Class frmVIS
         ' A model is listed only if it can process this system type. When it supplies a validator,
         ' that validator must also accept the type. A model with no validator is listed on
         ' CanProcess alone.
-        For Each Model As MELNEDORGraph.Model In Models
+        For Each Model As Model In Models
             If Model.CanProcess(t) Then
                 Dim tValidator As Type = Model.GetValidator(Me.CurrentSystem.GetType())
                 If tValidator IsNot Nothing Then
-                    Dim validator As MELNEDORGraph.Validator = DirectCast(tValidator.Assembly.CreateInstance(tValidator.FullName), MELNEDORGraph.Validator)
+                    Dim validator As Validator = DirectCast(tValidator.Assembly.CreateInstance(tValidator.FullName), Validator)
                     If Not validator.CanValidate(t) Then
                         Continue For
                     End If
@@ -203,7 +205,7 @@ Partial Friend Class frmVIS
 
             If GetType(ModelMenuItem).IsAssignableFrom(Sender.GetType) Then
                 Dim MenuOption As ModelMenuItem = DirectCast(Sender, ModelMenuItem)
-                Dim Model As MELNEDORGraph.Model = DirectCast(MenuOption.AttachedModelType.Assembly.CreateInstance(MenuOption.AttachedModelType.FullName), MELNEDORGraph.Model)
+                Dim Model As Model = DirectCast(MenuOption.AttachedModelType.Assembly.CreateInstance(MenuOption.AttachedModelType.FullName), Model)
                 If Not ValidateSystem(Model, True) Then
                     ErrorText = "There where errors checking your model."
                     GoTo FoundError
@@ -231,7 +233,7 @@ Partial Friend Class frmVIS
                 Windows.Forms.Application.DoEvents()
 
                 AddHandler Model.StateChanged, AddressOf Me.ModelStateChanged
-                Dim SMR As MELNEDORGraph.Model.ModelStateReturn = Model.BeginRunModel(Me.CurrentSystem, Me.SystemFileName)
+                Dim SMR As Model.ModelStateReturn = Model.BeginRunModel(Me.CurrentSystem, Me.SystemFileName)
 
                 If Not SMR.Success AndAlso SMR.ErrorMessage IsNot Nothing AndAlso SMR.ErrorMessage.Trim.Length > 0 Then
                     MsgBox(SMR.ErrorMessage)
@@ -251,7 +253,7 @@ Partial Friend Class frmVIS
                 ' changed.
                 If Not Model.CausesIntentionalSideEffects Then
                     tempmsm.Seek(0, SeekOrigin.Begin)
-                    Me.CurrentSystem = CType(formatter.Deserialize(tempmsm), MELNEDORGraph.FSASystem)
+                    Me.CurrentSystem = CType(formatter.Deserialize(tempmsm), FSASystem)
                     tempmsm.Close()
                 Else
                     Me.Dirty = True
@@ -373,7 +375,14 @@ FoundError:
                 c.SetResolution(96, 96)
                 g = Graphics.FromImage(c)
                 r = New Rectangle(0, 0, c.Width, c.Height)
+                ' Drawn unzoomed and unpanned, as the bounds are, then the view is put back.
+                Dim OldPan As PointF = Me.CurrentSystem.PanFactor
+                Dim OldScale As Single = Me.CurrentSystem.ScaleMultiplier
+                Me.CurrentSystem.PanFactor = PointF.Empty
+                Me.CurrentSystem.ScaleMultiplier = 1
                 Me.CurrentSystem.Draw(g, r, True)
+                Me.CurrentSystem.PanFactor = OldPan
+                Me.CurrentSystem.ScaleMultiplier = OldScale
                 c.Save(FolderName)
 
                 MsgBox("Sucessfully Saved " & FolderName)
@@ -416,7 +425,7 @@ FoundError:
         Dim i As Integer = 0
         Dim Elements() As Object = Nothing
         For Each e As Object In Me.CurrentSystem.Elements.Values
-            If CType(e, MELNEDORGraph.FSAGUIElement).Selected Then
+            If CType(e, FSAGUIElement).Selected Then
                 ReDim Preserve Elements(i)
                 Elements(i) = e
                 i += 1
@@ -483,6 +492,64 @@ FoundError:
     End Sub
 
     Private Sub pbPalette_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbPalette.MouseLeave
+    End Sub
+
+    Private Sub pbPalette_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbPalette.MouseDown
+        ' A press on the palette makes it the target of the edit keys and menus. It takes the
+        ' focus too, so the keys reach the form (KeyPreview) and leave the grid.
+        Me.paletteActive = True
+        Me.pbPalette.Focus()
+
+        ' An armed paste takes the press as its target point and starts no mouse operation.
+        ' Paste saved the undo state when it was armed, so a loop rolls back to it.
+        If Me.DuringPasteOperation Then
+            Me.DuringPasteOperation = False
+            Me.CurrentSystem.PasteElements(Me.CurrentSystem.ScalePointToSyxtel(e.X, e.Y))
+            Try
+                Me.CurrentSystem.RefreshConnections()
+            Catch ex As FSASystem.ElementLoopException
+                MessageBox.Show("You cannot paste that here. Doing so results in a loop.")
+                Me.UndoBuffer.Seek(0, SeekOrigin.Begin)
+                Me.RestoreFromBuffer(Me.UndoBuffer, False)
+            End Try
+            Me.Dirty = True
+            Me.UpdateSystem()
+            Me.ResetStatusBar()
+            Exit Sub
+        End If
+
+        ' A second press while a click-click line is drawn continues that line.
+        Dim ContinueLine As Boolean = Me.DuringMouseOperation And Me.DuringCreateLine
+
+        ' The middle button pans whatever the tool; MouseUp returns to the select tool. The state
+        ' changes first, because changing it ends any mouse operation.
+        If e.Button = Windows.Forms.MouseButtons.Middle Then
+            Me.CurrentEditState.State = EditState.EditStates.PanTool
+        End If
+
+        ' The points are kept in screen pixels; Paint and MouseUp convert them.
+        Me.CurrentMouseState.Reset()
+        Me.CurrentMouseState.Buttons = e.Button
+        Me.CurrentMouseState.ModifierKeys = System.Windows.Forms.Control.ModifierKeys
+        Me.CurrentMouseState.InitalPoint = New Point(e.X, e.Y)
+        Me.CurrentMouseState.SetCurrentPoint(e.X, e.Y)
+        Me.DuringMoveDrag = False
+
+        If Me.CurrentEditState.State = EditState.EditStates.SelectTool Then
+            Me.CurrentMouseState.TargetClicked = Me.CurrentSystem.GetClickTarget(Me.CurrentSystem.ScalePointToSyxtel(e.X, e.Y))
+        ElseIf Me.CurrentEditState.State = EditState.EditStates.LineCreateTool Then
+            ' MouseUp commits this snapshot or restores it when the new line makes a loop.
+            Me.SetSecondaryUndoState()
+            ' The line runs from the first click, so MouseUp sees one drag from it to the release.
+            If ContinueLine Then
+                Me.CurrentMouseState.InitalPoint = Me.ClickClickStartPoint
+            End If
+            ' A line started on an element's child point becomes that element's child.
+            Me.StartedOnChild = Me.CurrentSystem.GetClickTarget(Me.CurrentSystem.ScalePointToSyxtel(Me.CurrentMouseState.InitalPoint), True).TargetPoint = ClickTarget.ClickPoints.ChildConnectPoint
+            Me.DuringCreateLine = True
+        End If
+
+        Me.DuringMouseOperation = True
     End Sub
 
     Private Sub pbPalette_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbPalette.MouseUp
@@ -572,7 +639,7 @@ FoundError:
                 End If
 
             ElseIf Me.CurrentEditState.State = EditState.EditStates.LineCreateTool Then
-                Dim Ele As MELNEDORGraph.FSAGUIElement
+                Dim Ele As FSAGUIElement
                 ' When the drag began on a child point, the end points are swapped and the release
                 ' point is passed first.
                 If Me.StartedOnChild Then
@@ -604,6 +671,8 @@ FoundError:
                 End Try
                 Me.CommitSecondaryUndoState()
                 Me.SelectElement(Ele, True, True)
+                ' Without Shift one line is made and the select tool comes back.
+                If Not Me.UsedMultiCreate Then Me.CurrentEditState.State = EditState.EditStates.SelectTool
             End If
 
         Else ' Me.CurrentMouseState.GetDistanceMoved() <= 4

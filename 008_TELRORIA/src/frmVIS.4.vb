@@ -40,12 +40,12 @@ Partial Friend Class frmVIS
 
             Select Case CurrentMouseState.TargetClicked.TargetPoint
 
-                Case ClickTarget.ClickPoints.CenterPoint
+                Case ClickTarget.ClickPoints.Body
                     DriveP = True
                     DriveC = True
-                Case ClickTarget.ClickPoints.ChildPoint
+                Case ClickTarget.ClickPoints.ChildConnectPoint
                     DriveC = True
-                Case ClickTarget.ClickPoints.ParentPoint
+                Case ClickTarget.ClickPoints.ParentConnectPoint
                     DriveP = True
                 Case Else
                     DriveP = True
@@ -357,10 +357,14 @@ Partial Friend Class frmVIS
                                             ' button. Each button goes directly after its group
                                             ' header, so types found later show before those found
                                             ' earlier.
+                                            ' Mono's Insert leaves the button without its tool bar, so it
+                                            ' is assigned into its slot again to attach it.
                                             If GetType(LineElement).IsAssignableFrom(t_type) Then
                                                 tbTools.Buttons.Insert(tbTools.Buttons.IndexOf(tbbLineElements) + 1, btn)
+                                                tbTools.Buttons(tbTools.Buttons.IndexOf(btn)) = btn
                                             ElseIf GetType(ChildRectLineElement).IsAssignableFrom(t_type) Then
                                                 tbTools.Buttons.Insert(tbTools.Buttons.IndexOf(tbbRectLineElements) + 1, btn)
+                                                tbTools.Buttons(tbTools.Buttons.IndexOf(btn)) = btn
                                             End If
 
                                         End If
@@ -422,8 +426,9 @@ Partial Friend Class frmVIS
 
         Dim pushedbutton As ToolBarButton = Nothing
 
-        ' Any change of tool abandons a mouse operation in progress.
+        ' Any change of tool abandons a mouse operation in progress, with its unfinished line.
         DuringMouseOperation = False
+        DuringCreateLine = False
         tbTools.SuspendLayout()
 
         Select Case NewState
@@ -570,6 +575,8 @@ Partial Friend Class frmVIS
 
         ElseIf e.Button Is tbbOpen Then
             LoadFile()
+        ElseIf e.Button Is tbbPrint Then
+            mnuPrintLayout_Click(Me, EventArgs.Empty)
         ElseIf e.Button Is tbbCut Then
             ' Cut, copy and paste do nothing unless paletteActive is set, so the toolbar turns it
             ' on just for the call and back off after.

@@ -831,16 +831,17 @@ Finished:
         TI = CType(CurrentItem, ToolMenu)
         Try
           ' Availability is evaluated each time the menu opens, so it tracks the current system.
-          ' A handler that throws hides its item. A value outside the three known modes leaves
-          ' the item unchanged.
+          ' A handler that throws hides its item. A Spacer shows as a separator. A value outside
+          ' the known modes leaves the item unchanged.
           VisState = TI.AttachedVisibilityHandler.Invoke(MyModuleManager, CurrentSystem)
         Catch
-          VisState = Tool.ToolVisibilityModes.TVMInvisible
+          VisState = Tool.ToolVisibilityModes.Invisible
         End Try
         Select Case VisState
-          Case Tool.ToolVisibilityModes.TVMEnabledAndVisible : TI.Visible = True : TI.Enabled = True
-          Case Tool.ToolVisibilityModes.TVMDisabledButVisible : TI.Visible = True : TI.Enabled = False
-          Case Tool.ToolVisibilityModes.TVMInvisible : TI.Visible = False : TI.Enabled = False
+          Case Tool.ToolVisibilityModes.VisibleAndEnabled : TI.Visible = True : TI.Enabled = True
+          Case Tool.ToolVisibilityModes.VisibleAndDisabled : TI.Visible = True : TI.Enabled = False
+          Case Tool.ToolVisibilityModes.Invisible : TI.Visible = False : TI.Enabled = False
+          Case Tool.ToolVisibilityModes.Spacer : TI.Text = "-" : TI.Visible = True
         End Select
 
       End If
@@ -871,6 +872,8 @@ Finished:
     If ToolMenuType.IsAssignableFrom(MenuItem.GetType) = False Then Exit Sub
 
     CurrentToolMenu = CType(MenuItem, ToolMenu)
+    ' A separator has no tool to run.
+    If CurrentToolMenu.AttachedToolHandler Is Nothing Then Exit Sub
 
     '***Get permission to make changes***
 
@@ -895,8 +898,8 @@ Finished:
     End Try
 
     'If the tool returned a message to display
-    If (ResultFlags And Tool.ToolResponseFlags.TRFMassageAvalible) = Tool.ToolResponseFlags.TRFMassageAvalible Then
-      If (ResultFlags And Tool.ToolResponseFlags.TRFSuccess) = Tool.ToolResponseFlags.TRFSuccess Then
+    If (ResultFlags And Tool.ToolResponseFlags.VerboseResult) = Tool.ToolResponseFlags.VerboseResult Then
+      If (ResultFlags And Tool.ToolResponseFlags.Success) = Tool.ToolResponseFlags.Success Then
         MsgBox(CurrentToolMenu.Text & " Succeded.", MsgBoxStyle.Information, "QUALEZA 2009")
       Else
         MsgBox(CurrentToolMenu.Text & " Failed.", MsgBoxStyle.Information, "QUALEZA 2009")
@@ -904,25 +907,25 @@ Finished:
     End If
 
     'Exit if the tool was not a success.
-    If (ResultFlags And Tool.ToolResponseFlags.TRFSuccess) <> Tool.ToolResponseFlags.TRFSuccess Then
+    If (ResultFlags And Tool.ToolResponseFlags.Success) <> Tool.ToolResponseFlags.Success Then
       SecondaryUndoBuffer.Seek(0, SeekOrigin.Begin)
       RestoreFromBuffer(SecondaryUndoBuffer, True)
       Exit Sub
     End If
 
     'Start Reading the resulting flags
-    If (ResultFlags And Tool.ToolResponseFlags.TRFFilenameChanged) = Tool.ToolResponseFlags.TRFFilenameChanged Then
+    If (ResultFlags And Tool.ToolResponseFlags.NeedsToSaveToNewFile) = Tool.ToolResponseFlags.NeedsToSaveToNewFile Then
       SystemFileName = ""
       RedrawScroll = True
     End If
 
-    If (ResultFlags And Tool.ToolResponseFlags.TRFNewObjectGraph) = Tool.ToolResponseFlags.TRFNewObjectGraph Then
+    If (ResultFlags And Tool.ToolResponseFlags.ChangedSystemPointer) = Tool.ToolResponseFlags.ChangedSystemPointer Then
       UpdateGUIForNewObjectGraph(False)
       RefreshFormTitle()
       RedrawScroll = True
     End If
 
-    If (ResultFlags And Tool.ToolResponseFlags.TRFUpdatedValues) = Tool.ToolResponseFlags.TRFUpdatedValues Then
+    If (ResultFlags And Tool.ToolResponseFlags.ChangedData) = Tool.ToolResponseFlags.ChangedData Then
       RedrawScroll = True
     End If
 
@@ -964,7 +967,7 @@ Finished:
 #End Region
 
 
-  Private Sub pgProperties_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+  Private Sub pgProperties_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pgProperties.MouseDown
 
   End Sub
 End Class

@@ -46,6 +46,9 @@ Partial Friend Class frmVIS
         Public Function GetLastPoint() As Point
             Return Me.m_PreviousPoint
         End Function
+        Public Sub SetCurrentPoint(ByVal X As Integer, ByVal Y As Integer)
+            Me.CurrentPoint = New Point(X, Y)
+        End Sub
 
     End Structure
 

@@ -92,9 +92,9 @@ Partial Friend Class frmVIS
 
     Private MyModuleManager As ModuleManager
     ''' <summary>
-    ''' Starts as Nothing, not an empty string.
+    ''' Starts as an empty string, because RefreshFormTitle reads its Length.
     ''' </summary>
-    Private SystemFileName As String
+    Private SystemFileName As String = ""
     Private Dirty As Boolean
 
     Private InitalSystem As FSASystem
@@ -112,6 +112,20 @@ Partial Friend Class frmVIS
     ''' Nothing until created.
     ''' </summary>
     Private StatusStack As System.Collections.Stack
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+        ' Startup sizes this window to the screen, so the font-based scaling on Load must not
+        ' widen it past the screen's edge.
+        Me.AutoScaleMode = AutoScaleMode.None
+
+        MyModuleManager = New ModuleManager
+        CurrentEditState = New EditState
+        StatusStack = New System.Collections.Stack
+    End Sub
 
     'Form overrides dispose to clean up the component list.
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)

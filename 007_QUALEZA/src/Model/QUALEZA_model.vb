@@ -1139,7 +1139,7 @@ Public Class QUALEZA_model
         Dim returnString() As String = Nothing
         'Depth first search.
         For Each fsaElement As TELRORIA.FSAGUIElement In tmpSystem.Elements.Values
-            If fsaElement.Parent Is Nothing Then
+            If CType(fsaElement, TELRORIA.IFSAGUIChild).Parent Is Nothing Then
                 'Root Element!
                 If fsaElement.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) Then
                     If returnString Is Nothing Then

@@ -68,7 +68,7 @@ Public Class BSDLoader
         Dim tmpQUALEZASystem As QUALEZASystem = Nothing
         Dim valid As Boolean
         Try
-            ' Only a file starting with "JMBF" (binary) or "<UDS" (the XML root element with
+            ' Only a file starting with "JMBF" (binary) or "<QUA" (the XML root element with
             ' nothing before it) is loaded; anything else leaves the system Nothing and is
             ' reported as an invalid format.
             XMLBlockIdent = openFileReader.ReadChars(4)
@@ -81,7 +81,7 @@ Public Class BSDLoader
                 tmpQUALEZASystem = DirectCast(Me.full_load(openFileReader), QUALEZASystem)
                 'Partial Load, primary method for loading systems as of 1/1/2010
                 'Decentralized using XML.. Hooray for XPath!
-            ElseIf New String(XMLBlockIdent) = "<UDS" Then
+            ElseIf New String(XMLBlockIdent) = "<QUA" Then
                 tmpQUALEZASystem = DirectCast(Me.partial_load(saveInputStream), QUALEZASystem)
             End If
             ' Nothing also arrives when either loader failed; those show their own message first,
@@ -753,7 +753,7 @@ Public Class BSDLoader
             Case "CENTER"
                 newImage.Cap_Loc = TELRORIA.tagged_image.Caption_Location.Center
             Case Else
-                newImage.Cap_Loc = TELRORIA.tagged_image.Caption_Location.None
+                newImage.Cap_Loc = TELRORIA.tagged_image.Caption_Location.Off
         End Select
         If xmlIterator.GetAttribute("ENABLED", "").ToUpper = "TRUE" Then
             newImage.Enabled = True
@@ -765,6 +765,10 @@ Public Class BSDLoader
         If newImage.Use_Custom_Ratio Then
             ' ASPECT_RATIO is read only with a custom ratio and is parsed in the current culture.
             newImage.Aspect = CSng(xmlIterator.GetAttribute("ASPECT_RATIO", ""))
+        Else
+            ' Without one the saved size keeps the picture's ratio (height over width), which
+            ' Update_Image needs to size it.
+            newImage.Aspect = CSng(newImage.Screen_Height / newImage.Screen_Width)
         End If
         tmp_outcome = Boolean.Parse(xmlIterator.GetAttribute("LIGHTEN", ""))
         newImage.opacity = CInt(xmlIterator.GetAttribute("OPACITY", ""))

@@ -104,11 +104,13 @@ Public Class BSDSaver
                 MsgBox(ex.Message)
                 Return False
             End Try
-            Warnings = New dlgValidatorResults
-            Warnings.import(Warns)
-            Warnings.setPrompt("Because your system is incomplete, it has been stored in a format that cannot be opened in older versions of QUALEZA. The following is a list of errors you need to correct.")
-            Warnings.ShowDialog()
-            Warnings.Dispose()
+            If flag_nonsaveable Then
+                Warnings = New dlgValidatorResults
+                Warnings.import(Warns)
+                Warnings.setPrompt("Because your system is incomplete, it has been stored in a format that cannot be opened in older versions of QUALEZA. The following is a list of errors you need to correct.")
+                Warnings.ShowDialog()
+                Warnings.Dispose()
+            End If
         Else
             ' This branch has no Try, because Full_Save catches its own exceptions and closes the
             ' stream itself, returning False.
@@ -148,16 +150,15 @@ Public Class BSDSaver
         Dim string_length As Int16 = 0I
         Dim string_value As Char = " "c
 
-        ' The result keeps 60 chars: the first 59 plus the original last char. A 75-char name
-        ' keeps chars 0 to 58 and char 74. The system's Name is changed in place, not only in the
-        ' file.
-        If tmpQualeZaSystem.Name.Length > 60 Then tmpQualeZaSystem.Name = tmpQualeZaSystem.Name.Remove(59, tmpQualeZaSystem.Name.Length - 60)
+        ' The result keeps the first 60 chars. The system's Name is changed in place, not only in
+        ' the file.
+        If tmpQualeZaSystem.Name.Length > 60 Then tmpQualeZaSystem.Name = tmpQualeZaSystem.Name.Remove(60)
         ' Each string is stored as an Int16 length followed by its chars.
         string_length = CShort(tmpQualeZaSystem.Name.Length)
         save_file_writer.Write(string_length)
         save_file_writer.Write(tmpQualeZaSystem.Name.ToCharArray)
 
-        If tmpQualeZaSystem.Description.Length > 60 Then tmpQualeZaSystem.Description = tmpQualeZaSystem.Description.Remove(59, tmpQualeZaSystem.Description.Length - 60)
+        If tmpQualeZaSystem.Description.Length > 60 Then tmpQualeZaSystem.Description = tmpQualeZaSystem.Description.Remove(60)
         string_length = CShort(tmpQualeZaSystem.Description.Length)
         save_file_writer.Write(string_length)
         save_file_writer.Write(tmpQualeZaSystem.Description.ToCharArray)

@@ -103,7 +103,7 @@ Public Class QUALEZASaver
             str = str & delimiter & target.Lmax_u
             str = str & delimiter & target.Cu
             str = str & delimiter
-            If target.ZENDELIXTc = True Then str = str & "Y" Else str = str & "N"
+            If target.ZENDELIXTc = QUALEZASystem.YesNo.Yes Then str = str & "Y" Else str = str & "N"
             SW.WriteLine(str)
 
             str = ""

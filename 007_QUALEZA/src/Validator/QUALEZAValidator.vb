@@ -1,5 +1,5 @@
 Imports TELRORIA
-Imports UDSMathStructures
+Imports QUALEZA.UDSMathStructures
 Imports Serial_Collections.Collections
 
 

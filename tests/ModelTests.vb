@@ -1,0 +1,158 @@
+Imports Xunit
+Imports TELRORIA
+
+<Collection("UDSMath211")>
+Public Class ModelTests
+
+    Private Shared Function Pair(ByVal sys As QUALEZASystem, ByVal parent As QUALEZASystem.ManholeSewer, ByVal name As String, ByVal area As String, ByVal ground As String, ByVal invert As String) As QUALEZASystem.ManholeSewer
+        Dim ms As New QUALEZASystem.ManholeSewer
+        sys.Elements.AddElement(ms)
+        ms.ApplyDefaults()
+        ' Drawing a new pair reads its numbers, which gives it the next free ones.
+        Assert.Equal(ms.ManholeNumber, ms.SewerNumber)
+        ms.Name = name
+        ms.Sewer_Type = UDSMathStructures.SewerType.CIRCULAR
+        ms.Manhole_Zu = ground
+        ms.Basin_A = area
+        ms.Basin_C = "0.6"
+        ms.Basin_C5 = "0.4"
+        ms.Basin_Lo = "100"
+        ms.Basin_So = "2"
+        ms.Basin_Lf = "300"
+        ms.Basin_Vf = "2"
+        ms.Sewer_Ls = "200"
+        ms.Sewer_Ss = "0.5"
+        ms.Sewer_N = "0.013"
+        ms.Sewer_Kb = "0.05"
+        ms.Sewer_Km = "0.25"
+        ms.Sewer_Zu = invert
+        ms.Parent = parent
+        parent.Children.AddElement(ms)
+        Return ms
+    End Function
+
+    ' The outfall (sewer 0) with a main sewer and two branches into it; returns the 6 acre branch.
+    Private Shared Function BuildNetwork(ByVal sys As QUALEZASystem) As QUALEZASystem.ManholeSewer
+        sys.is_loading = True
+        sys.retPd = "5"
+        sys.IForm_P1 = "1.5"
+        Dim outfall As New QUALEZASystem.ManholeSewer
+        sys.Elements.AddElement(outfall)
+        outfall.SewerNumber = 0
+        outfall.ManholeNumber = 0
+        outfall.Manhole_Zu = "100"
+        Dim main As QUALEZASystem.ManholeSewer = Pair(sys, outfall, "Main", "2", "101", "92")
+        Pair(sys, main, "East", "3", "102", "93.2")
+        Return Pair(sys, main, "Leaf", "6", "103", "93.5")
+    End Function
+
+    ' The main window as Startup.Main shows it, holding the network in its own new system.
+    Private Shared Function MainWindow(ByRef sys As QUALEZASystem) As Form
+        Dim MainForm As Form = CType(Activator.CreateInstance(Reflection.Assembly.Load("QUALEZA2009").GetType("TELRORIA.frmVIS")), Form)
+        MainForm.Show()
+        Application.DoEvents()
+        sys = CType(MainForm.GetType.GetField("CurrentSystem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(MainForm), QUALEZASystem)
+        Return MainForm
+    End Function
+
+    ' What ModelMenuClick does with the chosen Run Model item before the model's own dialog.
+    Private Shared Function ValidateFromMenu(ByVal MainForm As Form, ByRef Model As Model.QUALEZA_model) As Boolean
+        Dim Item As MenuItem = MainForm.Menu.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "&Run Model").MenuItems(0)
+        Assert.Equal("&1 QUALEZA Math Model Interface", Item.Text)
+        Dim ModelType As Type = CType(CallByName(Item, "AttachedModelType", CallType.Get), Type)
+        Model = CType(ModelType.Assembly.CreateInstance(ModelType.FullName), Model.QUALEZA_model)
+        Return CBool(MainForm.GetType.GetMethod("ValidateSystem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MainForm, New Object() {Model, True}))
+    End Function
+
+    Private Shared Function PanelLines(ByVal MainForm As Form) As List(Of String)
+        Return CType(MainForm.Controls.Find("lstValidate", True)(0), ListBox).Items.Cast(Of Object).Select(Function(i) i.ToString).ToList
+    End Function
+
+    <Fact>
+    Public Sub NetworkWithAnErrorAnswersInTheValidationPanel()
+        Dim Sys As QUALEZASystem = Nothing
+        Dim MainForm As Form = MainWindow(Sys)
+        Try
+            BuildNetwork(Sys)
+            Sys.IForm_P1 = "0"
+            Assert.False(ValidateFromMenu(MainForm, Nothing))
+            Assert.Contains("(Error) System: One hour rainfall depth must be greater than 0!", PanelLines(MainForm))
+            Assert.True(MainForm.Controls.Find("pnlValidate", True)(0).Visible)
+            Assert.False(CType(MainForm.Controls.Find("spnlValidate", True)(0), SplitContainer).Panel2Collapsed)
+        Finally
+            MainForm.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ValidatedNetworkRunsAndItsReportHoldsEverySectionWithTheResults()
+        Dim Sys As QUALEZASystem = Nothing
+        Dim MainForm As Form = MainWindow(Sys)
+        Dim File As String = IO.Path.Combine(IO.Path.GetTempPath, "modeltests_" & Guid.NewGuid.ToString("N") & ".html")
+        Try
+            Dim Leaf As QUALEZASystem.ManholeSewer = BuildNetwork(Sys)
+            Dim Model As Model.QUALEZA_model = Nothing
+            Assert.True(ValidateFromMenu(MainForm, Model))
+            Assert.DoesNotContain(PanelLines(MainForm), Function(l) l.StartsWith("(Error)"))
+            Assert.Equal("Model ran Sucessfully", Model.ModelLite(CType(Sys, FSASystem), 93.0))
+            Assert.True(Model.make_HTML(Sys, File))
+
+            ' template.html's markers are replaced by the sections in order, and each holds the
+            ' branch's row with the engine's numbers.
+            Dim Html As String = IO.File.ReadAllText(File)
+            Assert.DoesNotContain("<!-- UDS2010:DOCTITLE -->", Html)
+            Dim Sections() As String = {"System Input Summary", "Manhole Input Summary:", "Manhole Output Summary:", "Sewer Input Summary:", "Sewer Flow Summary:", "Sewer Sizing Summary:", "Grade Line Summary:", "Excavation Estimate:"}
+            Dim Numbers() As String = {"93.00", "6.00", Leaf.Sewer_Calc_Qlocal.ToString("0.00"), "93.50", Leaf.Sewer_Calc_Qtotal.ToString("0.00"), "24.00 in", Leaf.Sewer_EU.ToString("0.00"), Leaf.ExInfo_Vex.ToString("0.00")}
+            For i As Integer = 0 To Sections.Length - 1
+                Dim Start As Integer = Html.IndexOf("<h2>" & Sections(i) & "</h2>")
+                Dim Finish As Integer = If(i < Sections.Length - 1, Html.IndexOf("<h2>" & Sections(i + 1) & "</h2>"), Html.Length)
+                Assert.True(Start > 0 AndAlso Finish > Start, Sections(i))
+                Dim Section As String = Html.Substring(Start, Finish - Start)
+                If i > 0 Then
+                    Section = Section.Substring(Section.IndexOf("<td>Leaf</td>"))
+                    Section = Section.Substring(0, Section.IndexOf("</tr>"))
+                    Assert.Contains("<td>" & Numbers(i), Section)
+                Else
+                    Assert.Contains("Tailwater Elevation (ft): </span>" & Numbers(i), Section)
+                End If
+            Next
+            Assert.Contains((CDbl(Sys.exInfo_Vol) / 27).ToString("0") & " cubic yards.", Html)
+            Assert.Contains("<a href=""#excavationEstimate"">Excavation Estimate</a>", Html)
+        Finally
+            MainForm.Dispose()
+            IO.File.Delete(File)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ResultsCommitAndRevertByTheirFlagsAndTheRunTurnsStaleOnAnInputChange()
+        Dim Sys As New QUALEZASystem
+        Dim Leaf As QUALEZASystem.ManholeSewer = BuildNetwork(Sys)
+        Assert.Equal(QUALEZASystem.YesNo.No, Sys.Valid_Model_Run)
+        Assert.Equal("Model ran Sucessfully", New Model.QUALEZA_model().ModelLite(CType(Sys, FSASystem), 93.0))
+        Assert.Equal(QUALEZASystem.YesNo.Yes, Sys.Valid_Model_Run)
+        Leaf.Sewer_N = "0.014"
+        Assert.Equal(QUALEZASystem.YesNo.No, Sys.Valid_Model_Run)
+        Leaf.Sewer_N = "0.013"
+        Assert.Equal(QUALEZASystem.YesNo.Yes, Sys.Valid_Model_Run)
+
+        ' frmTargetBox's two check boxes: flows, then sizes, each group alone.
+        Sys.commitModelResults(True, False)
+        Assert.Equal(Leaf.Sewer_Calc_Qtotal.ToString("0.00"), Leaf.Sewer_Qtotal)
+        Assert.Equal(Leaf.Sewer_Calc_Qlocal.ToString("0.00"), Leaf.Sewer_Qlocal)
+        Assert.Equal("0.00", Leaf.Sewer_Rise)
+        Sys.commitModelResults(False, True)
+        Assert.Equal("24.00", Leaf.Sewer_Rise)
+        Assert.Equal("24.00", Leaf.Sewer_Span)
+        Assert.Equal(QUALEZASystem.YesNo.No, Sys.Valid_Model_Run)
+
+        Sys.revertModelResults(True, False)
+        Assert.Equal("0.00", Leaf.Sewer_Qtotal)
+        Assert.Equal("0.00", Leaf.Sewer_Qlocal)
+        Assert.Equal("24.00", Leaf.Sewer_Rise)
+        Sys.revertModelResults(False, True)
+        Assert.Equal("0.00", Leaf.Sewer_Rise)
+        Assert.Equal("0.00", Leaf.Sewer_Span)
+    End Sub
+
+End Class

@@ -1,0 +1,71 @@
+Imports Xunit
+Imports TELRORIA.Extensions
+
+Public Class ToolsTests
+
+    ''' <summary>
+    ''' The host copies every provider's tools into one collection. It sorts them by group, and each
+    ''' group keeps the order its provider gave, so the separator stays between the tools it divides.
+    ''' </summary>
+    <Fact>
+    Public Sub ToolCollectionSortsByGroupAndKeepsTheProvidersOrder()
+        Dim Tools As New Tool.ToolCollection
+        For Each Provided As Tool In New QUALEZATools.QUALEZATools().GetTools(GetType(QUALEZASystem))
+            Tools.Add(Provided)
+        Next
+        Tools.Add(New Tool("Analysis", "", "Another Provider's Tool", False))
+
+        Dim Names As New List(Of String)
+        For Each Listed As Tool In Tools
+            Names.Add(Listed.Group & "/" & Listed.SubGroup & "/" & Listed.FriendlyName)
+        Next
+        Assert.Equal(New String() {"Analysis//Another Provider's Tool",
+            "Tools//Pan/Zoom to Fit", "Tools//Rearrange Elements into Hierarchical Tree", "Tools//Validate System",
+            "Tools//List Validation Errors", "Tools//----------------------------------------",
+            "Tools//Reset Selected Sewer Names", "Tools//Draw Sewer Profile", "Tools//Generate QualeZa Report",
+            "Tools//Write Model Results to Property Grid...", "Tools//Undo Model Changes to Property grid...",
+            "Tools/Find/Downstream Element Number...", "Tools/Find/Element Number...", "Tools/Find/Name..",
+            "Tools/Find/Select By Color...", "Tools/Options/Advanced Save/Load Options...",
+            "Tools/Options/Advanced Model Options...", "Tools/Options/Defaults Wizard..."}, Names.ToArray)
+    End Sub
+
+    ''' <summary>
+    ''' The main window builds its Tools menu from the tool module in the program's folder. Opening it
+    ''' shows the separator, and Pan/Zoom to Fit scales the drawn network to the frame without
+    ''' replacing the system.
+    ''' </summary>
+    <Fact>
+    Public Sub ToolsMenuShowsSeparatorAndPanZoomToFitFitsTheNetwork()
+        Dim VisType As Type = Reflection.Assembly.Load("QUALEZA2009").GetType("TELRORIA.frmVIS")
+        Dim MainForm As Form = CType(Activator.CreateInstance(VisType), Form)
+        Try
+            MainForm.Show()
+            Application.DoEvents()
+            Dim SystemField As Reflection.FieldInfo = VisType.GetField("CurrentSystem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Dim Sys As QUALEZASystem = CType(SystemField.GetValue(MainForm), QUALEZASystem)
+            Sys.is_loading = True
+            Dim Outfall As New QUALEZASystem.ManholeSewer
+            Dim Upstream As New QUALEZASystem.ManholeSewer
+            Sys.Elements.AddElement(Outfall)
+            Sys.Elements.AddElement(Upstream)
+            Outfall.ParentConnectPoint = New PointF(100, 100)
+            Outfall.ChildConnectPoint = New PointF(300, 100)
+            Upstream.ParentConnectPoint = New PointF(300, 100)
+            Upstream.ChildConnectPoint = New PointF(500, 1100)
+
+            Dim ToolsMenu As MenuItem = MainForm.Menu.MenuItems.Cast(Of MenuItem).First(Function(Item) Item.Text = "Tools")
+            ToolsMenu.GetType.GetMethod("OnPopup", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ToolsMenu, New Object() {EventArgs.Empty})
+            Dim Texts As List(Of String) = ToolsMenu.MenuItems.Cast(Of MenuItem).Select(Function(Item) Item.Text).ToList
+            Assert.Equal("-", Texts(Texts.IndexOf("List Validation Errors") + 1))
+            Assert.Equal("Reset Selected Sewer Names", Texts(Texts.IndexOf("List Validation Errors") + 2))
+
+            ToolsMenu.MenuItems.Cast(Of MenuItem).First(Function(Item) Item.Text = "Pan/Zoom to Fit").PerformClick()
+            Assert.Same(Sys, SystemField.GetValue(MainForm))
+            Dim Bounds As RectangleF = Sys.GetBounds(False)
+            Assert.Equal(Screen.PrimaryScreen.WorkingArea.Height * 0.75, Math.Max(Bounds.Width, Bounds.Height) * Sys.ScaleMultiplier, 1)
+        Finally
+            MainForm.Dispose()
+        End Try
+    End Sub
+
+End Class
