@@ -789,7 +789,9 @@ End Class
             Return False
         End If
         If Me.m_images.Contains(image) Then
-            m_images.remove(image)
+            ' By its key: removing by value re-keys the other images at random, and then their own
+            ' Key no longer finds them.
+            m_images.remove(image.Key)
             Return True
         Else
             Return False

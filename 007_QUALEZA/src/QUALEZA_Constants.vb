@@ -140,10 +140,9 @@ Public Module QUALEZA_Constants
             Return Report_Options
         End Get
         Set(ByVal Value As Boolean())
-            Dim tst As rpt_option_index
-            ' Only an array with exactly as many elements as rpt_option_index has members is
-            ' accepted; any other length is ignored.
-            If Value.Length = System.Enum.GetValues(tst.GetType).Length Then Report_Options = Value
+            ' Only an array as long as Report_Options (indexed up to the largest rpt_option_index)
+            ' is accepted; any other length is ignored.
+            If Value.Length = Report_Options.Length Then Report_Options = Value
         End Set
     End Property
 
