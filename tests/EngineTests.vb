@@ -4,45 +4,15 @@ Imports Xunit
 <Collection("UDSMath211")>
 Public Class EngineTests
 
-    ' Rainfall I = 28.5 * 1.5 / (10 + Tc) ^ 0.786 (the system's default constants, depth 1.5 in).
-    Private Shared Function Pair(ByVal sys As QUALEZASystem, ByVal parent As QUALEZASystem.ManholeSewer, ByVal area As String, ByVal ground As String, ByVal invert As String) As QUALEZASystem.ManholeSewer
-        Dim ms As New QUALEZASystem.ManholeSewer
-        sys.Elements.AddElement(ms)
-        ms.ApplyDefaults()
-        ms.Sewer_Type = UDSMathStructures.SewerType.CIRCULAR
-        ms.Manhole_Zu = ground
-        ms.Basin_A = area
-        ms.Basin_C = "0.6"
-        ms.Basin_C5 = "0.4"
-        ms.Basin_Lo = "100"
-        ms.Basin_So = "2"
-        ms.Basin_Lf = "300"
-        ms.Basin_Vf = "2"
-        ms.Sewer_Ls = "200"
-        ms.Sewer_Ss = "0.5"
-        ms.Sewer_N = "0.013"
-        ms.Sewer_Kb = "0.05"
-        ms.Sewer_Km = "0.25"
-        ms.Sewer_Zu = invert
-        ms.Parent = parent
-        parent.Children.AddElement(ms)
-        Return ms
-    End Function
-
-    ' The outfall (sewer 0, tailwater 93 ft) with a main sewer and two branches into it.
+    ' The outfall (sewer 0, tailwater 93 ft) with a main sewer and two branches into it. Rainfall
+    ' I = 28.5 * 1.5 / (10 + Tc) ^ 0.786 (the system's default constants, depth 1.5 in); the numbers
+    ' below rest on the shared pair inputs (C 0.6, Kb 0.05, Km 0.25, ...).
     Private Shared Function Network(ByRef main As QUALEZASystem.ManholeSewer, ByRef leaf As QUALEZASystem.ManholeSewer) As QUALEZASystem
-        Dim sys As New QUALEZASystem
-        sys.is_loading = True
-        sys.retPd = "5"
-        sys.IForm_P1 = "1.5"
-        Dim outfall As New QUALEZASystem.ManholeSewer
-        sys.Elements.AddElement(outfall)
-        outfall.SewerNumber = 0
-        outfall.ManholeNumber = 0
-        outfall.Manhole_Zu = "100"
-        main = Pair(sys, outfall, "2", "101", "92")
-        leaf = Pair(sys, main, "6", "103", "93.5")
-        Pair(sys, main, "3", "102", "93.2")
+        Dim sys As QUALEZASystem = Networks.NewSystem()
+        Dim outfall As QUALEZASystem.ManholeSewer = Networks.AddOutfall(sys)
+        main = Networks.AddPair(sys, outfall, "2", "101", "92")
+        leaf = Networks.AddPair(sys, main, "6", "103", "93.5")
+        Networks.AddPair(sys, main, "3", "102", "93.2")
         Return sys
     End Function
 

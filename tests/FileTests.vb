@@ -49,61 +49,40 @@ Public Class FileTests
         End Sub
     End Class
 
+    ' A pair of the shared inputs, with every other input set to a value of its own.
     Private Shared Function AddPair(ByVal sys As QUALEZASystem, ByVal parent As QUALEZASystem.ManholeSewer, ByVal n As Integer, ByVal x As Single, ByVal y As Single) As QUALEZASystem.ManholeSewer
-        Dim ms As New QUALEZASystem.ManholeSewer
-        sys.Elements.AddElement(ms)
-        ms.ApplyDefaults()
+        Dim ms As QUALEZASystem.ManholeSewer = Networks.AddPair(sys, parent, (1 + n).ToString & ".25", (104 + n * 2).ToString & ".5", (100 + n).ToString, (200 + n * 25).ToString)
         ms.Name = "Pair " & ms.ManholeNumber
         ms.Notes = "sewer " & ms.SewerNumber
         ms.Sewer_ElevType = QUALEZASystem.ManholeSewer.ElevDatum.Crown
-        ms.Sewer_Type = If(n = 2, UDSMathStructures.SewerType.BOX, UDSMathStructures.SewerType.CIRCULAR)
-        ms.Manhole_Zu = (104 + n * 2).ToString & ".5"
-        ms.Basin_A = (1 + n).ToString & ".25"
-        ms.Basin_C = "0.6"
-        ms.Basin_C5 = "0.4"
+        ' Set before the rise and span: a box's rise and span are entered in feet.
+        If n = 2 Then ms.Sewer_Type = UDSMathStructures.SewerType.BOX
         ms.Basin_Lo = (90 + n * 10).ToString
-        ms.Basin_So = "2"
         ms.Basin_Lf = (300 + n).ToString
         ms.Basin_Vf = "2.5"
         ms.Sewer_Qtotal = n.ToString & ".5"
         ms.Sewer_Qlocal = "0.75"
-        ms.Sewer_Ls = (200 + n * 25).ToString
-        ms.Sewer_Ss = "0.5"
-        ms.Sewer_N = "0.013"
-        ms.Sewer_Kb = "0.05"
-        ms.Sewer_Km = "0.25"
         ms.Sewer_Rise = If(n = 2, "3", "24")
         ms.Sewer_Span = If(n = 2, "4", "24")
-        ms.Sewer_Zu = (100 + n).ToString
-        ms.ParentConnectPoint = parent.ChildConnectPoint
+        ' Joining the parent has given the pair the parent's child point as its own parent point.
         ms.ChildConnectPoint = New PointF(x, y)
-        ms.Parent = parent
-        parent.Children.AddElement(ms)
         Return ms
     End Function
 
     ' The outfall with a main line of two pairs, a branch and a box sewer, every setting of the
     ' system filled in, and two background images (one drawn, one switched off).
     Private Shared Function BuildNetwork() As QUALEZASystem
-        Dim sys As New QUALEZASystem
-        sys.is_loading = True
+        Dim sys As QUALEZASystem = Networks.NewSystem(returnPeriod:="10")
         sys.Name = "Round Trip"
         sys.Description = "four pairs under one outfall"
-        sys.retPd = "10"
-        sys.IForm_P1 = "1.5"
         sys.HGL_o = "98.5"
         sys.Dmin = "18"
         sys.ZENDELIXTc = QUALEZASystem.YesNo.Yes
         sys.BackgroundColor = Color.FromArgb(255, 240, 230, 200)
         sys.ScaleMultiplier = 1.5F
         sys.PanFactor = New PointF(3, 4)
-        Dim outfall As New QUALEZASystem.ManholeSewer
-        sys.Elements.AddElement(outfall)
-        outfall.ApplyDefaults()
-        outfall.SewerNumber = 0
-        outfall.ManholeNumber = 0
+        Dim outfall As QUALEZASystem.ManholeSewer = Networks.AddOutfall(sys, withSystemDefaults:=True)
         outfall.Name = "Outfall"
-        outfall.Manhole_Zu = "100"
         outfall.ParentConnectPoint = New PointF(60, 300)
         outfall.ChildConnectPoint = New PointF(100, 300)
         Dim main1 As QUALEZASystem.ManholeSewer = AddPair(sys, outfall, 1, 200, 300)

@@ -32,24 +32,17 @@ Public Class MainWindowTests
 
     ' The outfall and one sewer of each shape under it.
     Private Shared Function SmallNetwork() As QUALEZASystem
-        Dim sys As New QUALEZASystem
-        sys.is_loading = True
+        ' No rainfall and no ground elevation: every input stays empty, as a drawn pair's are.
+        Dim sys As QUALEZASystem = Networks.NewSystem(returnPeriod:="", oneHourDepth:="")
         sys.Name = "Printed"
-        Dim outfall As New QUALEZASystem.ManholeSewer
-        sys.Elements.AddElement(outfall)
-        outfall.ApplyDefaults()
-        outfall.SewerNumber = 0
-        outfall.ManholeNumber = 0
+        Dim outfall As QUALEZASystem.ManholeSewer = Networks.AddOutfall(sys, ground:="", withSystemDefaults:=True)
         outfall.ParentConnectPoint = New PointF(10, 50)
         outfall.ChildConnectPoint = New PointF(40, 50)
         Dim Shapes() As UDSMathStructures.SewerType = {UDSMathStructures.SewerType.CIRCULAR, UDSMathStructures.SewerType.BOX, UDSMathStructures.SewerType.ELLIPSE}
         For n As Integer = 1 To 3
-            Dim ms As New QUALEZASystem.ManholeSewer
-            sys.Elements.AddElement(ms)
+            Dim ms As QUALEZASystem.ManholeSewer = Networks.AddSewer(sys, outfall.ChildConnectPoint, New PointF(40 + 30 * n, 50 + 10 * n))
             ms.ApplyDefaults()
             ms.Sewer_Type = Shapes(n - 1)
-            ms.ParentConnectPoint = outfall.ChildConnectPoint
-            ms.ChildConnectPoint = New PointF(40 + 30 * n, 50 + 10 * n)
             ms.Parent = outfall
             outfall.Children.AddElement(ms)
         Next

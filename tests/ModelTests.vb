@@ -4,55 +4,21 @@ Imports TELRORIA
 <Collection("UDSMath211")>
 Public Class ModelTests
 
+    ' A pair of the shared inputs, named.
     Private Shared Function Pair(ByVal sys As QUALEZASystem, ByVal parent As QUALEZASystem.ManholeSewer, ByVal name As String, ByVal area As String, ByVal ground As String, ByVal invert As String) As QUALEZASystem.ManholeSewer
-        Dim ms As New QUALEZASystem.ManholeSewer
-        sys.Elements.AddElement(ms)
-        ms.ApplyDefaults()
+        Dim ms As QUALEZASystem.ManholeSewer = Networks.AddPair(sys, parent, area, ground, invert)
         ' Drawing a new pair reads its numbers, which gives it the next free ones.
         Assert.Equal(ms.ManholeNumber, ms.SewerNumber)
         ms.Name = name
-        ms.Sewer_Type = UDSMathStructures.SewerType.CIRCULAR
-        ms.Manhole_Zu = ground
-        ms.Basin_A = area
-        ms.Basin_C = "0.6"
-        ms.Basin_C5 = "0.4"
-        ms.Basin_Lo = "100"
-        ms.Basin_So = "2"
-        ms.Basin_Lf = "300"
-        ms.Basin_Vf = "2"
-        ms.Sewer_Ls = "200"
-        ms.Sewer_Ss = "0.5"
-        ms.Sewer_N = "0.013"
-        ms.Sewer_Kb = "0.05"
-        ms.Sewer_Km = "0.25"
-        ms.Sewer_Zu = invert
-        ms.Parent = parent
-        parent.Children.AddElement(ms)
         Return ms
     End Function
 
     ' The outfall (sewer 0) with a main sewer and two branches into it; returns the 6 acre branch.
     Private Shared Function BuildNetwork(ByVal sys As QUALEZASystem) As QUALEZASystem.ManholeSewer
-        sys.is_loading = True
-        sys.retPd = "5"
-        sys.IForm_P1 = "1.5"
-        Dim outfall As New QUALEZASystem.ManholeSewer
-        sys.Elements.AddElement(outfall)
-        outfall.SewerNumber = 0
-        outfall.ManholeNumber = 0
-        outfall.Manhole_Zu = "100"
-        Dim main As QUALEZASystem.ManholeSewer = Pair(sys, outfall, "Main", "2", "101", "92")
+        Networks.WithRainfall(sys)
+        Dim main As QUALEZASystem.ManholeSewer = Pair(sys, Networks.AddOutfall(sys), "Main", "2", "101", "92")
         Pair(sys, main, "East", "3", "102", "93.2")
         Return Pair(sys, main, "Leaf", "6", "103", "93.5")
-    End Function
-
-    ' The main window as Startup.Main shows it, holding the network in its own new system.
-    Private Shared Function MainWindow(ByRef sys As QUALEZASystem) As Form
-        Dim MainForm As Form = CType(Activator.CreateInstance(Reflection.Assembly.Load("QUALEZA2009").GetType("TELRORIA.frmVIS")), Form)
-        MainForm.Show()
-        Application.DoEvents()
-        sys = CType(MainForm.GetType.GetField("CurrentSystem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(MainForm), QUALEZASystem)
-        Return MainForm
     End Function
 
     ' What ModelMenuClick does with the chosen Run Model item before the model's own dialog.
@@ -70,8 +36,9 @@ Public Class ModelTests
 
     <Fact>
     Public Sub NetworkWithAnErrorAnswersInTheValidationPanel()
-        Dim Sys As QUALEZASystem = Nothing
-        Dim MainForm As Form = MainWindow(Sys)
+        ' The main window as Startup.Main shows it, holding the network in its own new system.
+        Dim MainForm As Form = Networks.MainWindow()
+        Dim Sys As QUALEZASystem = Networks.CurrentSystem(MainForm)
         Try
             BuildNetwork(Sys)
             Sys.IForm_P1 = "0"
@@ -86,8 +53,8 @@ Public Class ModelTests
 
     <Fact>
     Public Sub ValidatedNetworkRunsAndItsReportHoldsEverySectionWithTheResults()
-        Dim Sys As QUALEZASystem = Nothing
-        Dim MainForm As Form = MainWindow(Sys)
+        Dim MainForm As Form = Networks.MainWindow()
+        Dim Sys As QUALEZASystem = Networks.CurrentSystem(MainForm)
         Dim File As String = IO.Path.Combine(IO.Path.GetTempPath, "modeltests_" & Guid.NewGuid.ToString("N") & ".html")
         Try
             Dim Leaf As QUALEZASystem.ManholeSewer = BuildNetwork(Sys)
@@ -153,6 +120,22 @@ Public Class ModelTests
         Sys.revertModelResults(False, True)
         Assert.Equal("0.00", Leaf.Sewer_Rise)
         Assert.Equal("0.00", Leaf.Sewer_Span)
+    End Sub
+
+    <Fact>
+    Public Sub AdvancedModelOptionsDialogChoiceIsKept()
+        Dim Kept() As Boolean = QUALEZA_Constants.ModelOptsArray
+        Try
+            Using Dialog As New Adv_Model_options
+                Dialog.Import(Kept)
+                Dim Chosen() As Boolean = Dialog.Export()
+                Chosen(QUALEZA_Constants.rpt_option_index.NoReport) = True
+                QUALEZA_Constants.ModelOptsArray = Chosen
+            End Using
+            Assert.True(QUALEZA_Constants.ManageModelOpts(QUALEZA_Constants.rpt_option_index.NoReport))
+        Finally
+            QUALEZA_Constants.ModelOptsArray = Kept
+        End Try
     End Sub
 
 End Class

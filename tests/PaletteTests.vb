@@ -8,19 +8,13 @@ Public Class PaletteTests
     ' The main window as Startup shows it. is_loading keeps the first sewer from asking about the
     ' outfall.
     Private Shared Function MainWindow() As Form
-        Dim MainForm As Form = CType(Activator.CreateInstance(Reflection.Assembly.Load("QUALEZA2009").GetType("TELRORIA.frmVIS")), Form)
-        MainForm.Show()
-        Application.DoEvents()
-        Shown(MainForm).is_loading = True
+        Dim MainForm As Form = Networks.MainWindow()
+        Networks.CurrentSystem(MainForm).is_loading = True
         Return MainForm
     End Function
 
-    Private Shared Function Shown(ByVal MainForm As Form) As QUALEZASystem
-        Return CType(MainForm.GetType.GetField("CurrentSystem", Hidden).GetValue(MainForm), QUALEZASystem)
-    End Function
-
     Private Shared Function Elements(ByVal MainForm As Form) As List(Of QUALEZASystem.ManholeSewer)
-        Return Shown(MainForm).Elements.Values.Cast(Of QUALEZASystem.ManholeSewer).ToList
+        Return Networks.CurrentSystem(MainForm).Elements.Values.Cast(Of QUALEZASystem.ManholeSewer).ToList
     End Function
 
     ' What the left button sends the palette, in its pixels.
@@ -129,25 +123,16 @@ Public Class PaletteTests
         End Try
     End Sub
 
+    ' A new system with no rainfall yet.
     Private Shared Function NewSystem() As QUALEZASystem
-        Dim Sys As New QUALEZASystem
-        Sys.is_loading = True
-        Return Sys
-    End Function
-
-    Private Shared Function AddSewer(ByVal Sys As QUALEZASystem, ByVal Parent As PointF, ByVal Child As PointF) As QUALEZASystem.ManholeSewer
-        Dim Sewer As New QUALEZASystem.ManholeSewer
-        Sys.Elements.AddElement(Sewer)
-        Sewer.ParentConnectPoint = Parent
-        Sewer.ChildConnectPoint = Child
-        Return Sewer
+        Return Networks.NewSystem(returnPeriod:="", oneHourDepth:="")
     End Function
 
     <Fact>
     Public Sub ClickTargetPrefersTheNearestHitAndCanAskOnlyForChildPoints()
         Dim Sys As QUALEZASystem = NewSystem()
-        Dim A As QUALEZASystem.ManholeSewer = AddSewer(Sys, New PointF(0, 0), New PointF(100, 0))
-        Dim B As QUALEZASystem.ManholeSewer = AddSewer(Sys, New PointF(-100, 50), New PointF(-4, 3))
+        Dim A As QUALEZASystem.ManholeSewer = Networks.AddSewer(Sys, New PointF(0, 0), New PointF(100, 0))
+        Dim B As QUALEZASystem.ManholeSewer = Networks.AddSewer(Sys, New PointF(-100, 50), New PointF(-4, 3))
 
         Assert.Equal(ClickTarget.ClickPoints.Body, Sys.GetClickTarget(New PointF(50, 5)).TargetPoint)
         Assert.Equal(ClickTarget.ClickPoints.None, Sys.GetClickTarget(New PointF(50, 30)).TargetPoint)
@@ -166,9 +151,9 @@ Public Class PaletteTests
     <Fact>
     Public Sub DisconnectingAMiddleSewerCutsItsParentAndChildLinks()
         Dim Sys As QUALEZASystem = NewSystem()
-        Dim Outfall As QUALEZASystem.ManholeSewer = AddSewer(Sys, New PointF(0, 0), New PointF(100, 0))
-        Dim Middle As QUALEZASystem.ManholeSewer = AddSewer(Sys, New PointF(100, 0), New PointF(200, 0))
-        Dim Upstream As QUALEZASystem.ManholeSewer = AddSewer(Sys, New PointF(200, 0), New PointF(300, 0))
+        Dim Outfall As QUALEZASystem.ManholeSewer = Networks.AddSewer(Sys, New PointF(0, 0), New PointF(100, 0))
+        Dim Middle As QUALEZASystem.ManholeSewer = Networks.AddSewer(Sys, New PointF(100, 0), New PointF(200, 0))
+        Dim Upstream As QUALEZASystem.ManholeSewer = Networks.AddSewer(Sys, New PointF(200, 0), New PointF(300, 0))
         Sys.RefreshConnections()
         Assert.Same(Middle, Upstream.Parent)
 
@@ -183,9 +168,9 @@ Public Class PaletteTests
     <Fact>
     Public Sub CutSewersArePastedWithTheirBoundsCornerAtThePoint()
         Dim Sys As QUALEZASystem = NewSystem()
-        Dim Kept As QUALEZASystem.ManholeSewer = AddSewer(Sys, New PointF(0, 0), New PointF(10, 0))
-        Dim Lower As QUALEZASystem.ManholeSewer = AddSewer(Sys, New PointF(100, 50), New PointF(150, 80))
-        Dim Upper As QUALEZASystem.ManholeSewer = AddSewer(Sys, New PointF(150, 80), New PointF(120, 20))
+        Dim Kept As QUALEZASystem.ManholeSewer = Networks.AddSewer(Sys, New PointF(0, 0), New PointF(10, 0))
+        Dim Lower As QUALEZASystem.ManholeSewer = Networks.AddSewer(Sys, New PointF(100, 50), New PointF(150, 80))
+        Dim Upper As QUALEZASystem.ManholeSewer = Networks.AddSewer(Sys, New PointF(150, 80), New PointF(120, 20))
         Sys.RefreshConnections()
         Lower.Selected = True
         Upper.Selected = True

@@ -8,12 +8,8 @@ Public Class StartupTests
     ''' </summary>
     <Fact>
     Public Sub MainWindowStartsWithNewQUALEZASystemAndManholeSewerTool()
-        Dim VisType As Type = Reflection.Assembly.Load("QUALEZA2009").GetType("TELRORIA.frmVIS")
-        Dim MainForm As Form = CType(Activator.CreateInstance(VisType), Form)
+        Dim MainForm As Form = Networks.MainWindow()
         Try
-            MainForm.Show()
-            Application.DoEvents()
-
             Dim Grid As OpenPGrid.OpenPGrid = CType(MainForm.Controls.Find("pgProperties", True)(0), OpenPGrid.OpenPGrid)
             Dim NewSystem As TELRORIA.FSASystem = CType(Grid.selectedItem, TELRORIA.FSASystem)
             Assert.Equal("QUALEZASystem", NewSystem.GetType.Name)

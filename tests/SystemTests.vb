@@ -3,52 +3,20 @@ Imports TELRORIA
 
 Public Class SystemTests
 
-    ' A new system with the return period and rainfall depth a user enters first. is_loading keeps
-    ' the first element from asking about the outfall.
-    Private Shared Function NewSystem() As QUALEZASystem
-        Dim sys As New QUALEZASystem
-        sys.is_loading = True
-        sys.retPd = "5"
-        sys.IForm_P1 = "1.5"
-        Return sys
-    End Function
-
+    ' A pair of the shared inputs with no bend or manhole loss, named by its numbers.
     Private Shared Function AddPair(ByVal sys As QUALEZASystem, ByVal parent As QUALEZASystem.ManholeSewer) As QUALEZASystem.ManholeSewer
-        Dim ms As New QUALEZASystem.ManholeSewer
-        sys.Elements.AddElement(ms)
-        ms.ApplyDefaults()
+        Dim ms As QUALEZASystem.ManholeSewer = Networks.AddPair(sys, parent, "2", "105", "100")
         ms.Name = ""
-        ms.Sewer_Type = UDSMathStructures.SewerType.CIRCULAR
-        ms.Manhole_Zu = "105"
-        ms.Basin_A = "2"
-        ms.Basin_C = "0.6"
-        ms.Basin_C5 = "0.4"
-        ms.Basin_Lo = "100"
-        ms.Basin_So = "2"
-        ms.Basin_Lf = "300"
-        ms.Basin_Vf = "2"
-        ms.Sewer_Ls = "200"
-        ms.Sewer_Ss = "0.5"
-        ms.Sewer_N = "0.013"
         ms.Sewer_Kb = "0"
         ms.Sewer_Km = "0"
-        ms.Sewer_Zu = "100"
-        If parent IsNot Nothing Then
-            ms.Parent = parent
-            parent.Children.AddElement(ms)
-        End If
         Return ms
     End Function
 
     ' The outfall (sewer 0) with a main line of two pairs and a branch.
     Private Shared Function BuildNetwork(ByRef branch As QUALEZASystem.ManholeSewer) As QUALEZASystem
-        Dim sys As QUALEZASystem = NewSystem()
-        Dim outfall As New QUALEZASystem.ManholeSewer
-        sys.Elements.AddElement(outfall)
-        outfall.SewerNumber = 0
-        outfall.ManholeNumber = 0
+        Dim sys As QUALEZASystem = Networks.NewSystem()
+        Dim outfall As QUALEZASystem.ManholeSewer = Networks.AddOutfall(sys)
         outfall.Name = ""
-        outfall.Manhole_Zu = "100"
         Dim main1 As QUALEZASystem.ManholeSewer = AddPair(sys, outfall)
         AddPair(sys, main1)
         branch = AddPair(sys, main1)
@@ -82,19 +50,10 @@ Public Class SystemTests
 
     <Fact>
     Public Sub RefreshConnectionsSnapsChildWithinEightUnits()
-        Dim sys As QUALEZASystem = NewSystem()
-        Dim outfall As New QUALEZASystem.ManholeSewer
-        Dim near As New QUALEZASystem.ManholeSewer
-        Dim far As New QUALEZASystem.ManholeSewer
-        sys.Elements.AddElement(outfall)
-        sys.Elements.AddElement(near)
-        sys.Elements.AddElement(far)
-        outfall.ParentConnectPoint = New PointF(0, 0)
-        outfall.ChildConnectPoint = New PointF(50, 0)
-        near.ParentConnectPoint = New PointF(58, 0)
-        near.ChildConnectPoint = New PointF(150, 0)
-        far.ParentConnectPoint = New PointF(50, 9)
-        far.ChildConnectPoint = New PointF(50, 200)
+        Dim sys As QUALEZASystem = Networks.NewSystem()
+        Dim outfall As QUALEZASystem.ManholeSewer = Networks.AddSewer(sys, New PointF(0, 0), New PointF(50, 0))
+        Dim near As QUALEZASystem.ManholeSewer = Networks.AddSewer(sys, New PointF(58, 0), New PointF(150, 0))
+        Dim far As QUALEZASystem.ManholeSewer = Networks.AddSewer(sys, New PointF(50, 9), New PointF(50, 200))
 
         sys.RefreshConnections()
 
@@ -107,15 +66,9 @@ Public Class SystemTests
 
     <Fact>
     Public Sub RefreshConnectionsThrowsForLoop()
-        Dim sys As QUALEZASystem = NewSystem()
-        Dim a As New QUALEZASystem.ManholeSewer
-        Dim b As New QUALEZASystem.ManholeSewer
-        sys.Elements.AddElement(a)
-        sys.Elements.AddElement(b)
-        a.ParentConnectPoint = New PointF(0, 0)
-        a.ChildConnectPoint = New PointF(100, 0)
-        b.ParentConnectPoint = New PointF(102, 0)
-        b.ChildConnectPoint = New PointF(3, 0)
+        Dim sys As QUALEZASystem = Networks.NewSystem()
+        Networks.AddSewer(sys, New PointF(0, 0), New PointF(100, 0))
+        Networks.AddSewer(sys, New PointF(102, 0), New PointF(3, 0))
 
         Assert.Throws(Of FSASystem.ElementLoopException)(Sub() sys.RefreshConnections())
     End Sub

@@ -36,22 +36,12 @@ Public Class ToolsTests
     ''' </summary>
     <Fact>
     Public Sub ToolsMenuShowsSeparatorAndPanZoomToFitFitsTheNetwork()
-        Dim VisType As Type = Reflection.Assembly.Load("QUALEZA2009").GetType("TELRORIA.frmVIS")
-        Dim MainForm As Form = CType(Activator.CreateInstance(VisType), Form)
+        Dim MainForm As Form = Networks.MainWindow()
         Try
-            MainForm.Show()
-            Application.DoEvents()
-            Dim SystemField As Reflection.FieldInfo = VisType.GetField("CurrentSystem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-            Dim Sys As QUALEZASystem = CType(SystemField.GetValue(MainForm), QUALEZASystem)
+            Dim Sys As QUALEZASystem = Networks.CurrentSystem(MainForm)
             Sys.is_loading = True
-            Dim Outfall As New QUALEZASystem.ManholeSewer
-            Dim Upstream As New QUALEZASystem.ManholeSewer
-            Sys.Elements.AddElement(Outfall)
-            Sys.Elements.AddElement(Upstream)
-            Outfall.ParentConnectPoint = New PointF(100, 100)
-            Outfall.ChildConnectPoint = New PointF(300, 100)
-            Upstream.ParentConnectPoint = New PointF(300, 100)
-            Upstream.ChildConnectPoint = New PointF(500, 1100)
+            Networks.AddSewer(Sys, New PointF(100, 100), New PointF(300, 100))
+            Networks.AddSewer(Sys, New PointF(300, 100), New PointF(500, 1100))
 
             Dim ToolsMenu As MenuItem = MainForm.Menu.MenuItems.Cast(Of MenuItem).First(Function(Item) Item.Text = "Tools")
             ToolsMenu.GetType.GetMethod("OnPopup", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ToolsMenu, New Object() {EventArgs.Empty})
@@ -60,7 +50,7 @@ Public Class ToolsTests
             Assert.Equal("Reset Selected Sewer Names", Texts(Texts.IndexOf("List Validation Errors") + 2))
 
             ToolsMenu.MenuItems.Cast(Of MenuItem).First(Function(Item) Item.Text = "Pan/Zoom to Fit").PerformClick()
-            Assert.Same(Sys, SystemField.GetValue(MainForm))
+            Assert.Same(Sys, Networks.CurrentSystem(MainForm))
             Dim Bounds As RectangleF = Sys.GetBounds(False)
             Assert.Equal(Screen.PrimaryScreen.WorkingArea.Height * 0.75, Math.Max(Bounds.Width, Bounds.Height) * Sys.ScaleMultiplier, 1)
         Finally
