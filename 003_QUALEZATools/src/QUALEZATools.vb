@@ -358,7 +358,7 @@ Public Class QUALEZATools
                     ' The file is opened with its associated program, but only if make_HTML
                     ' actually produced it.
                     If IO.File.Exists(docs) Then
-                        Process.Start(docs)
+                        TELRORIA.OpenDocument(docs)
                     End If
                 End If
             End If

@@ -256,10 +256,10 @@ Public Class frmElevations2
         Try
             Dim path As String = Application.StartupPath
             path = path & "\Manual.pdf"
-            ' The manual is expected next to the executable. Process.Start opens it with the
-            ' viewer associated with PDF files.
+            ' The manual is expected next to the executable. The desktop's opener opens it with
+            ' the viewer associated with PDF files.
             If IO.File.Exists(path) Then
-                System.Diagnostics.Process.Start(path)
+                TELRORIA.OpenDocument(path)
             Else
                 MsgBox("Could Not Find " & path)
             End If

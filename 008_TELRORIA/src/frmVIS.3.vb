@@ -307,7 +307,7 @@ FoundError:
             HelpFile = HelpFile & "\Manual.pdf"
 
             If File.Exists(HelpFile) Then
-                Process.Start(HelpFile)
+                OpenDocument(HelpFile)
             Else
                 MsgBox("Could Not Find " & HelpFile)
             End If

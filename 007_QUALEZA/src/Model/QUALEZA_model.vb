@@ -220,9 +220,9 @@ Public Class QUALEZA_model
                     ChangeStateDialog(90, "Launching Web Browser...")
                     ChangeLedColor(TELRORIA.LightStates.Green)
                     If IO.File.Exists(fname) Then
-                        ' Process.Start on a file path opens it with the program associated with
+                        ' The desktop's opener opens the report with the program associated with
                         ' its extension.
-                        Diagnostics.Process.Start(fname)
+                        TELRORIA.OpenDocument(fname)
                     Else
                         ' An empty file name reaches here because the existence check fails first,
                         ' and it gets its own message.
