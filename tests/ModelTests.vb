@@ -34,6 +34,11 @@ Public Class ModelTests
         Return CType(MainForm.Controls.Find("lstValidate", True)(0), ListBox).Items.Cast(Of Object).Select(Function(i) i.ToString).ToList
     End Function
 
+    ' A written report page's title, headings and contents links, in order (each up to its first colon).
+    Private Shared Function Outline(ByVal File As String) As String
+        Return String.Join("|", Text.RegularExpressions.Regex.Matches(IO.File.ReadAllText(File), "(?<=<h1>|<h2>|<a href="")[^<"":]*").Cast(Of Text.RegularExpressions.Match).Select(Function(m) m.Value))
+    End Function
+
     <Fact>
     Public Sub NetworkWithAnErrorAnswersInTheValidationPanel()
         ' The main window as Startup.Main shows it, holding the network in its own new system.
@@ -135,6 +140,45 @@ Public Class ModelTests
             Assert.True(QUALEZA_Constants.ManageModelOpts(QUALEZA_Constants.rpt_option_index.NoReport))
         Finally
             QUALEZA_Constants.ModelOptsArray = Kept
+        End Try
+    End Sub
+
+    ' Only Report Sub Basin Information ticked (with its Manhole Information box), as the dialog exports it.
+    <Fact>
+    Public Sub ReportHoldsOnlyTheChosenSections()
+        Dim Kept() As Boolean = QUALEZA_Constants.ModelOptsArray
+        Dim File As String = IO.Path.Combine(IO.Path.GetTempPath, "modeltests_" & Guid.NewGuid.ToString("N") & ".html")
+        Try
+            Dim Sys As New QUALEZASystem
+            BuildNetwork(Sys)
+            QUALEZA_Constants.ModelOptsArray = {False, False, True, True, False, False, False, False, False, False, False, False, False}
+            Assert.True(New Model.QUALEZA_model().make_HTML(Sys, File))
+            Assert.Equal("QUALEZA Math Model Interface Results|QualeZa Results Summary|Contents|#documentTop|#systemInput|#manholeInput|System Input Summary|Manhole Input Summary", Outline(File))
+        Finally
+            QUALEZA_Constants.ModelOptsArray = Kept
+            IO.File.Delete(File)
+        End Try
+    End Sub
+
+    ' Multi-Page HTML with every box ticked: the manhole, sewer and summary sections on pages 1 to 3.
+    <Fact>
+    Public Sub MultiPageReportIsThreeLinkedPages()
+        Dim Kept() As Boolean = QUALEZA_Constants.ModelOptsArray
+        Dim Base As String = IO.Path.Combine(IO.Path.GetTempPath, "modeltests_" & Guid.NewGuid.ToString("N"))
+        Try
+            Dim Sys As New QUALEZASystem
+            BuildNetwork(Sys)
+            QUALEZA_Constants.ModelOptsArray = {False, True, True, True, True, True, True, True, True, True, True, True, True}
+            Assert.True(New Model.QUALEZA_model().make_HTML(Sys, Base & ".html"))
+            Dim Name As String = IO.Path.GetFileName(Base)
+            Assert.Equal("QUALEZA Math Model Interface Results|QualeZa Results Summary|Contents|#documentTop|#systemInput|#manholeInput|#manholeOutput|" & Name & "_2.html|" & Name & "_3.html|System Input Summary|Manhole Input Summary|Manhole Output Summary", Outline(Base & ".html"))
+            Assert.Equal("QUALEZA Math Model Interface Results|Contents|#sewerInput|#sewerFlow|#sewerSizing|Sewer Input Summary|Sewer Flow Summary|Sewer Sizing Summary", Outline(Base & "_2.html"))
+            Assert.Equal("QUALEZA Math Model Interface Results|Contents|#eglSummary|#excavationEstimate|Grade Line Summary|Excavation Estimate", Outline(Base & "_3.html"))
+        Finally
+            QUALEZA_Constants.ModelOptsArray = Kept
+            For Each Page As String In {".html", "_2.html", "_3.html"}
+                IO.File.Delete(Base & Page)
+            Next
         End Try
     End Sub
 

@@ -501,51 +501,80 @@ Public Class QUALEZA_model
             HTMLCode = HTMLCode & vbCrLf & "<!-- UDS2010:TABLES -->"
             stringWriter.GetStringBuilder.Replace("<!-- UDS2010:TABLES -->", HTMLCode)
 
-            insertTOCEntry("Manhole Input", "manholeInput", stringWriter)
-            HTMLCode = getManholeInput(tmpSystem, orderedKeys)
-            HTMLCode = HTMLCode & vbCrLf & "<!-- UDS2010:TABLES -->"
-            stringWriter.GetStringBuilder.Replace("<!-- UDS2010:TABLES -->", HTMLCode)
+            If QUALEZA_Constants.ManageModelOpts(QUALEZA_Constants.rpt_option_index.MNHLBasins) Or QUALEZA_Constants.ManageModelOpts(QUALEZA_Constants.rpt_option_index.MNHLElev) Then
+                insertTOCEntry("Manhole Input", "manholeInput", stringWriter)
+                HTMLCode = getManholeInput(tmpSystem, orderedKeys)
+                HTMLCode = HTMLCode & vbCrLf & "<!-- UDS2010:TABLES -->"
+                stringWriter.GetStringBuilder.Replace("<!-- UDS2010:TABLES -->", HTMLCode)
+            End If
 
-            insertTOCEntry("Manhole Output", "manholeOutput", stringWriter)
-            HTMLCode = getManholeOutput(tmpSystem, orderedKeys)
-            HTMLCode = HTMLCode & vbCrLf & "<!-- UDS2010:TABLES -->"
-            stringWriter.GetStringBuilder.Replace("<!-- UDS2010:TABLES -->", HTMLCode)
+            If QUALEZA_Constants.ManageModelOpts(QUALEZA_Constants.rpt_option_index.MNHLHydro) Then
+                insertTOCEntry("Manhole Output", "manholeOutput", stringWriter)
+                HTMLCode = getManholeOutput(tmpSystem, orderedKeys)
+                HTMLCode = HTMLCode & vbCrLf & "<!-- UDS2010:TABLES -->"
+                stringWriter.GetStringBuilder.Replace("<!-- UDS2010:TABLES -->", HTMLCode)
+            End If
 
-            insertTOCEntry("Sewer Input", "sewerInput", stringWriter)
-            HTMLCode = getSewerInput(tmpSystem, orderedKeys)
-            HTMLCode = HTMLCode & vbCrLf & "<!-- UDS2010:TABLES -->"
-            stringWriter.GetStringBuilder.Replace("<!-- UDS2010:TABLES -->", HTMLCode)
+            ' With Multi-Page HTML (flag 1) the sewer and the summary sections go to pages 2 and 3, each
+            ' from the template with the title, written beside the first with the page number added to
+            ' the name and linked from its contents.
+            Dim lastPage As Integer = If(QUALEZA_Constants.ModelOptsArray(1), 2, 0)
+            Dim pages() As IO.StringWriter = {stringWriter, stringWriter, stringWriter}
+            Dim pageNames() As String = {filename, Nothing, Nothing}
+            For page As Integer = 1 To lastPage
+                pageNames(page) = IO.Path.ChangeExtension(filename, Nothing) & "_" & (page + 1) & IO.Path.GetExtension(filename)
+                pages(page) = loadTemplate(System.Windows.Forms.Application.StartupPath & "/template.html")
+                pages(page).GetStringBuilder.Replace("<!-- UDS2010:DOCTITLE -->", getHTMLTitle(tmpSystem, orderedKeys))
+                stringWriter.GetStringBuilder.Replace("<!-- UDS2010:TOC -->", "<a href=""" & IO.Path.GetFileName(pageNames(page)) & """>Pg. " & (page + 1) & "</a><br/>" & vbCrLf & "<!-- UDS2010:TOC -->")
+            Next
 
-            insertTOCEntry("Sewer Flow", "sewerFlow", stringWriter)
-            HTMLCode = getSewerFlow(tmpSystem, orderedKeys)
-            HTMLCode = HTMLCode & vbCrLf & "<!-- UDS2010:TABLES -->"
-            stringWriter.GetStringBuilder.Replace("<!-- UDS2010:TABLES -->", HTMLCode)
+            If QUALEZA_Constants.ManageModelOpts(QUALEZA_Constants.rpt_option_index.SWRSElev) Then
+                insertTOCEntry("Sewer Input", "sewerInput", pages(1))
+                HTMLCode = getSewerInput(tmpSystem, orderedKeys)
+                HTMLCode = HTMLCode & vbCrLf & "<!-- UDS2010:TABLES -->"
+                pages(1).GetStringBuilder.Replace("<!-- UDS2010:TABLES -->", HTMLCode)
+            End If
 
-            insertTOCEntry("Sewer Sizing", "sewerSizing", stringWriter)
-            HTMLCode = getSewerSizing(tmpSystem, orderedKeys)
-            HTMLCode = HTMLCode & vbCrLf & "<!-- UDS2010:TABLES -->"
-            stringWriter.GetStringBuilder.Replace("<!-- UDS2010:TABLES -->", HTMLCode)
+            If QUALEZA_Constants.ManageModelOpts(QUALEZA_Constants.rpt_option_index.SWRSFlow) Then
+                insertTOCEntry("Sewer Flow", "sewerFlow", pages(1))
+                HTMLCode = getSewerFlow(tmpSystem, orderedKeys)
+                HTMLCode = HTMLCode & vbCrLf & "<!-- UDS2010:TABLES -->"
+                pages(1).GetStringBuilder.Replace("<!-- UDS2010:TABLES -->", HTMLCode)
+            End If
 
-            insertTOCEntry("EGL/HGL Summary", "eglSummary", stringWriter)
-            HTMLCode = getEGLData(tmpSystem, orderedKeys)
-            HTMLCode = HTMLCode & vbCrLf & "<!-- UDS2010:TABLES -->"
-            stringWriter.GetStringBuilder.Replace("<!-- UDS2010:TABLES -->", HTMLCode)
+            If QUALEZA_Constants.ManageModelOpts(QUALEZA_Constants.rpt_option_index.SWRSDims) Then
+                insertTOCEntry("Sewer Sizing", "sewerSizing", pages(1))
+                HTMLCode = getSewerSizing(tmpSystem, orderedKeys)
+                HTMLCode = HTMLCode & vbCrLf & "<!-- UDS2010:TABLES -->"
+                pages(1).GetStringBuilder.Replace("<!-- UDS2010:TABLES -->", HTMLCode)
+            End If
 
-            insertTOCEntry("Excavation Estimate", "excavationEstimate", stringWriter)
-            HTMLCode = getExcavationData(tmpSystem, orderedKeys)
-            HTMLCode = HTMLCode & vbCrLf & "<!-- UDS2010:TABLES -->"
-            stringWriter.GetStringBuilder.Replace("<!-- UDS2010:TABLES -->", HTMLCode)
+            If QUALEZA_Constants.ManageModelOpts(QUALEZA_Constants.rpt_option_index.SUMHGL) Or QUALEZA_Constants.ManageModelOpts(QUALEZA_Constants.rpt_option_index.SUMEGL) Then
+                insertTOCEntry("EGL/HGL Summary", "eglSummary", pages(2))
+                HTMLCode = getEGLData(tmpSystem, orderedKeys)
+                HTMLCode = HTMLCode & vbCrLf & "<!-- UDS2010:TABLES -->"
+                pages(2).GetStringBuilder.Replace("<!-- UDS2010:TABLES -->", HTMLCode)
+            End If
+
+            If QUALEZA_Constants.ManageModelOpts(QUALEZA_Constants.rpt_option_index.SUMEXINFO) Then
+                insertTOCEntry("Excavation Estimate", "excavationEstimate", pages(2))
+                HTMLCode = getExcavationData(tmpSystem, orderedKeys)
+                HTMLCode = HTMLCode & vbCrLf & "<!-- UDS2010:TABLES -->"
+                pages(2).GetStringBuilder.Replace("<!-- UDS2010:TABLES -->", HTMLCode)
+            End If
 
 
-            'Write the File
-            fileWriter = New FileStream(filename, FileMode.Create)
-            streamWriter = New StreamWriter(fileWriter)
-            streamWriter.Write(stringWriter.ToString)
-            streamWriter.Flush()
-            ' StreamWriter.Close also closes the FileStream. Clearing the reference keeps the
-            ' Finally from closing it a second time, so the Finally only acts when writing threw.
-            streamWriter.Close()
-            streamWriter = Nothing
+            'Write the File (each page)
+            For page As Integer = 0 To lastPage
+                fileWriter = New FileStream(pageNames(page), FileMode.Create)
+                streamWriter = New StreamWriter(fileWriter)
+                streamWriter.Write(pages(page).ToString)
+                streamWriter.Flush()
+                ' StreamWriter.Close also closes the FileStream. Clearing the reference keeps the
+                ' Finally from closing it a second time, so the Finally only acts when writing threw.
+                streamWriter.Close()
+                streamWriter = Nothing
+            Next
             Return True
 
         Finally
