@@ -159,6 +159,36 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub PrintLayoutShowsTheElementsAtTheRightAndBottomOfTheDrawing()
+        ' The main window's own system: a sewer at the drawing's top left and one at its bottom right.
+        Dim MainForm As Form = Networks.MainWindow()
+        Try
+            Dim Sys As QUALEZASystem = Networks.CurrentSystem(MainForm)
+            Sys.is_loading = True
+            Networks.AddSewer(Sys, New PointF(0, 0), New PointF(10, 10))
+            Networks.AddSewer(Sys, New PointF(90, 90), New PointF(100, 100))
+            ' Previewed as Print Layout does, on a page whose 200x200 margin area gives scale 2: the
+            ' bottom right sewer lands from (230, 230) to (250, 250), in the page's last third.
+            Dim Layout As PrintDocument = CType(MainForm.GetType.GetProperty("pdLayout", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(MainForm), PrintDocument)
+            Layout.DefaultPageSettings.PaperSize = New PaperSize("Small", 300, 300)
+            Layout.DefaultPageSettings.Margins = New Margins(50, 50, 50, 50)
+            Dim Preview As New PreviewPrintController
+            Layout.PrintController = Preview
+            Layout.Print()
+            Dim Page As Bitmap = CType(Preview.GetPreviewPageInfo(0).Image, Bitmap)
+            Dim Inked As Boolean = False
+            For x As Integer = Page.Width * 2 \ 3 To Page.Width - 1
+                For y As Integer = Page.Height * 2 \ 3 To Page.Height - 1
+                    If Page.GetPixel(x, y).GetBrightness < 0.5 Then Inked = True
+                Next
+            Next
+            Assert.True(Inked)
+        Finally
+            MainForm.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub BackgroundImagesAreKeyedAndDrawnUnderTheNetworkWhenShown()
         Dim sys As QUALEZASystem = SmallNetwork()
         sys.BackgroundColor = Color.White

@@ -885,11 +885,11 @@ Partial Friend Class frmVIS
             End If
             OldPan = CurrentSystem.PanFactor
             ' The pan shifts the region's origin onto the margin corner. For X = 200, margin X =
-            ' 100 and scale 0.5, the pan X is 0. The bounds are then moved to (0,0) with their
-            ' size kept.
+            ' 100 and scale 0.5, the pan X is 0. The bounds then run from (0,0) to the margin's
+            ' right and bottom, so the visible area reaches the region's right and bottom.
             CurrentSystem.PanFactor = New PointF(FullRegion.X - (CSng(PrintBounds.X / CurrentSystem.ScaleMultiplier)), _
                                                  FullRegion.Y - (CSng(PrintBounds.Y / CurrentSystem.ScaleMultiplier)))
-            PrintBounds.Offset(0 - PrintBounds.Location.X, 0 - PrintBounds.Location.Y)
+            PrintBounds = New Rectangle(0, 0, PrintBounds.Right, PrintBounds.Bottom)
 
             CurrentSystem.Draw(e.Graphics, PrintBounds, False)
 
