@@ -58,4 +58,41 @@ Public Class ToolsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The Defaults Wizard saves a system's settings to the file chosen in its file dialog, and loading
+    ''' that file into another system sets them there and keeps its network.
+    ''' </summary>
+    <Fact>
+    Public Sub DefaultsWizardSavesSettingsAndLoadsThemIntoAnotherSystem()
+        Dim Path As String = IO.Path.Combine(IO.Path.GetTempPath, "wizard.fsd")
+        IO.File.Delete(Path)
+        Dim Source As QUALEZASystem = Networks.NewSystem()
+        Source.Cu = "0.35"
+        Source.Dmin = "24"
+        Dim Target As QUALEZASystem = Networks.NewSystem()
+        Dim Outfall As QUALEZASystem.ManholeSewer = Networks.AddOutfall(Target)
+        ' The file dialog ticks this timer in its modal loop: the path goes in its file name box.
+        Using Clock As New Timer With {.Interval = 100}
+            AddHandler Clock.Tick, Sub()
+                                       For Each Dialog As Form In Application.OpenForms.Cast(Of Form).Where(Function(Open) Open.Modal).ToList
+                                           Dialog.Controls.OfType(Of ComboBox).First(Function(Box) Box.DropDownStyle = ComboBoxStyle.DropDown).Text = Path
+                                           CType(Dialog.AcceptButton, Button).PerformClick()
+                                       Next
+                                   End Sub
+            Clock.Start()
+            For Each Run In {(Source, "Create Defaults File only", 2), (Target, "Load Defaults file and use to this system only", 1)}
+                Using Wizard As New QUALEZATools.frm_default_mgr
+                    Wizard.Import(Run.Item1)
+                    Wizard.Show()
+                    Wizard.Controls.OfType(Of RadioButton).First(Function(Choice) Choice.Text = Run.Item2).Checked = True
+                    For Click As Integer = 1 To Run.Item3
+                        CType(Wizard.Controls.Find("btn_next", True)(0), Button).PerformClick()
+                    Next
+                End Using
+            Next
+        End Using
+        Assert.Equal({"0.35", "24.00"}, {Target.Cu, Target.Dmin})
+        Assert.Same(Outfall, Target.Elements.Values.Cast(Of Object).Single)
+    End Sub
+
 End Class

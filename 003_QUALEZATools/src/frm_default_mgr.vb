@@ -289,7 +289,6 @@ Public Class frm_default_mgr
 
     Public Sub Make_SavingScr()
         Dim msg As String
-        Dim fs As FileStream = Nothing
         Dim sfd As New SaveFileDialog
 
         ReDim extra_controls(0)
@@ -343,7 +342,8 @@ Public Class frm_default_mgr
                     End If
                     ' FileMode.Create empties an existing file, so the backup copy above is what
                     ' keeps its earlier contents.
-                    fs = New FileStream(tmp_file, FileMode.Create)
+                    current_system.SaveDefaults(tmp_file)
+                    If ChangeIsGlobal Then current_system.SaveDefaults(QUALEZA.QUALEZASystem.DefaultsFile)
 
                 Else
                     ' Errors here, cancel included, only change the label text. Next still follows
@@ -362,11 +362,6 @@ Public Class frm_default_mgr
                 sfd.Dispose()
                 sfd = Nothing
             End If
-            If Not fs Is Nothing Then
-                fs.Flush()
-                fs.Close()
-                fs = Nothing
-            End If
         End Try
 
         ' Re-suspends layout so Create_Screen's ResumeLayout stays matched.
@@ -374,7 +369,6 @@ Public Class frm_default_mgr
     End Sub
     Public Sub Make_LoadingScr()
         Dim msg As String
-        Dim fs As FileStream = Nothing
         Dim ofd As New OpenFileDialog
 
         ReDim extra_controls(0)
@@ -422,7 +416,8 @@ Public Class frm_default_mgr
                     ' Checked here so the user sees a clear message rather than the FileStream
                     ' exception.
                     If Not File.Exists(tmp_file) Then Throw New Exception("The Defaults File Could not be found!")
-                    fs = New FileStream(tmp_file, FileMode.Open)
+                    current_system.LoadDefaults(tmp_file)
+                    If ChangeIsGlobal Then current_system.SaveDefaults(QUALEZA.QUALEZASystem.DefaultsFile)
 
                 Else
                     Throw New Exception("User Canceled The Load Process")
@@ -438,11 +433,6 @@ Public Class frm_default_mgr
             If Not ofd Is Nothing Then
                 ofd.Dispose()
                 ofd = Nothing
-            End If
-            If Not fs Is Nothing Then
-                fs.Flush()
-                fs.Close()
-                fs = Nothing
             End If
         End Try
 

@@ -117,6 +117,35 @@ Partial Public Class QUALEZASystem
         sewerParam.K_b = Double.NaN
         sewerParam.K_m = Double.NaN
         sewerParam.n = Double.NaN
+        ' A new system starts from the program's defaults file when the Defaults Wizard has left one.
+        If File.Exists(DefaultsFile) Then LoadDefaults(DefaultsFile)
+    End Sub
+
+    ''' <summary>
+    ''' The Defaults Wizard's file: the settings of the system's property page and the parameter
+    ''' sets that ManholeSewer.ApplyDefaults hands to new elements, without the network, the name
+    ''' or the description.
+    ''' </summary>
+    Public Shared ReadOnly DefaultsFile As String = Application.StartupPath & "\defaults.fsd"
+
+    Public Sub SaveDefaults(ByVal FileName As String)
+        Using fs As New FileStream(FileName, FileMode.Create)
+            Call New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(fs, New Object() {mElementcolor, mElementweight, minBuriedDepth, systemParam, basinParam, manholeParam, sewerParam})
+        End Using
+    End Sub
+
+    Public Sub LoadDefaults(ByVal FileName As String)
+        Dim d() As Object
+        Using fs As New FileStream(FileName, FileMode.Open, FileAccess.Read)
+            d = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter().Deserialize(fs)
+        End Using
+        mElementcolor = d(0)
+        mElementweight = d(1)
+        minBuriedDepth = d(2)
+        systemParam = d(3)
+        basinParam = d(4)
+        manholeParam = d(5)
+        sewerParam = d(6)
     End Sub
 
     Public Overrides Function GetInputPrinter() As System.Type
