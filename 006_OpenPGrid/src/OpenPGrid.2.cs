@@ -265,6 +265,13 @@ namespace OpenPGrid {
 
         //routs property changes to the scrolling panel.
         public override bool setPropertyValue(PropertyDescriptor prop, object value) {
+            for (int i = 0; i < mChildren.Count; i++) {
+                if (mChildren[i].Property == prop) {
+                    object composite = mParent.getPropertyValue(parentItem.Property);
+                    prop.SetValue(composite, value);
+                    return mParent.setPropertyValue(parentItem.Property, composite);
+                }
+            }
             return mParent.setPropertyValue(prop, value);
         }
 
@@ -663,6 +670,7 @@ namespace OpenPGrid {
                     name = iter.GetAttribute("Name", "");
                     tmpData = new CategoryData(name);
                     found = iter.MoveToFirstChild();
+                    bool enteredCategory = found;
 
                     while (found) {
                         if (iter.Name == "Property") {
@@ -676,7 +684,8 @@ namespace OpenPGrid {
 
                     // After the inner loop the navigator is on the category's last child, so it
                     // has to go up one level before MoveToNext can find the next sibling.
-                    found = iter.MoveToParent(); //step back up the tree because getProperty() messed with it
+                    if (enteredCategory)
+                        found = iter.MoveToParent(); //step back up the tree because getProperty() messed with it
 
                 } else if (iter.Name == "Property") {
                     // Loose properties in a row share one nameless CategoryData, but it is added
