@@ -424,18 +424,18 @@ namespace OpenPGrid
             //Make sure another ddpanel isn't already open
             CloseDropDown();
             // Because CloseDropDown never sets the field to null, a panel left over from a nested
-            // call is reused as it is, and setControl is skipped for it.
+            // call is reused, and only its content control is replaced.
             if (dropDownPanel == null)
             {
                 //If the dropdown doesn't exist intialize a new dropdown with the selected grid item as its parent
                 dropDownPanel = new DropDownForm(hSplit.Panel1);
-                dropDownPanel.setControl(control);
 
                 //Keep the panel hidden until it is shown below
                 dropDownPanel.Visible = false;
                 
                 
             }
+            dropDownPanel.setControl(control);
             dropDownPanel.Visible = true;
             dropDownPanel.Show();
             dropDownPanel.Activate();
@@ -522,11 +522,11 @@ namespace OpenPGrid
                 // read again on each pass, so after the first object has been set it may already
                 // reflect the new value.
                 object old = getPropertyValue(prop);
-                // The value is passed straight through only when its runtime type matches exactly;
-                // every other value, a subclass included, goes through the property's
+                // The value is passed straight through when it is an instance of the property type,
+                // a subclass included; every other value goes through the property's
                 // TypeConverter. A null value throws here. ValueChanged fires once for each
                 // selected object, and false is returned only when nothing is selected.
-                if (value.GetType() == prop.PropertyType)
+                if (prop.PropertyType.IsInstanceOfType(value))
                 {
                     prop.SetValue(mSelection[i], value);
                 }
@@ -626,7 +626,7 @@ namespace OpenPGrid
         {
             get
             {
-                return getPropertyValue(selGridItem.Property);
+                return this.selectedItem;
             }
         }
 
