@@ -219,4 +219,34 @@ Public Class PaletteTests
         Dialog.Dispose()
     End Sub
 
+    ' A colour editor's drop-down opened while another editor's still waits (a second "..." clicked)
+    ' shows the second editor's control, so the chosen value goes to the second property.
+    <Fact>
+    Public Sub SecondDropDownOpenedWhileTheFirstWaitsShowsItsOwnControl()
+        Dim MainForm As Form = MainWindow()
+        Try
+            Dim Grid As OpenPGrid.OpenPGrid = CType(MainForm.Controls.Find("pgProperties", True)(0), OpenPGrid.OpenPGrid)
+            Dim First As New Label, Second As New Label
+            Dim SecondShown As Boolean
+            Dim OpenSecond As New Timer With {.Interval = 200}, Look As New Timer With {.Interval = 200}
+            AddHandler OpenSecond.Tick, Sub()
+                                            OpenSecond.Stop()
+                                            Look.Start()
+                                            Grid.DropDownControl(Second)
+                                        End Sub
+            AddHandler Look.Tick, Sub()
+                                      Look.Stop()
+                                      SecondShown = Second.Parent IsNot Nothing AndAlso Second.Parent.Visible
+                                      Grid.CloseDropDown()
+                                  End Sub
+            OpenSecond.Start()
+            Grid.DropDownControl(First)
+            OpenSecond.Dispose()
+            Look.Dispose()
+            Assert.True(SecondShown)
+        Finally
+            MainForm.Dispose()
+        End Try
+    End Sub
+
 End Class
