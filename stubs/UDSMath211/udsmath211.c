@@ -1,6 +1,6 @@
 /*
  * UDSMath211: a small working replacement for the sewer math engine UDSMath211.dll, which
- * 007's model (Model/QUALEZA_model.vb) calls through ten Declare lines and which is not part
+ * QUALEZA's model (Model/QUALEZA_model.vb) calls through ten Declare lines and which is not part
  * of this repository. Built by stubs/UDSMath211/UDSMath211.targets into libUDSMath211.so in
  * the program's folder, where Mono finds it for Lib "UDSMath211.dll".
  *

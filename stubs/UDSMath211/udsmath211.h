@@ -1,7 +1,7 @@
 /*
  * UDSMath211: a replacement for the missing sewer math engine UDSMath211.dll.
- * The structures repeat, field for field, 007's VB namespace QUALEZA.UDSMathStructures
- * (007_QUALEZA/src/Model/UDSMathStructures.vb); the functions are the ten that
+ * The structures repeat, field for field, QUALEZA's VB namespace QUALEZA.UDSMathStructures
+ * (src/QUALEZA/Model/UDSMathStructures.vb); the functions are the ten that
  * QUALEZA_model.vb declares. Units: elevations, lengths ft; sizes, depths in; areas in^2;
  * velocities fps; flows cfs; times min; intensities in/hr; basin area ac.
  */
