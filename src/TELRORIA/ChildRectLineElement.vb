@@ -84,7 +84,7 @@ Public MustInherit Class ChildRectLineElement
 
             ' Priority is child end, then parent point, then body, each within 8 units. A NaN
             ' child distance fails the first test and falls through.
-            Dim MaxDist As Single = 8
+            Dim MaxDist As Single = ClickTolerance
 
             If MaxDist >= ChildDist Then
                 ClickPoint = ClickTarget.ClickPoints.ChildConnectPoint
@@ -97,7 +97,7 @@ Public MustInherit Class ChildRectLineElement
             End If
 
         Else
-            If ChildDist <= 8 Then
+            If ChildDist <= ClickTolerance Then
                 ClickPoint = ClickTarget.ClickPoints.ChildConnectPoint
             Else
                 ClickPoint = ClickTarget.ClickPoints.None
@@ -114,7 +114,7 @@ Public MustInherit Class ChildRectLineElement
 
         Dim ChildPen As Pen
 
-        Dim DrawParentDot As Boolean
+        Dim ShowLabel As Boolean
 
         Dim Brush As Brush
         If m_Selected Then
@@ -188,7 +188,7 @@ Public MustInherit Class ChildRectLineElement
             End If
 
             If Container.Options.Contains("Labels") AndAlso CBool(Container.Options("Labels")) Then
-                DrawParentDot = True
+                ShowLabel = True
             End If
 
         End If
@@ -213,7 +213,7 @@ Public MustInherit Class ChildRectLineElement
 
         ChildPen.Dispose()
 
-        If DrawParentDot Then GraphicsTools.DrawName(Me, Name, Brush, g)
+        If ShowLabel Then GraphicsTools.DrawName(Me, Name, Brush, g)
 
         Brush.Dispose()
     End Sub
@@ -231,9 +231,7 @@ Public MustInherit Class ChildRectLineElement
 
     Public Overridable Function GetOrientation() As Double
         ' Result is in radians, from -π to π, measured child toward parent.
-        Dim Angle As Double = Math.Atan2(m_ParentConnectPoint.Y - m_ChildConnectPoint.Y, m_ParentConnectPoint.X - m_ChildConnectPoint.X)
-
-        Return Angle
+        Return Math.Atan2(m_ParentConnectPoint.Y - m_ChildConnectPoint.Y, m_ParentConnectPoint.X - m_ChildConnectPoint.X)
     End Function
 
 #Region "Properties"

@@ -234,8 +234,7 @@ Imports System.ComponentModel
                 iCount -= 1
             Loop
             NextTarget = Targets(Targets.Length - 1)
-            Dim RetTarget As New ClickTarget(NextTarget.TargetElement, ClickTarget.ClickPoints.None, NextTarget.Distance)
-            Return RetTarget
+            Return New ClickTarget(NextTarget.TargetElement, ClickTarget.ClickPoints.None, NextTarget.Distance)
         Else
             Return Targets(Targets.Length - 1)
         End If
@@ -278,7 +277,7 @@ Imports System.ComponentModel
                     ' lies within 8 units of that parent's ChildConnectPoint, measured in
                     ' system coordinates. With no candidate parent, MinDistance stays at
                     ' Single.MaxValue, so ClosestParent is never used while it is Nothing.
-                    If MinDistance <= 8 Then
+                    If MinDistance <= MaxConnectDistance Then
                         FSAGUIChild.Parent = ClosestParent
                         ClosestParent.Children.AddElement(FSAGUIChild)
                         NewCheck = True
@@ -524,11 +523,9 @@ Imports System.ComponentModel
         ' If nothing contributed, an empty RectangleF at (0,0) is returned instead of the
         ' sentinel extremes.
         If Not (MinX = Single.MaxValue Or MaxX = Single.MinValue Or MinY = Single.MaxValue Or MaxY = Single.MinValue) Then
-            Dim aRet As New RectangleF(MinX, MinY, MaxX - MinX, MaxY - MinY)
-            Return aRet
+            Return New RectangleF(MinX, MinY, MaxX - MinX, MaxY - MinY)
         Else
-            Dim aRet As New RectangleF
-            Return aRet
+            Return New RectangleF
         End If
     End Function
 
@@ -540,9 +537,9 @@ Imports System.ComponentModel
     Public Sub scale_system(ByVal screen_size As RectangleF, Optional ByVal only_selected As Boolean = False)
         Dim height As Single = Math.Abs(screen_size.Bottom - screen_size.Top)
         Dim width As Single = Math.Abs(screen_size.Right - screen_size.Left)
-        Dim GUIFE As RectangleF = Me.GetBounds(only_selected)
-        Dim GUI_Height As Single = Math.Abs(GUIFE.Bottom - GUIFE.Top)
-        Dim GUI_Width As Single = Math.Abs(GUIFE.Right - GUIFE.Left)
+        Dim ElementBounds As RectangleF = Me.GetBounds(only_selected)
+        Dim GUI_Height As Single = Math.Abs(ElementBounds.Bottom - ElementBounds.Top)
+        Dim GUI_Width As Single = Math.Abs(ElementBounds.Right - ElementBounds.Left)
         ' The smaller of the two ratios is used so the whole bounds fit in both directions.
         ' Zero-size bounds make the Single division give Infinity rather than throw. Only the
         ' size of screen_size is used, not its position.
@@ -558,11 +555,11 @@ Imports System.ComponentModel
         ' Pans so that about 100 screen pixels of margin sit left of and above the bounds,
         ' falling back to 1 when that would be zero or less. Example: bounds left 500 at scale
         ' 2 gives PanLeft 450.
-        If GUIFE.Left - (100 / Me.m_ScaleMultiplier) > 0 Then
-            PanLeft = GUIFE.Left - (100 / Me.m_ScaleMultiplier)
+        If ElementBounds.Left - (100 / Me.m_ScaleMultiplier) > 0 Then
+            PanLeft = ElementBounds.Left - (100 / Me.m_ScaleMultiplier)
         End If
-        If GUIFE.Top - (100 / Me.m_ScaleMultiplier) > 0 Then
-            PanTop = GUIFE.Top - (100 / Me.m_ScaleMultiplier)
+        If ElementBounds.Top - (100 / Me.m_ScaleMultiplier) > 0 Then
+            PanTop = ElementBounds.Top - (100 / Me.m_ScaleMultiplier)
         End If
         Me.PanFactor = New PointF(PanLeft, PanTop)
     End Sub
@@ -629,16 +626,16 @@ Imports System.ComponentModel
         CopyBuffer = New Serial_Collection(Of FSAGUIElement)
         Dim TargetElement As FSAGUIElement
         Dim tmpEle As FSAGUIElement
-        Dim idel As New Collection
+        Dim KeysToRemove As New Collection
         m_ccpSize = GetBounds(True)
         ' Keys are gathered first so that Elements is not modified while it is being
         ' enumerated.
         For Each tmpEle In Me.Elements.Values
             If tmpEle.Selected Then
-                idel.Add(tmpEle.Key)
+                KeysToRemove.Add(tmpEle.Key)
             End If
         Next
-        For Each el As String In idel
+        For Each el As String In KeysToRemove
             tmpEle = Me.Elements(el)
             If tmpEle Is Nothing = False Then
                 ' Disconnecting before cloning and removing leaves no remaining element linked
@@ -662,20 +659,20 @@ Imports System.ComponentModel
         Dim dx As Single
         Dim dy As Single
         'Get the cursor position versus the ccpSize
-        Dim avgCPPoint As PointF
+        Dim AnchorPoint As PointF
         If Not CopyBuffer Is Nothing AndAlso CopyBuffer.Count > 0 Then
             ' A single element is anchored at its own ParentConnectPoint. Several are anchored
             ' at the top-left of the bounds saved by the last copy or cut.
             If CopyBuffer.Count = 1 Then
-                avgCPPoint = CType(CopyBuffer.To_IList(0), IFSAGUITwinPointObject).ParentConnectPoint
+                AnchorPoint = CType(CopyBuffer.To_IList(0), IFSAGUITwinPointObject).ParentConnectPoint
             Else
-                avgCPPoint = New PointF(m_ccpSize.Left, m_ccpSize.Top)
+                AnchorPoint = New PointF(m_ccpSize.Left, m_ccpSize.Top)
             End If
             ' Every point is shifted by the same offset. Example: anchor (100,50) and cursor
             ' (300,80) give dx 200 and dy 30, so a ParentConnectPoint of (120,60) lands at
             ' (320,90).
-            dx = tmpCursorPoint.X - avgCPPoint.X
-            dy = tmpCursorPoint.Y - avgCPPoint.Y
+            dx = tmpCursorPoint.X - AnchorPoint.X
+            dy = tmpCursorPoint.Y - AnchorPoint.Y
             For Each FSAGUIElement As FSAGUIElement In CopyBuffer.Values
                 Dim NewEle As FSAGUIElement
                 ' The buffer entry is cloned again, so the buffer is kept and repeated pastes
@@ -760,18 +757,18 @@ End Class
         ' Because of the +1, at most max_imgs - 1 images are held. Example: with max_imgs 5,
         ' adding succeeds while Count is 3 or less, so the list tops out at 4.
         If m_images.Count + 1 < m_max_images Then
-            Dim tmp As String = image.Key
-            Dim lng As Long
+            Dim new_key As String = image.Key
+            Dim key_number As Long
             ' The key must be at least 5 characters with a numeric remainder, or Remove or
             ' CLng throws. On a clash the number is raised and the key rebuilt with the
             ' "tgimg" prefix until it is free. Example: "tgimg3" taken and "tgimg4" free gives
             ' "tgimg4". The caller's image object receives the new key.
-            lng = CLng(tmp.Remove(0, 5))
-            While m_images.Contains(tmp)
-                lng += 1
-                tmp = "tgimg" + lng.ToString
+            key_number = CLng(new_key.Remove(0, 5))
+            While m_images.Contains(new_key)
+                key_number += 1
+                new_key = "tgimg" + key_number.ToString
             End While
-            image.Key = tmp
+            image.Key = new_key
             m_images.add(image, image.Key)
             Return True
         Else

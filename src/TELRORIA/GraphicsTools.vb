@@ -57,7 +57,7 @@ Public Module GraphicsTools
             Angle = CSng(Math.Atan2(.ParentConnectPoint.Y - .ChildConnectPoint.Y, .ParentConnectPoint.X - .ChildConnectPoint.X))
             ' Atan2 gives -180 to 180 degrees for the direction from ChildConnectPoint to
             ' ParentConnectPoint. The next step maps negative values into 0 to 360.
-            Angle = Angle * CSng(180 / Math.PI)
+            Angle = Angle * CSng(DegreeScaleFactor)
 
             'Atan2 returns neg angles between pi and 180.
             If Angle < 0 Then Angle = Angle + 360
@@ -227,7 +227,7 @@ Public Module GraphicsTools
         Dim AB As Single
         Dim AC As Single
         Dim r As Single
-        Dim mDistancePoint As PointF
+        Dim ClosestPoint As PointF
 
         Try
 
@@ -265,11 +265,11 @@ Public Module GraphicsTools
             '(Ax, Ay + r * (Bx – Ax), Ay + r * (By – Ay))
             ' X = A.X + r (B.X - A.X) 
             ' Y = A.Y + r (B.Y - A.Y)
-            mDistancePoint.X = CInt(CSng(r * (EndPoint2.X - EndPoint1.X) + EndPoint1.X))
-            mDistancePoint.Y = CInt(CSng(r * (EndPoint2.Y - EndPoint1.Y) + EndPoint1.Y))
+            ClosestPoint.X = CInt(CSng(r * (EndPoint2.X - EndPoint1.X) + EndPoint1.X))
+            ClosestPoint.Y = CInt(CSng(r * (EndPoint2.Y - EndPoint1.Y) + EndPoint1.Y))
 
             'Return the interpolated distance
-            Return GetDistanceToPoint(Target, mDistancePoint)
+            Return GetDistanceToPoint(Target, ClosestPoint)
 
         Finally
 
@@ -308,7 +308,7 @@ Public Module GraphicsTools
         Dim AB As Single
         Dim AC As Single
         Dim r As Single
-        Dim mDistancePoint As PointF
+        Dim ClosestPoint As PointF
 
         Try
 
@@ -339,11 +339,11 @@ Public Module GraphicsTools
             '(Ax, Ay + r * (Bx – Ax), Ay + r * (By – Ay))
             ' X = A.X + r (B.X - A.X) 
             ' Y = A.Y + r (B.Y - A.Y)
-            mDistancePoint.X = CInt(CSng(r * (EndPoint2.X - EndPoint1.X) + EndPoint1.X))
-            mDistancePoint.Y = CInt(CSng(r * (EndPoint2.Y - EndPoint1.Y) + EndPoint1.Y))
+            ClosestPoint.X = CInt(CSng(r * (EndPoint2.X - EndPoint1.X) + EndPoint1.X))
+            ClosestPoint.Y = CInt(CSng(r * (EndPoint2.Y - EndPoint1.Y) + EndPoint1.Y))
 
             'Return the interpolated distance
-            Return GetDistanceToPoint(Target, mDistancePoint)
+            Return GetDistanceToPoint(Target, ClosestPoint)
 
         Finally
 

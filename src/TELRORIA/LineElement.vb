@@ -50,7 +50,7 @@ Imports System.ComponentModel
         If GetChildOnly = False Then
             ' The hit radius is the line weight with a floor of 8: weight 12 gives 12, and weight
             ' 3 gives 8.
-            CloseDistance = If(Me.m_line_weight > 8, Me.m_line_weight, 8)
+            CloseDistance = If(Me.m_line_weight > ClickTolerance, Me.m_line_weight, ClickTolerance)
             ' This order gives the child point priority, then the parent point, then the body,
             ' even when a later one is nearer.
             If CloseDistance >= ChildDistance Then
@@ -65,7 +65,7 @@ Imports System.ComponentModel
         Else
             ' Child-only mode uses a fixed radius of 8 whatever the weight. ActualDistance is then
             ' the child distance alone.
-            CloseDistance = 8
+            CloseDistance = ClickTolerance
             If ChildDistance <= CloseDistance Then
                 TargetClick = ClickTarget.ClickPoints.ChildConnectPoint
             Else
@@ -73,15 +73,14 @@ Imports System.ComponentModel
             End If
         End If
 
-        Dim ReturnValue As New ClickTarget(Me, TargetClick, ActualDistance)
-        Return ReturnValue
+        Return New ClickTarget(Me, TargetClick, ActualDistance)
     End Function
 
     Public Overrides Sub Draw(ByVal g As Drawing.Graphics, ByVal TargetRect As System.Drawing.RectangleF)
         '#### PERFORM CUI Bounds CHECK ####
         Dim ParentViewportPosition As Integer = 0
         Dim ChildViewportPosition As Integer = 0
-        Dim Arrows As Boolean = False
+        Dim ShowLabel As Boolean = False
         ' Each endpoint gets a bit for every side of the viewport it lies beyond.
         If m_ParentConnectPoint.X < TargetRect.Left Then ParentViewportPosition = ParentViewportPosition Or GraphicsTools.ViewportPoints.left
         If m_ParentConnectPoint.X > TargetRect.Right Then ParentViewportPosition = ParentViewportPosition Or GraphicsTools.ViewportPoints.right
@@ -117,7 +116,7 @@ Imports System.ComponentModel
                 ' The Labels option sets this flag, and the flag controls only the name drawn
                 ' below.
                 If Container.Options.Contains("Labels") AndAlso CBool(Container.Options.Item("Labels")) Then
-                    Arrows = True
+                    ShowLabel = True
                 End If
             End If
         End If
@@ -131,7 +130,7 @@ Imports System.ComponentModel
         g.DrawArc(DrawingPen, m_ChildConnectPoint.X - 4, m_ChildConnectPoint.Y - 4, 8, 8, 0, 360)
         DrawingPen.Dispose()
 
-        If Arrows Then GraphicsTools.DrawName(Me, Me.Name, DrawingBrush, g)
+        If ShowLabel Then GraphicsTools.DrawName(Me, Me.Name, DrawingBrush, g)
 
         DrawingBrush.Dispose()
     End Sub
@@ -186,13 +185,13 @@ Imports System.ComponentModel
                 Exit Property
             End If
             If Not m_Parent Is Nothing Then
-                Dim parent_statrefbb As IFSAGUITwinPointObject = CType(m_Parent, IFSAGUITwinPointObject)
+                Dim TwinParent As IFSAGUITwinPointObject = CType(m_Parent, IFSAGUITwinPointObject)
                 m_ParentConnectPoint = value
                 ' When the parent is pushing its child point down to this line, writing it back
                 ' would call this setter again and recurse without end. Otherwise, moving this
                 ' parent end also moves the parent's child point, and with it every sibling.
-                If parent_statrefbb.MovingChildren = False Then
-                    parent_statrefbb.ChildConnectPoint = value
+                If TwinParent.MovingChildren = False Then
+                    TwinParent.ChildConnectPoint = value
                 End If
             Else
                 m_ParentConnectPoint = Value
@@ -259,7 +258,7 @@ Public MustInherit Class DualLineElement
     End Property
 
     Public Overrides Sub Draw(ByVal g As Drawing.Graphics, ByVal TargetRect As System.Drawing.RectangleF)
-        Dim Visible As Boolean
+        Dim ShowLabel As Boolean
         'Calculate shift and figure endpoints of the secondary line.
         Dim Slope As Double ' Angle of attack between the two endpoints, in radians.
         Dim deltaX, deltaY As Integer ' Shift values.
@@ -318,7 +317,7 @@ Public MustInherit Class DualLineElement
                     MainLine.CustomStartCap = Container.DrawingCap
                 End If
                 If Container.Options.Contains("Labels") AndAlso CBool(Container.Options.Item("Labels")) Then
-                    Visible = True
+                    ShowLabel = True
                 End If
             End If
 
@@ -332,7 +331,7 @@ Public MustInherit Class DualLineElement
         MainLine.Dispose()
         SecondaryLine.Dispose()
 
-        If Visible Then GraphicsTools.DrawName(Me, Me.Name, my_brush, g)
+        If ShowLabel Then GraphicsTools.DrawName(Me, Me.Name, my_brush, g)
 
         my_brush.Dispose()
     End Sub

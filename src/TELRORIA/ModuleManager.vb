@@ -17,7 +17,7 @@ Public Class ModuleManager
 
         ReDim ModuleAssemblies(ModuleAssemblyCount)
 
-        Dim Temp As System.Reflection.Assembly
+        Dim LoadedAssembly As System.Reflection.Assembly
 
         Try
             ' Any failure to load the master module is fatal.
@@ -64,14 +64,14 @@ Public Class ModuleManager
 
         For Each CurrentFile In System.IO.Directory.GetFiles(ModuleDir, "*.Module.dll")
             Try
-                Temp = System.Reflection.Assembly.LoadFrom(CurrentFile)
+                LoadedAssembly = System.Reflection.Assembly.LoadFrom(CurrentFile)
                 ' Array.IndexOf returns lower bound minus one when the item is not found. This
                 ' skips an assembly that is already listed, such as the master found again in the
                 ' folder.
-                If Array.IndexOf(ModuleAssemblies, Temp) = ModuleAssemblies.GetLowerBound(0) - 1 Then 'Don't re-load it
+                If Array.IndexOf(ModuleAssemblies, LoadedAssembly) = ModuleAssemblies.GetLowerBound(0) - 1 Then 'Don't re-load it
 
                     ReDim Preserve ModuleAssemblies(ModuleAssemblyCount)
-                    ModuleAssemblies(ModuleAssemblyCount) = Temp
+                    ModuleAssemblies(ModuleAssemblyCount) = LoadedAssembly
 
                     ModuleAssemblyCount += 1
                 End If
@@ -93,7 +93,7 @@ Public Class ModuleManager
     ''' </summary>
     Public Function GetClassesFromModules(ByVal ClassType As System.Type) As IFSAModuleClass()
         Dim Classes() As IFSAModuleClass = Nothing
-        Dim Temp As System.Type
+        Dim CandidateType As System.Type
         Dim i As Integer
 
         Dim Search As System.Reflection.Assembly
@@ -102,16 +102,16 @@ Public Class ModuleManager
 
         For Each Search In ModuleAssemblies
             Try
-                For Each Temp In Search.GetExportedTypes
+                For Each CandidateType In Search.GetExportedTypes
 
                     Try
                         If ( _
-                            Temp.IsClass AndAlso _
-                            ClassType.IsAssignableFrom(Temp) AndAlso _
-                            Not Temp.IsAbstract AndAlso _
-                            Temp.GetConstructor(System.Type.EmptyTypes) IsNot Nothing AndAlso _
-                            Temp.IsPublic) Then
-                            ClassObject = CType(Search.CreateInstance(Temp.FullName), IFSAModuleClass)
+                            CandidateType.IsClass AndAlso _
+                            ClassType.IsAssignableFrom(CandidateType) AndAlso _
+                            Not CandidateType.IsAbstract AndAlso _
+                            CandidateType.GetConstructor(System.Type.EmptyTypes) IsNot Nothing AndAlso _
+                            CandidateType.IsPublic) Then
+                            ClassObject = CType(Search.CreateInstance(CandidateType.FullName), IFSAModuleClass)
 
                             If ClassObject.RequiredModuleInterfaceVersion = CurrentModuleInterfaceVersion Then
                                 ' The array grows by one slot per match.
@@ -124,7 +124,7 @@ Public Class ModuleManager
                         ' A failure for one type is logged, and the rest of the assembly is still
                         ' searched.
                         Try
-                            If Temp IsNot Nothing Then System.Console.Error.WriteLine("Unable to parse class " & Temp.FullName)
+                            If CandidateType IsNot Nothing Then System.Console.Error.WriteLine("Unable to parse class " & CandidateType.FullName)
                         Catch ex2 As Exception
 
                         End Try

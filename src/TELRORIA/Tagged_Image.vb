@@ -282,11 +282,11 @@ Imports System.Drawing.Drawing2D
                         ' width 160.
                         source.Screen_Width = source.Screen_Height / source.Aspect
                         'resize it
-                        Dim blank_img As New Bitmap(source.filename)
-                        source.m_loaded_image = New Bitmap(blank_img, source.Screen_Width, source.Screen_Height)
+                        Dim file_img As New Bitmap(source.filename)
+                        source.m_loaded_image = New Bitmap(file_img, source.Screen_Width, source.Screen_Height)
                         ' Disposing the bitmap loaded from file releases GDI+'s lock on that file.
-                        blank_img.Dispose()
-                        blank_img = Nothing
+                        file_img.Dispose()
+                        file_img = Nothing
                         'draw the caption
                         If source.Cap_Loc <> Caption_Location.Off Then
                             draw_caption(source)
@@ -325,24 +325,24 @@ Imports System.Drawing.Drawing2D
     ''The private for the draw image function
     Private Shared Sub draw_caption(ByRef source As tagged_image)
         Dim txt_font As Font = Nothing
-        Dim drawphase As Int32
+        Dim font_size As Int32
         Dim g As Graphics = Nothing
         If source.Cap_Loc <> Caption_Location.Off Then
             Dim p As GraphicsPath
 
             If source.m_loaded_image.Width > source.m_loaded_image.Height Then
-                drawphase = source.m_loaded_image.Height / 12
+                font_size = source.m_loaded_image.Height / 12
             Else
-                drawphase = source.m_loaded_image.Width / 12
+                font_size = source.m_loaded_image.Width / 12
             End If
-            If drawphase > 20 Then
-                drawphase = 20
+            If font_size > 20 Then
+                font_size = 20
             End If
 
             p = New GraphicsPath()
-            If drawphase >= 5 Then
+            If font_size >= 5 Then
                 g = Graphics.FromImage(source.m_loaded_image)
-                txt_font = New Font(FontFamily.GenericSerif, drawphase, FontStyle.Regular, GraphicsUnit.Pixel)
+                txt_font = New Font(FontFamily.GenericSerif, font_size, FontStyle.Regular, GraphicsUnit.Pixel)
                 Dim s As SizeF = g.MeasureString(source.Caption, txt_font)
                 Dim loc_x, loc_y As Single
                 If source.Cap_Loc = Caption_Location.Bottom Then
@@ -364,7 +364,7 @@ Imports System.Drawing.Drawing2D
                     loc_x = Single.NaN
                 End If
                 If loc_x <> Single.NaN Then
-                    p.AddString(source.Caption, FontFamily.GenericSerif, 0, drawphase, New PointF(loc_x, loc_y), StringFormat.GenericDefault)
+                    p.AddString(source.Caption, FontFamily.GenericSerif, 0, font_size, New PointF(loc_x, loc_y), StringFormat.GenericDefault)
                     g.FillPath(Brushes.LightGray, p)
                 End If
 

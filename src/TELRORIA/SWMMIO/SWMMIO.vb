@@ -40,13 +40,13 @@ Namespace SWMMIO
             ' An obj of Nothing fails at obj.GetType with NullReferenceException, not
             ' ArgumentException. A saver of any derived type passes this check.
             If GetType(Saver).IsAssignableFrom(obj.GetType) = False Then Throw New ArgumentException("Invalid Object Type", "obj")
-            Dim TestType As Saver = obj
+            Dim Other As Saver = obj
             ' The order is reversed: a saver with higher Functionality compares as smaller, so an
             ' ascending sort lists the most capable first. For example, this 3 against other 5
             ' gives 1.
-            If TestType.Functionality > Functionality Then
+            If Other.Functionality > Functionality Then
                 Return 1
-            ElseIf TestType.Functionality = Functionality Then
+            ElseIf Other.Functionality = Functionality Then
                 Return 0
             Else
                 Return -1
@@ -114,11 +114,11 @@ Namespace SWMMIO
         Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
             ' As in Saver.CompareTo, Nothing fails with NullReferenceException.
             If GetType(Loader).IsAssignableFrom(obj.GetType) = False Then Throw New ArgumentException("Invalid Object Type", "obj")
-            Dim TestType As Loader = obj
+            Dim Other As Loader = obj
             ' Same descending order as Saver, but the result carries the difference rather than
             ' just the sign: other 5, this 3 gives 2. Values far apart, such as Integer.MaxValue
             ' and -1, overflow the subtraction.
-            Return TestType.Functionality - Me.Functionality
+            Return Other.Functionality - Me.Functionality
         End Function
 
 #End Region
