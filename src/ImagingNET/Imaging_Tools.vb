@@ -81,7 +81,7 @@ Public Module Imaging_Tools
 
     Public Function Rotate_Bmp(ByRef tmp_bmp As Bitmap, Optional ByVal theta As Single = 90, Optional ByVal origin As Rotate_Origin = Rotate_Origin.Center) As Boolean
         Try
-            Dim g As Graphics = Graphics.FromImage(CType(tmp_bmp, System.Drawing.Image))
+            Dim g As Graphics = Graphics.FromImage(tmp_bmp)
             Dim pnt As PointF
             Dim mtrx As New Drawing2D.Matrix
             If origin = Rotate_Origin.Center Then
@@ -356,28 +356,28 @@ Public Module Imaging_Tools
             End If
 
             'Set the bounds in which the filter can exist 
-            Dim tmp_ub As Integer
+            Dim tmp_bound As Integer
             ' Upper bounds are capped at 255. A lower bound that would go negative is left at the
             ' array default of 0. Example: R 10 with tolerance 20 accepts 0 to 30 inclusive.
-            tmp_ub = colorAB(0) + B_tol
-            If tmp_ub <= 255 Then ub(0) = tmp_ub Else ub(0) = 255
-            tmp_ub = colorAB(0) - B_tol
-            If tmp_ub >= 0 Then lb(0) = tmp_ub
+            tmp_bound = colorAB(0) + B_tol
+            If tmp_bound <= 255 Then ub(0) = tmp_bound Else ub(0) = 255
+            tmp_bound = colorAB(0) - B_tol
+            If tmp_bound >= 0 Then lb(0) = tmp_bound
 
-            tmp_ub = colorAB(1) + G_tol
-            If tmp_ub <= 255 Then ub(1) = tmp_ub Else ub(1) = 255
-            tmp_ub = colorAB(1) - G_tol
-            If tmp_ub >= 0 Then lb(1) = tmp_ub
+            tmp_bound = colorAB(1) + G_tol
+            If tmp_bound <= 255 Then ub(1) = tmp_bound Else ub(1) = 255
+            tmp_bound = colorAB(1) - G_tol
+            If tmp_bound >= 0 Then lb(1) = tmp_bound
 
-            tmp_ub = colorAB(2) + R_tol
-            If tmp_ub <= 255 Then ub(2) = tmp_ub Else ub(2) = 255
-            tmp_ub = colorAB(2) - R_tol
-            If tmp_ub >= 0 Then lb(2) = tmp_ub
+            tmp_bound = colorAB(2) + R_tol
+            If tmp_bound <= 255 Then ub(2) = tmp_bound Else ub(2) = 255
+            tmp_bound = colorAB(2) - R_tol
+            If tmp_bound >= 0 Then lb(2) = tmp_bound
 
-            tmp_ub = colorAB(3) + A_tol
-            If tmp_ub <= 255 Then ub(3) = tmp_ub Else ub(3) = 255
-            tmp_ub = colorAB(3) - A_tol
-            If tmp_ub >= 0 Then lb(3) = tmp_ub
+            tmp_bound = colorAB(3) + A_tol
+            If tmp_bound <= 255 Then ub(3) = tmp_bound Else ub(3) = 255
+            tmp_bound = colorAB(3) - A_tol
+            If tmp_bound >= 0 Then lb(3) = tmp_bound
 
             'Run the test
             For i As Integer = 0 To 3
@@ -610,8 +610,7 @@ Public Module Imaging_Tools
             ' A missing file returns Nothing rather than throwing.
             If IO.File.Exists(path) Then
                 Dim tmp_Bitmap As New Bitmap(path)
-                tmp_Bitmap = LoadMetadata(tmp_Bitmap, data)
-                Return tmp_Bitmap
+                Return LoadMetadata(tmp_Bitmap, data)
             Else
                 Return Nothing
             End If
@@ -772,8 +771,7 @@ Public Module Imaging_Tools
                 Next y
 
                 ' The final image is always stretched to the requested size, whatever was sampled.
-                bmp3 = New Bitmap(bmp3, original_width, original_height)
-                Return bmp3
+                Return New Bitmap(bmp3, original_width, original_height)
             Else
                 Return Nothing
             End If

@@ -90,7 +90,7 @@ namespace OpenPGrid
             values.RemoveAt(mid);
             values.Add(pivot);
 
-            List<String> less, g2;
+            List<String> less, more;
 
             for (Int32 j = 0; j < values.Count - 1; j++)
             {
@@ -119,12 +119,12 @@ namespace OpenPGrid
             }
 
             values.RemoveAt(0);
-            g2 = qSort(values);
+            more = qSort(values);
 
             List<String> retval = new List<String>();
             retval.AddRange(less);
             retval.Add(pivot);
-            retval.AddRange(g2);
+            retval.AddRange(more);
             return retval;
         }
     }

@@ -135,12 +135,10 @@ namespace OpenPGrid
 		/// </summary>
 		public static Boolean isNumeric(object value)
 		{
-			Boolean retval;
 			Double val;
 			// Parsing follows the current culture, so the same text can pass on one machine and
 			// fail on another.
-			retval = Double.TryParse(value.ToString(), out val);
-			return retval;
+			return Double.TryParse(value.ToString(), out val);
 		}
 		/// <summary>
 		/// Char, Boolean and DateTime are left out, so they get their own editors instead of a
@@ -186,10 +184,8 @@ namespace OpenPGrid
 		/// </summary>
 		public static Boolean isInteger(object value)
 		{
-			Boolean retval;
 			Int64 val;
-			retval = Int64.TryParse(value.ToString(), out val);
-			return retval;
+			return Int64.TryParse(value.ToString(), out val);
 		}
 		public static Boolean isIntegerType(Type valType)
 		{

@@ -424,22 +424,22 @@ namespace OpenPGrid
 		public void qSort(Int32 start, Int32 length)
 		{
 			List<GridItem> lstg1 = new List<GridItem>();
-			Int32 retind;
-			List<GridItem> retg3 = new List<GridItem>();
+			Int32 end;
+			List<GridItem> sorted = new List<GridItem>();
 			List<GridItem> tg3 = new List<GridItem>();
 			List<GridItem> retlst = new List<GridItem>();
 			if (start > 0)
 			{
-				retg3.AddRange(mChildren.GetRange(0, start));
+				sorted.AddRange(mChildren.GetRange(0, start));
 			}
-			retg3.AddRange(qSort(mChildren.GetRange(start, length)));
-			retind = start + length;
-			if (retind < mChildren.Count)
+			sorted.AddRange(qSort(mChildren.GetRange(start, length)));
+			end = start + length;
+			if (end < mChildren.Count)
 			{
-				retg3.AddRange(mChildren.GetRange(retind, mChildren.Count - retind));
+				sorted.AddRange(mChildren.GetRange(end, mChildren.Count - end));
 			}
 
-			mChildren = retg3;
+			mChildren = sorted;
 		}
 		/// <summary>
 		/// Sorts by DisplayName using culture-aware CompareTo. The input list is changed and should
@@ -461,7 +461,7 @@ namespace OpenPGrid
 			values.RemoveAt(mid);
 			values.Add(pivot);
 
-			List<GridItem> less, g2;
+			List<GridItem> less, more;
 
 			// Each element greater than the pivot is rotated to the end. i advances only for
 			// elements kept on the left, so after Count-1 steps the larger elements sit after the
@@ -495,12 +495,12 @@ namespace OpenPGrid
 			// After the left part has been removed, the pivot is at index 0. Dropping it leaves
 			// only the larger elements.
 			values.RemoveAt(0);
-			g2 = qSort(values);
+			more = qSort(values);
 
 			List<GridItem> retval = new List<GridItem>();
 			retval.AddRange(less);
 			retval.Add(pivot);
-			retval.AddRange(g2);
+			retval.AddRange(more);
 			return retval;
 		}
 		#endregion

@@ -559,15 +559,15 @@ namespace OpenPGrid
                 }
                 else
                 {
-                    object y = prop.GetValue(mSelection[i]);
+                    object otherValue = prop.GetValue(mSelection[i]);
                     // Any null among the values makes the combined result null, so one null object
                     // is reported the same way as objects whose values differ.
-                    if (y == null || value == null)
+                    if (otherValue == null || value == null)
                     {
                         value = null;
                         break;
                     }
-                    else if (y.ToString() != value.ToString())
+                    else if (otherValue.ToString() != value.ToString())
                     {
                         value = null;
                         break;
@@ -1488,12 +1488,12 @@ namespace OpenPGrid
         /// </summary>
         private class DropDownForm : Form
         {
-            public DropDownForm(Control mParent)
+            public DropDownForm(Control parent)
             {
                 // A non-top-level form is hosted as a child of the given panel, so its Top and
                 // Left are in that panel's client coordinates.
                 TopLevel = false;
-                Parent = mParent;
+                Parent = parent;
                 FormBorderStyle = FormBorderStyle.None;
                 ShowInTaskbar = false;
 

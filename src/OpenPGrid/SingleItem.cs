@@ -667,9 +667,9 @@ namespace OpenPGrid
 				Object propVal = getPropertyValue(prop);
 				// Both casts rely on the grid container returning an object that implements
 				// IServiceProvider and ITypeDescriptorContext.
-				IServiceProvider his = (IServiceProvider)this.GetService(typeof(OpenPGrid));
+				IServiceProvider provider = (IServiceProvider)this.GetService(typeof(OpenPGrid));
 				ITypeDescriptorContext itdc = (ITypeDescriptorContext)this.GetService(typeof(OpenPGrid));
-				propVal = uiEditor.EditValue(itdc, his, propVal);
+				propVal = uiEditor.EditValue(itdc, provider, propVal);
 				// A null result from the editor is not written back, so a property cannot be set
 				// to null through the dialog.
 				if (prop != null && propVal != null)
