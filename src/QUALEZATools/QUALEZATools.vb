@@ -139,16 +139,14 @@ Public Class QUALEZATools
             Dim newframe As New RectangleF(0, 0, Screen.PrimaryScreen.WorkingArea.Height * 0.75, Screen.PrimaryScreen.WorkingArea.Height * 0.75)
             currentsystem.scale_system(newframe, True)
         Else
-            Dim s As String
-            s = "Could Not Find element " & elem_num.ToString
-            MsgBox(s)
+            MsgBox("Could Not Find element " & elem_num.ToString)
         End If
         Return Tool.ToolResponseFlags.Success
     End Function
 
     Public Function get_by_parent(ByVal ActiveModuleManager As ModuleManager, ByRef Current_System As FSASystem, ByVal SystemFilename As String) As Tool.ToolResponseFlags
         Dim currentsystem As QUALEZA.QUALEZASystem = Current_System
-        Dim w, up As QUALEZA.QUALEZASystem.ManholeSewer
+        Dim w, parent_element As QUALEZA.QUALEZASystem.ManholeSewer
         Dim type As QUALEZA.QUALEZASystem.ElementTypes = QUALEZA.QUALEZASystem.ElementTypes.Sewer
         Dim elem_num As Integer = 1
         Dim any_select As Boolean = False
@@ -164,7 +162,7 @@ Public Class QUALEZATools
                     ' Only parents whose runtime type is exactly ManholeSewer count, not
                     ' subclasses. Elements without a parent are skipped.
                     If w.Parent.GetType Is GetType(QUALEZA.QUALEZASystem.ManholeSewer) Then
-                        up = w.Parent
+                        parent_element = w.Parent
                         If type = QUALEZASystem.ElementTypes.Sewer Then
                             If w.SewerNumber = elem_num Then
                                 w.Selected = True
@@ -173,12 +171,12 @@ Public Class QUALEZATools
                         ElseIf type = QUALEZASystem.ElementTypes.Manhole Then
                             ' Manhole mode compares the parent's manhole number, so it selects the
                             ' elements directly upstream of that manhole.
-                            If up.ManholeNumber = elem_num Then
+                            If parent_element.ManholeNumber = elem_num Then
                                 w.Selected = True
                                 any_select = True
                             End If
                         ElseIf type = QUALEZASystem.ElementTypes.Indeterminate Then
-                            If up.ManholeNumber = elem_num Or w.SewerNumber = elem_num Then
+                            If parent_element.ManholeNumber = elem_num Or w.SewerNumber = elem_num Then
                                 w.Selected = True
                                 any_select = True
                             End If
@@ -196,9 +194,7 @@ Public Class QUALEZATools
             Dim newframe As New RectangleF(0, 0, Screen.PrimaryScreen.WorkingArea.Height * 0.75, Screen.PrimaryScreen.WorkingArea.Height * 0.75)
             currentsystem.scale_system(newframe, True)
         Else
-            Dim s As String
-            s = "Could Not Find element " & elem_num.ToString
-            MsgBox(s)
+            MsgBox("Could Not Find element " & elem_num.ToString)
         End If
         Return Tool.ToolResponseFlags.Success
     End Function
@@ -304,12 +300,12 @@ Public Class QUALEZATools
 
         Dim validator As New QUALEZA.Validator.QUALEZAValidator
         ' A Nothing result produces no message at all.
-        Dim s() As TELRORIA.Validator.ValidationError = validator.Validate(CType(Current_System, QUALEZA.QUALEZASystem))
+        Dim validation_errors() As TELRORIA.Validator.ValidationError = validator.Validate(CType(Current_System, QUALEZA.QUALEZASystem))
 
-        If Not s Is Nothing Then
+        If Not validation_errors Is Nothing Then
             Dim sb As New System.Text.StringBuilder
             Dim output As New System.IO.StringWriter(sb)
-            For Each ve In s
+            For Each ve In validation_errors
                 output.WriteLine(ve.ToString)
             Next
             ' The writer is flushed before the builder is read, so every error line is included.
@@ -341,10 +337,10 @@ Public Class QUALEZATools
             If CInt(currentsystem.Valid_Model_Run) <> QUALEZASystem.YesNo.Yes Then
                 If MsgBox("The Model has either not been run, or its results have been invalidated through system changes. Run the model again?", MsgBoxStyle.YesNo, "Invalid Results") = MsgBoxResult.Yes Then
                     Dim validator As New QUALEZA.Validator.QUALEZAValidator
-                    Dim s() As TELRORIA.Validator.ValidationError = validator.Validate(current_system)
+                    Dim validation_errors() As TELRORIA.Validator.ValidationError = validator.Validate(current_system)
                     ' The model is started only when the validation errors pass check_and_display.
                     ' Declining the prompt or failing validation leaves the results as they were.
-                    If QUALEZA.Validator.QUALEZAValidator.check_and_display(s, False) Then
+                    If QUALEZA.Validator.QUALEZAValidator.check_and_display(validation_errors, False) Then
                         Dim qmodel As New QUALEZA.Model.QUALEZA_model
                         qmodel.BeginRunModel(current_system, "report_file")
                         Return Tool.ToolResponseFlags.Success Or Tool.ToolResponseFlags.ChangedData
@@ -456,12 +452,12 @@ Public Class QUALEZATools
         Return Tool.ToolResponseFlags.Success
     End Function
     Public Function resetElementNames(ByVal activeModulemanager As ModuleManager, ByRef current_system As FSASystem, ByVal systemfilename As String) As Tool.ToolResponseFlags
-        Dim any_selected As Integer = 0
+        Dim renamed_count As Integer = 0
         For Each w As FSAGUIElement In current_system.Elements.Values()
             If w.Selected = True Then
                 ' Selected elements of other types are neither renamed nor counted.
                 If w.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) Then
-                    any_selected += 1
+                    renamed_count += 1
                     ' Each renamed element gets its FriendlyName plus " 1", for example "X"
                     ' becomes "X 1". Several selected elements with the same FriendlyName
                     ' therefore end up with identical names.
@@ -469,10 +465,10 @@ Public Class QUALEZATools
                 End If
             End If
         Next
-        If any_selected = 0 Then
+        If renamed_count = 0 Then
             MsgBox("Nothing is selected- No names were changed.")
         Else
-            MsgBox("Changed " & any_selected.ToString & " element names.")
+            MsgBox("Changed " & renamed_count.ToString & " element names.")
             Return Tool.ToolResponseFlags.Success Or Tool.ToolResponseFlags.ChangedData
         End If
         Return Tool.ToolResponseFlags.Success

@@ -26,7 +26,7 @@ Public Class dlgNewProfile
         Dim elem As TELRORIA.FSAGUIElement
         ' Both lists hold the same element objects, so a selection can be compared by reference
         ' against the other list.
-        For Each elem In CType(mSystem, TELRORIA.FSASystem).Elements.Values
+        For Each elem In mSystem.Elements.Values
             lstStartElement.Items.Add(elem)
             lstEndElement.Items.Add(elem)
         Next
@@ -181,7 +181,7 @@ Public Class dlgNewProfile
         Dim init As Object = lstEndElement.SelectedItem
         lstEndElement.Items.Clear()
         Dim elem As Object
-        For Each elem In CType(mSystem, TELRORIA.FSASystem).Elements.Values
+        For Each elem In mSystem.Elements.Values
             lstEndElement.Items.Add(elem)
         Next
 

@@ -159,14 +159,14 @@ Public Class frmElevations2
 
 
             'Draw Profile
-            Dim testProfile As Profile
-            testProfile = DirectCast(Me.lstProfiles.SelectedItem, Profile)
-            If testProfile.Is_Valid Then
+            Dim selectedProfile As Profile
+            selectedProfile = DirectCast(Me.lstProfiles.SelectedItem, Profile)
+            If selectedProfile.Is_Valid Then
                 'Flush
                 system_graphics.Clear(Color.White)
 
                 'Draw Profile
-                penpath_data_array = testProfile.Draw(testProfile.get_start, testProfile.get_end)
+                penpath_data_array = selectedProfile.Draw(selectedProfile.get_start, selectedProfile.get_end)
 
                 'Check is values could be drawn
                 If penpath_data_array Is Nothing Then
@@ -192,7 +192,7 @@ Public Class frmElevations2
                                                 TargetRect.Height - 2 * pad_v)
 
                 'Determine the draw matrix
-                Dim phys_ex As RectangleF = testProfile.get_physical_extents
+                Dim phys_ex As RectangleF = selectedProfile.get_physical_extents
                 ' The x and y scales are set independently, so the profile fills viewRect and its
                 ' aspect ratio is not kept.
                 drawMat.Scale(viewRect.Width / phys_ex.Width, viewRect.Height / phys_ex.Height)
@@ -208,7 +208,7 @@ Public Class frmElevations2
                 Next i
 
                 'Draw window here
-                testProfile.Draw_Window(system_graphics, TargetRect, viewRect)
+                selectedProfile.Draw_Window(system_graphics, TargetRect, viewRect)
 
                 Draw = True
             Else

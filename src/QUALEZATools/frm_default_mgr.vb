@@ -288,7 +288,6 @@ Public Class frm_default_mgr
     End Sub
 
     Public Sub Make_SavingScr()
-        Dim msg As String
         Dim sfd As New SaveFileDialog
 
         ReDim extra_controls(0)
@@ -352,8 +351,7 @@ Public Class frm_default_mgr
                 End If
             End With
         Catch ex As Exception
-            msg = "Error Saving File: " & ex.Message
-            extra_controls(0).Text = msg
+            extra_controls(0).Text = "Error Saving File: " & ex.Message
             Me.Update()
         Finally
             btn_next.Enabled = True
@@ -368,7 +366,6 @@ Public Class frm_default_mgr
         Me.SuspendLayout()
     End Sub
     Public Sub Make_LoadingScr()
-        Dim msg As String
         Dim ofd As New OpenFileDialog
 
         ReDim extra_controls(0)
@@ -424,8 +421,7 @@ Public Class frm_default_mgr
                 End If
             End With
         Catch ex As Exception
-            msg = "Error Loading File: " & ex.Message
-            extra_controls(0).Text = msg
+            extra_controls(0).Text = "Error Loading File: " & ex.Message
             Me.Update()
         Finally
             btn_next.Enabled = True
