@@ -343,9 +343,9 @@ Partial Public Class QUALEZASystem : Inherits TELRORIA.FSASystem
                 If Me.Container IsNot Nothing Then
 
                     'Allow this value to be 0 for the next check.
-                    If Value < 0 Or Value > 10000 Then
+                    If Value < 0 Or Value > QUALEZA_Constants.MaxManholeID Then
                         Value = find_available_ID(ElementTypes.Manhole)
-                        Throw New ArgumentException("Manhole Number must be Between 0 and " & (10000).ToString)
+                        Throw New ArgumentException("Manhole Number must be Between 0 and " & QUALEZA_Constants.MaxManholeID.ToString)
                     End If
 
                     ' A number already used by another manhole in the same system is rejected with
@@ -372,9 +372,9 @@ Partial Public Class QUALEZASystem : Inherits TELRORIA.FSASystem
                 If Me.Container IsNot Nothing Then
 
                     'Allow this value to be 0 for the next check.
-                    If Value < 0 Or Value > 10000 Then
+                    If Value < 0 Or Value > QUALEZA_Constants.MaxSewerID Then
                         Value = find_available_ID(ElementTypes.Sewer)
-                        Throw New ArgumentException("Sewer Number must be Between 0 and " & (10000).ToString)
+                        Throw New ArgumentException("Sewer Number must be Between 0 and " & QUALEZA_Constants.MaxSewerID.ToString)
 
                     End If
 

@@ -590,7 +590,7 @@ Partial Public Class QUALEZASystem
 
                         ' The container must be an FSASystem; the parent is looked up by the key
                         ' stored in PARENT.
-                        parent_element = CType(current_element.Container, FSASystem).Elements(myElement.GetAttribute("PARENT"))
+                        parent_element = current_element.Container.Elements(myElement.GetAttribute("PARENT"))
                         current_element.Parent = parent_element
 
                         Dim num_child As String = myElement.GetAttribute("NUM_CHILDREN")
@@ -606,7 +606,7 @@ Partial Public Class QUALEZASystem
                         For nthChild = 1 To numChildren
 
                             childName = "CHILD_" & nthChild.ToString
-                            child_element = CType(current_element.Container, FSASystem).Elements(myElement.GetAttribute(childName))
+                            child_element = current_element.Container.Elements(myElement.GetAttribute(childName))
 
                             If Not child_element Is Nothing Then
                                 current_element.Children.AddElement(child_element)

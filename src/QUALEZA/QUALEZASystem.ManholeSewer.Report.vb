@@ -84,7 +84,7 @@ Partial Public Class QUALEZASystem
             inProc = True
 
             ' Make sure we can resolve anything.
-            Dim A_sng As Double
+            Dim Zd_sng As Double
             Dim L_s_sng As Double
             Try
                 L_s_sng = CType(Sewer_Ls, Single)
@@ -103,28 +103,28 @@ Partial Public Class QUALEZASystem
             ' We can resolve something.  Find out what to do
             Try
                 Dim S_s_sng As Double
-                Dim Z_sng As Double
+                Dim Zu_sng As Double
                 ' Only one of the three values is derived, chosen by Sewer_ElevResolveType. Any
                 ' other method leaves everything unchanged.
                 If Sewer_ElevResolveType = ElevMethod.DNSPointSlope Then
                     ' We've got a slope, we neec the bottom of the pipe
                     S_s_sng = sewer.S_s
-                    A_sng = CType(Sewer_Zd, Single)
-                    Z_sng = A_sng + S_s_sng * L_s_sng
-                    Sewer_Zu = Z_sng.ToString
+                    Zd_sng = CType(Sewer_Zd, Single)
+                    Zu_sng = Zd_sng + S_s_sng * L_s_sng
+                    Sewer_Zu = Zu_sng.ToString
                 ElseIf Sewer_ElevResolveType = ElevMethod.UPSPointSlope Then
                     ' We've got a slope, we neec the top end of the pipe
                     S_s_sng = sewer.S_s
-                    Z_sng = CType(Sewer_Zu, Single)
-                    A_sng = Z_sng - S_s_sng * L_s_sng
-                    Sewer_Zd = A_sng.ToString
+                    Zu_sng = CType(Sewer_Zu, Single)
+                    Zd_sng = Zu_sng - S_s_sng * L_s_sng
+                    Sewer_Zd = Zd_sng.ToString
                 ElseIf Sewer_ElevResolveType = ElevMethod.TwoElev Then
                     ' We've got two elevations, we need the slope
-                    Z_sng = CType(Sewer_Zu, Single)
-                    A_sng = CType(Sewer_Zd, Single)
+                    Zu_sng = CType(Sewer_Zu, Single)
+                    Zd_sng = CType(Sewer_Zd, Single)
                     ' The two-elevation slope is expressed in percent. For example, Zu 101.0, Zd
                     ' 100.0 and L 200 give 0.5.
-                    S_s_sng = (((Z_sng) - (A_sng)) / (L_s_sng) * 100.0)
+                    S_s_sng = (((Zu_sng) - (Zd_sng)) / (L_s_sng) * 100.0)
                     Sewer_Ss = S_s_sng.ToString
                 End If
             Catch ex As System.Exception
@@ -765,10 +765,10 @@ Partial Public Class QUALEZASystem
                     actionCount += 1
                     CType(thisElement, IFSAGUIChild).Parent = Nothing
                     ' A detached element's connect point has its Y increased by 25.
-                    Dim A_y As Double = CType(thisElement, IFSAGUITwinPointObject).ParentConnectPoint.Y
-                    Dim B_x As Double = CType(thisElement, IFSAGUITwinPointObject).ParentConnectPoint.X
-                    A_y += 25.0
-                    CType(thisElement, IFSAGUITwinPointObject).ParentConnectPoint = New PointF(B_x, A_y)
+                    Dim connect_y As Double = CType(thisElement, IFSAGUITwinPointObject).ParentConnectPoint.Y
+                    Dim connect_x As Double = CType(thisElement, IFSAGUITwinPointObject).ParentConnectPoint.X
+                    connect_y += 25.0
+                    CType(thisElement, IFSAGUITwinPointObject).ParentConnectPoint = New PointF(connect_x, connect_y)
                     retVal = False
                 End If
             Next
@@ -861,48 +861,48 @@ Partial Public Class QUALEZASystem
         Public Shared Function SewerFromBSD(ByRef open_file_reader As BinaryReader, ByVal sewer_system As QUALEZASystem) As Boolean
             Dim sint_dummy As Int16
             Dim sng_dummy As Double
-            Dim seweTemp As QUALEZASystem.ManholeSewer
+            Dim sewerTemp As QUALEZASystem.ManholeSewer
 
             ' Record layout: Int16 sewer number, six Singles (L_s, S_s, Z_u, n, K_b, K_m), Int16
             ' cross-section code, then Singles for rise and span. That totals 2+24+2+8 = 36 bytes.
             sint_dummy = open_file_reader.ReadInt16 ' Sewer number (flow-based)
-            seweTemp = sewer_system.find_element(ElementTypes.Sewer, sint_dummy)
+            sewerTemp = sewer_system.find_element(ElementTypes.Sewer, sint_dummy)
 
             ' A sewer number with no matching element aborts the load with an exception rather
             ' than being skipped.
-            If seweTemp Is Nothing Then
+            If sewerTemp Is Nothing Then
                 Throw New ApplicationException("Unreferenced sewer " & sint_dummy.ToString & " found loading file.")
             Else
-                seweTemp.my_SewerNumber = sint_dummy
+                sewerTemp.my_SewerNumber = sint_dummy
             End If
 
             sng_dummy = open_file_reader.ReadSingle
-            seweTemp.sewer.L_s = sng_dummy
+            sewerTemp.sewer.L_s = sng_dummy
             sng_dummy = open_file_reader.ReadSingle
-            seweTemp.Sewer_Ss = sng_dummy.ToString
+            sewerTemp.Sewer_Ss = sng_dummy.ToString
             sng_dummy = open_file_reader.ReadSingle
-            seweTemp.sewer.Z_u = sng_dummy
+            sewerTemp.sewer.Z_u = sng_dummy
             sng_dummy = open_file_reader.ReadSingle
-            seweTemp.sewer.n = sng_dummy
+            sewerTemp.sewer.n = sng_dummy
             sng_dummy = open_file_reader.ReadSingle
-            seweTemp.sewer.K_b = sng_dummy
+            sewerTemp.sewer.K_b = sng_dummy
             sng_dummy = open_file_reader.ReadSingle
-            seweTemp.sewer.K_m = sng_dummy
+            sewerTemp.sewer.K_m = sng_dummy
 
             sint_dummy = open_file_reader.ReadInt16
             ' Code 3 is ellipse and 2 is box. Any other value, including unexpected ones, is read
             ' as circular.
             If sint_dummy = 3 Then
-                seweTemp.sewer.crossSection = SewerType.ELLIPSE
+                sewerTemp.sewer.crossSection = SewerType.ELLIPSE
             ElseIf sint_dummy = 2 Then
-                seweTemp.sewer.crossSection = SewerType.BOX
+                sewerTemp.sewer.crossSection = SewerType.BOX
             Else
-                seweTemp.sewer.crossSection = SewerType.CIRCULAR
+                sewerTemp.sewer.crossSection = SewerType.CIRCULAR
             End If
             sng_dummy = open_file_reader.ReadSingle
-            seweTemp.Sewer_Rise = sng_dummy.ToString
+            sewerTemp.Sewer_Rise = sng_dummy.ToString
             sng_dummy = open_file_reader.ReadSingle
-            seweTemp.Sewer_Span = sng_dummy.ToString
+            sewerTemp.Sewer_Span = sng_dummy.ToString
         End Function
 #End Region
 #End Region

@@ -33,13 +33,13 @@ Partial Public Class QUALEZASystem
                 test_element = CType(Container, QUALEZASystem).find_element(tgt_type, tgt_idnum)
 
                 If tgt_type = ElementTypes.Manhole Then
-                    If tgt_idnum > 10000 Then
+                    If tgt_idnum > QUALEZA_Constants.MaxManholeID Then
                         MsgBox("System Exceeds the Maximum Number of Manholes!")
                         busy = False
                         Return -1
                     End If
                 ElseIf tgt_type = ElementTypes.Sewer Then
-                    If tgt_idnum > 10000 Then
+                    If tgt_idnum > QUALEZA_Constants.MaxSewerID Then
                         MsgBox("System Exceeds the Maximum Number of Sewers!")
                         busy = False
                         Return -1
@@ -68,9 +68,9 @@ Partial Public Class QUALEZASystem
             ' Sewer 0 is the outfall. Only the manhole number and ground elevation apply to it,
             ' because its sewer fields are not treated as a sewer.
             If current_element.SewerNumber = 0 Then
-                If current_element.ManholeNumber > 10000 Or _
+                If current_element.ManholeNumber > QUALEZA_Constants.MaxManholeID Or _
                    current_element.ManholeNumber < 0 Then
-                    Dim msg As String = "Manhole Number must be greater than 0 and less than " & (10000).ToString
+                    Dim msg As String = "Manhole Number must be greater than 0 and less than " & QUALEZA_Constants.MaxManholeID.ToString
                     ReDim Preserve outvals(count)
                     outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                     count += 1
@@ -90,9 +90,9 @@ Partial Public Class QUALEZASystem
                 Return outvals
             End If
 
-            If current_element.ManholeNumber > 10000 Or _
+            If current_element.ManholeNumber > QUALEZA_Constants.MaxManholeID Or _
                 current_element.ManholeNumber < 0 Then
-                Dim msg As String = "Manhole Number must be greater than 0 and less than " & (10000).ToString
+                Dim msg As String = "Manhole Number must be greater than 0 and less than " & QUALEZA_Constants.MaxManholeID.ToString
                 ReDim Preserve outvals(count)
                 outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
@@ -134,8 +134,8 @@ Partial Public Class QUALEZASystem
                 outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
-            If Not current_element.Basin_Lo.is_single(0, 2006400) Then
-                Dim msg As String = "Overland Length must be between " & (0).ToString & " and " & (2006400).ToString
+            If Not current_element.Basin_Lo.is_single(0, CSng(QUALEZA_Constants.max_length)) Then
+                Dim msg As String = "Overland Length must be between " & (0).ToString & " and " & QUALEZA_Constants.max_length.ToString
                 ReDim Preserve outvals(count)
                 outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
@@ -146,8 +146,8 @@ Partial Public Class QUALEZASystem
                 outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
             End If
-            If Not current_element.Basin_Lf.is_single(0, 2006400) Then
-                Dim msg As String = "Gutter Length must be between " & (0).ToString & " and " & (2006400).ToString
+            If Not current_element.Basin_Lf.is_single(0, CSng(QUALEZA_Constants.max_length)) Then
+                Dim msg As String = "Gutter Length must be between " & (0).ToString & " and " & QUALEZA_Constants.max_length.ToString
                 ReDim Preserve outvals(count)
                 outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1
@@ -213,8 +213,8 @@ Partial Public Class QUALEZASystem
             End If
             ' The lower bound of 0.00000001 rejects a zero sewer length, even though the message
             ' states 0.
-            If Not current_element.Sewer_Ls.is_single(0.00000001F, 2006400) Then
-                Dim msg As String = "Sewer Length must be between " & (0).ToString & " and " & (2006400).ToString
+            If Not current_element.Sewer_Ls.is_single(0.00000001F, CSng(QUALEZA_Constants.max_length)) Then
+                Dim msg As String = "Sewer Length must be between " & (0).ToString & " and " & QUALEZA_Constants.max_length.ToString
                 ReDim Preserve outvals(count)
                 outvals(count) = New TELRORIA.Validator.ValidationError(current_element, msg, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 count += 1

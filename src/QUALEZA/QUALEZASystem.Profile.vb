@@ -24,15 +24,15 @@ Partial Public Class QUALEZASystem
                     Return False
                 End If
 
-                Dim sbobj1 As ManholeSewer = m_container.Elements(element_key1)
-                Dim sbobj2 As ManholeSewer = m_container.Elements(element_key2)
+                Dim start_obj As ManholeSewer = m_container.Elements(element_key1)
+                Dim end_obj As ManholeSewer = m_container.Elements(element_key2)
 
-                If sbobj1 Is Nothing = True Or sbobj2 Is Nothing = True Then
+                If start_obj Is Nothing = True Or end_obj Is Nothing = True Then
                     Return False
                 End If
 
-                m_start_element = sbobj1 'start element in upstream direction
-                m_end_element = sbobj2 'end element
+                m_start_element = start_obj 'start element in upstream direction
+                m_end_element = end_obj 'end element
 
                 m_profile_data_list = find_path(Me)
                 If m_profile_data_list Is Nothing = True Then
@@ -389,8 +389,8 @@ Partial Public Class QUALEZASystem
         Private Shared Function draw_axes_labels(ByRef source As Profile, ByRef window_area As Rectangle, ByRef picture_area As Rectangle, ByRef g As Graphics) As Boolean
             Try
                 ' These are the left and bottom margins between the window and the picture.
-                Dim last_dim As Double = Abs(picture_area.X - window_area.X)
-                Dim next_dim As Double = Abs(window_area.Bottom - picture_area.Bottom)
+                Dim left_margin As Double = Abs(picture_area.X - window_area.X)
+                Dim bottom_margin As Double = Abs(window_area.Bottom - picture_area.Bottom)
                 Dim FontsizeNumber As Single
                 Dim maxSize As Double
                 Dim labelPath As New GraphicsPath
@@ -399,12 +399,12 @@ Partial Public Class QUALEZASystem
 
                 'Scale the axis label font down so the labels fit in the space beside the picture area
 
-                If last_dim > next_dim Then
+                If left_margin > bottom_margin Then
                     ' The font is the smaller margin divided by 4, capped at 20 px. For example,
                     ' margins of 80 and 60 give 15 px.
-                    FontsizeNumber = (next_dim / 4)
+                    FontsizeNumber = (bottom_margin / 4)
                 Else
-                    FontsizeNumber = (last_dim / 4)
+                    FontsizeNumber = (left_margin / 4)
                 End If
 
                 If FontsizeNumber > m_height_mult Then
@@ -415,7 +415,7 @@ Partial Public Class QUALEZASystem
 
                 ' This estimates the tick-number size, so the elevation label can be placed 5.5
                 ' times that distance left of the axis, clear of the numbers.
-                If last_dim > next_dim Then
+                If left_margin > bottom_margin Then
                     maxSize = CSng(picture_area.Height / 35)
                 Else
                     maxSize = CSng(picture_area.Width / 35)
@@ -446,7 +446,7 @@ Partial Public Class QUALEZASystem
                 labelPath.AddString("Distance (Ft)", FontFamily.GenericSerif, 4, FontsizeNumber, targetPoint, stringFormater) 'Draws the distance label on the X axis
                 g.FillPath(Brushes.Black, labelPath)
 
-                x = last_dim + ((picture_area.Width / 2) + window_area.Y)
+                x = left_margin + ((picture_area.Width / 2) + window_area.Y)
                 y = window_area.Y
                 targetPoint = New PointF(x, y)
                 labelPath.Dispose()
@@ -617,29 +617,29 @@ Partial Public Class QUALEZASystem
                 '###########################################################
                 '### Sets up the manhole ###
                 '###########################################################
-                current_point = New PointF(CType(start_x - 2, Single), CType(top, Single))
+                current_point = New PointF(start_x - 2, top)
                 ' The ground line and walls are inset 2 units from each pipe end, so the manhole
                 ' walls sit inside the pipe span.
-                last_point = New PointF(CType(starting_distance + 2, Single), CType(last_top, Single))
+                last_point = New PointF(starting_distance + 2, last_top)
                 canvas(pen_path_array_index).Path.AddLine(current_point, last_point)
 
                 pen_path_array_index += 1
                 current_point = last_point
                 current_value = last_crown
 
-                last_point = New PointF(CType(starting_distance + 2, Single), CType(current_value, Single))
+                last_point = New PointF(starting_distance + 2, current_value)
                 canvas(pen_path_array_index).Path.AddLine(current_point, last_point)
 
                 current_point = last_point
                 current_value = crown
 
-                last_point = New PointF(CType(start_x - 2, Single), CType(current_value, Single))
+                last_point = New PointF(start_x - 2, current_value)
                 canvas(pen_path_array_index).Path.AddLine(current_point, last_point)
 
                 current_point = last_point
                 current_value = top
 
-                last_point = New PointF(CType(start_x - 2, Single), CType(current_value, Single))
+                last_point = New PointF(start_x - 2, current_value)
                 canvas(pen_path_array_index).Path.AddLine(current_point, last_point)
 
                 '###########################################################
@@ -647,14 +647,14 @@ Partial Public Class QUALEZASystem
                 '###########################################################
 
                 pen_path_array_index += 1
-                current_point = New PointF(CType(starting_distance, Single), CType(last_bottom, Single))
+                current_point = New PointF(starting_distance, last_bottom)
 
                 ' When the far node has no Parent, the invert stops at the same 2-unit inset as
                 ' the last wall; otherwise it runs to the full distance.
                 If current_element_data.Parent Is Nothing = True Then
-                    last_point = New PointF(CType(start_x - 2, Single), CType(bottom, Single))
+                    last_point = New PointF(start_x - 2, bottom)
                 Else
-                    last_point = New PointF(CType(start_x, Single), CType(bottom, Single))
+                    last_point = New PointF(start_x, bottom)
                 End If
 
                 ' Joins the previous invert end to this invert start. Skipped on the first pair
@@ -738,13 +738,13 @@ Partial Public Class QUALEZASystem
 
                 last_top = CType(scale_elevation(element.Sewer_WU), Single)
                 top = CType(scale_elevation(element.Sewer_WD), Single)
-                current_point = New PointF(CType(start_x, Single), CType(last_top, Single))
+                current_point = New PointF(start_x, last_top)
                 If last_dist.X <> Single.MinValue Then
                     canvas(pen_path_array_index).Path.AddLine(last_dist, current_point) 'Fixes a gap between connected sewers
                 End If
 
 
-                last_point = New PointF(CType(current_dist, Single), CType(top, Single))
+                last_point = New PointF(current_dist, top)
                 canvas(pen_path_array_index).Path.AddLine(current_point, last_point)
 
                 ' Assumes every drawn node has a Parent. A missing one throws here, and Draw's
@@ -753,7 +753,7 @@ Partial Public Class QUALEZASystem
                     current_point = last_point
                     top = CType(scale_elevation(CType(element.Parent, ManholeSewer).Sewer_WU), Single)
                     current_dist = current_dist + 2
-                    last_point = New PointF(CType(current_dist, Single), CType(top, Single))
+                    last_point = New PointF(current_dist, top)
                     canvas(pen_path_array_index).Path.AddLine(current_point, last_point)
                 Else
                     last_dist = last_point
@@ -767,12 +767,12 @@ Partial Public Class QUALEZASystem
                     Me.m_min_hgl = Me.unscale_elevation(last_top)
                 End If
 
-                If Me.unscale_elevation(CType(top, Single)) > Me.m_max_hgl Then
-                    Me.m_max_hgl = Me.unscale_elevation(CType(top, Single))
+                If Me.unscale_elevation(top) > Me.m_max_hgl Then
+                    Me.m_max_hgl = Me.unscale_elevation(top)
                 End If
 
-                If Me.unscale_elevation(CType(top, Single)) < Me.m_min_hgl Then
-                    Me.m_min_hgl = Me.unscale_elevation(CType(top, Single))
+                If Me.unscale_elevation(top) < Me.m_min_hgl Then
+                    Me.m_min_hgl = Me.unscale_elevation(top)
                 End If
 
                 ' The loop stops once the cursor reaches the end element, so the end element's own
@@ -842,19 +842,19 @@ Partial Public Class QUALEZASystem
 
                 last_top = CType(scale_elevation(element.Sewer_EU), Single)
                 top = CType(scale_elevation(element.Sewer_ED), Single)
-                current_point = New PointF(CType(start_x, Single), CType(last_top, Single))
+                current_point = New PointF(start_x, last_top)
                 If last_dist.X <> Single.MinValue Then
                     canvas(pen_path_array_index).Path.AddLine(last_dist, current_point) 'Fixes a gap between connected sewers
                 End If
 
-                last_point = New PointF(CType(current_distance, Single), CType(top, Single))
+                last_point = New PointF(current_distance, top)
                 canvas(pen_path_array_index).Path.AddLine(current_point, last_point)
 
                 If CType(element.Parent, ManholeSewer).Parent Is Nothing = True Then
                     current_point = last_point
                     top = CType(scale_elevation(CType(element.Parent, ManholeSewer).Sewer_EU), Single)
                     current_distance = current_distance + 2
-                    last_point = New PointF(CType(current_distance, Single), CType(top, Single))
+                    last_point = New PointF(current_distance, top)
                     canvas(pen_path_array_index).Path.AddLine(current_point, last_point)
                 Else
                     last_dist = last_point
@@ -868,12 +868,12 @@ Partial Public Class QUALEZASystem
                     Me.m_min_egl = Me.unscale_elevation(last_top)
                 End If
 
-                If Me.unscale_elevation(CType(top, Single)) > Me.m_max_egl Then
-                    Me.m_max_egl = Me.unscale_elevation(CType(top, Single))
+                If Me.unscale_elevation(top) > Me.m_max_egl Then
+                    Me.m_max_egl = Me.unscale_elevation(top)
                 End If
 
-                If Me.unscale_elevation(CType(top, Single)) < Me.m_min_egl Then
-                    Me.m_min_egl = Me.unscale_elevation(CType(top, Single))
+                If Me.unscale_elevation(top) < Me.m_min_egl Then
+                    Me.m_min_egl = Me.unscale_elevation(top)
                 End If
                 ' last_dist is set on every pass, so the next segment joins from this segment's
                 ' end, including a final 2-unit stub.

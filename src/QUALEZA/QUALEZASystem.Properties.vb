@@ -139,8 +139,8 @@ Partial Public Class QUALEZASystem
     ''' </summary>
     Public Shared Function Clone(ByRef source As QUALEZASystem) As QUALEZASystem
         Dim tmpSystem As New QUALEZASystem
-        Dim tmpEwg As Sewer_Connection.Sewer_Connection_Dictionary
-        tmpEwg = New Sewer_Connection.Sewer_Connection_Dictionary
+        Dim tmpLinks As Sewer_Connection.Sewer_Connection_Dictionary
+        tmpLinks = New Sewer_Connection.Sewer_Connection_Dictionary
 
         tmpSystem.ScaleMultiplier = source.ScaleMultiplier
         tmpSystem.PanFactor = source.PanFactor
@@ -190,14 +190,14 @@ Partial Public Class QUALEZASystem
             ' Each element is the upstream end of its own sewer and the downstream end of every
             ' child's sewer. The children are read from the source element only to get their sewer
             ' numbers; they are not cloned here.
-            tmpEwg.SetUpstream(tmpsewer.SewerNumber, tmpsewer)
+            tmpLinks.SetUpstream(tmpsewer.SewerNumber, tmpsewer)
             For Each dwnsewer In tmpelem.Children.Values
-                tmpEwg.SetDownstream(dwnsewer.SewerNumber, tmpsewer)
+                tmpLinks.SetDownstream(dwnsewer.SewerNumber, tmpsewer)
             Next
         Next
         ' Links are built once, after every element has been registered, so the order of
         ' source.Elements does not matter.
-        tmpSystem.AssembleConnectionNetwork(tmpEwg)
+        tmpSystem.AssembleConnectionNetwork(tmpLinks)
         Return tmpSystem
     End Function
 
@@ -371,7 +371,7 @@ Partial Public Class QUALEZASystem
         Else
             For Each tmpb In b.Elements.Values
                 ' Matching is by ManholeNumber, looked up in a for each element of b.
-                tmpa = CType(a.find_element(ElementTypes.Manhole, tmpb.ManholeNumber), ManholeSewer)
+                tmpa = a.find_element(ElementTypes.Manhole, tmpb.ManholeNumber)
                 If tmpa Is Nothing Then
                     msg = "Element Not Found: " + tmpb.ManholeNumber.ToString() + " not found."
                     exceptions.Enqueue(msg)

@@ -92,36 +92,36 @@ Partial Public Class QUALEZASystem
             'coeff checks
 
             If IForm_A.as_single < 0.00000001 Then
-                st = "Rainfall Coefficent, A, must be greater than 0! Expected value is " & CSng(28.5).ToString
+                st = "Rainfall Coefficent, A, must be greater than 0! Expected value is " & QUALEZA_Constants.rainfallA.ToString
                 ReDim Preserve outvals(err_count)
                 outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
-            ElseIf IForm_A.as_single <> 28.5F Then
-                st = "Rainfall Coefficent, A, is non standard! Expected value is " & CSng(28.5).ToString
+            ElseIf IForm_A.as_single <> QUALEZA_Constants.rainfallA Then
+                st = "Rainfall Coefficent, A, is non standard! Expected value is " & QUALEZA_Constants.rainfallA.ToString
                 ReDim Preserve outvals(err_count)
                 outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
             If IForm_B.as_single < 0.00000001 Then
-                st = "Rainfall Coefficent, B, must be greater than 0! Expected value is " & CSng(10).ToString
+                st = "Rainfall Coefficent, B, must be greater than 0! Expected value is " & QUALEZA_Constants.rainfallB.ToString
                 ReDim Preserve outvals(err_count)
                 outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
-            ElseIf IForm_B.as_single <> 10.0F Then
-                st = "Rainfall Coefficent, B, is non standard! Expected value is " & CSng(10).ToString
+            ElseIf IForm_B.as_single <> QUALEZA_Constants.rainfallB Then
+                st = "Rainfall Coefficent, B, is non standard! Expected value is " & QUALEZA_Constants.rainfallB.ToString
                 ReDim Preserve outvals(err_count)
                 outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
             End If
 
             If IForm_C.as_single < 0.00000001 Then
-                st = "Rainfall Coefficent, C, must be greater than 0! Expected value is " & CSng(0.786).ToString
+                st = "Rainfall Coefficent, C, must be greater than 0! Expected value is " & QUALEZA_Constants.rainfallC.ToString
                 ReDim Preserve outvals(err_count)
                 outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
-            ElseIf IForm_C.as_single <> 0.786F Then
-                st = "Rainfall Coefficent, C, is non standard! Expected value is " & CSng(0.786).ToString
+            ElseIf IForm_C.as_single <> QUALEZA_Constants.rainfallC Then
+                st = "Rainfall Coefficent, C, is non standard! Expected value is " & QUALEZA_Constants.rainfallC.ToString
                 ReDim Preserve outvals(err_count)
                 outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Warning)
                 err_count = err_count + 1
@@ -219,14 +219,14 @@ Partial Public Class QUALEZASystem
             err_count = err_count + 1
         End If
 
-        If Not Lmax_r.is_single(0, 2006400) Then
-            st = "Maximum rural overland length must be between " & CStr(0.0) & " and " & CStr(2006400.0) & "."
+        If Not Lmax_r.is_single(0, CSng(QUALEZA_Constants.max_length)) Then
+            st = "Maximum rural overland length must be between " & CStr(0.0) & " and " & CStr(QUALEZA_Constants.max_length) & "."
             ReDim Preserve outvals(err_count)
             outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
         End If
-        If Not Lmax_u.is_single(0, 2006400) Then
-            st = "Maximum urban overland length must be between " & CStr(0.0) & " and " & CStr(2006400.0) & "."
+        If Not Lmax_u.is_single(0, CSng(QUALEZA_Constants.max_length)) Then
+            st = "Maximum urban overland length must be between " & CStr(0.0) & " and " & CStr(QUALEZA_Constants.max_length) & "."
             ReDim Preserve outvals(err_count)
             outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
@@ -287,11 +287,11 @@ Partial Public Class QUALEZASystem
 
         ' The count comes from the Manholes property, not from Elements. Exactly 100 is accepted,
         ' and only counts above it are reported.
-        If Me.Manholes > 100 Then
+        If Me.Manholes > QUALEZA_Constants.MaxNumberOfManholes Then
             st = " Number of Manholes, "
             st = st & Me.Manholes.ToString
             st = st & ", exceedes maximum of "
-            st = st & CInt(100).ToString
+            st = st & QUALEZA_Constants.MaxNumberOfManholes.ToString
             st = st & " manholes!"
             ReDim Preserve outvals(err_count)
             outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
@@ -348,11 +348,11 @@ Partial Public Class QUALEZASystem
         err_count = err_count + 1
         ' As with manholes, exactly 100 sewers is accepted, and the count comes from the Sewers
         ' property.
-        If Me.Sewers > 100 Then
+        If Me.Sewers > QUALEZA_Constants.MaxNumberOfSewers Then
             st = " Number of sewers, "
             st = st & Me.Sewers.ToString
             st = st & ", exceedes maximum of "
-            st = st & CInt(100).ToString
+            st = st & QUALEZA_Constants.MaxNumberOfSewers.ToString
             st = st & " sewers!"
             ReDim Preserve outvals(err_count)
             outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
@@ -429,13 +429,13 @@ Partial Public Class QUALEZASystem
 
         ' Exactly one root (outlet) is required. Zero roots means every element has a parent,
         ' which can only happen when the elements form loops.
-        If root_counter < 1 Then
-            st = "Too Few Root Nodes! Nodes Found: " + root_counter.ToString + " Nodes Required: " + CInt(1).ToString
+        If root_counter < QUALEZA_Constants.min_root_nodes Then
+            st = "Too Few Root Nodes! Nodes Found: " + root_counter.ToString + " Nodes Required: " + QUALEZA_Constants.min_root_nodes.ToString
             ReDim Preserve outvals(err_count)
             outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1
-        ElseIf root_counter > 1 Then
-            st = "Too Many Root Nodes! Nodes Found: " + root_counter.ToString + " Max Nodes: " + CInt(1).ToString
+        ElseIf root_counter > QUALEZA_Constants.max_root_nodes Then
+            st = "Too Many Root Nodes! Nodes Found: " + root_counter.ToString + " Max Nodes: " + QUALEZA_Constants.max_root_nodes.ToString
             ReDim Preserve outvals(err_count)
             outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
             err_count = err_count + 1

@@ -191,17 +191,17 @@ Partial Public Class QUALEZASystem
         Dim tmp_element As FSAGUIElement
         ' One row is 50 units. The running level is shared across all roots, so each tree starts
         ' below the rows the previous tree used.
-        Dim tmx_level As Double = 50.0
+        Dim tree_level As Double = 50.0
 
         tmp_element = Nothing
 
         For Each tmp_element In Me.Elements.Values()
             If CType(tmp_element, IFSAGUIChild).Parent Is Nothing Then
-                CType(tmp_element, IFSAGUITwinPointObject).ParentConnectPoint = New PointF(125, tmx_level)
-                CType(tmp_element, IFSAGUITwinPointObject).ChildConnectPoint = New PointF(250, tmx_level)
+                CType(tmp_element, IFSAGUITwinPointObject).ParentConnectPoint = New PointF(125, tree_level)
+                CType(tmp_element, IFSAGUITwinPointObject).ChildConnectPoint = New PointF(250, tree_level)
                 ' Example: a root with two leaf children starting at 50 puts the children at 50
                 ' and 100 and leaves the level at 150.
-                set_element_points(tmp_element, tmx_level)
+                set_element_points(tmp_element, tree_level)
             End If
         Next
     End Sub

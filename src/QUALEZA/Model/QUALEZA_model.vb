@@ -73,18 +73,18 @@ Public Class QUALEZA_model
     ''' </summary>
     Public Overrides Function GetResultProcessingReader(ByVal TargetSystem As TELRORIA.FSASystem, ByVal Results As Object) As System.IO.TextReader
         'Return the reader for the standard Nud Table Default Formatting
-        Dim strBullder As New System.Text.StringBuilder()
-        strBullder.Append("<%" & System.Environment.NewLine)
-        strBullder.Append("Option Strict off" & System.Environment.NewLine)
-        strBullder.Append("Public Class Output" & System.Environment.NewLine)
-        strBullder.Append("Public Sub Go(Document as object, OutputData as object)" & System.Environment.NewLine)
-        strBullder.Append("%>" & System.Environment.NewLine)
-        strBullder.Append("<PRE><%=ctype(OutputData,string)%></PRE></body></html>" & System.Environment.NewLine)
-        strBullder.Append("<%" & System.Environment.NewLine) 'need an open to match the close in the pre.
-        strBullder.Append("end sub" & System.Environment.NewLine)
-        strBullder.Append("end class" & System.Environment.NewLine)
-        strBullder.Append("%>" & System.Environment.NewLine)
-        Return New IO.StringReader(strBullder.ToString)
+        Dim strBuilder As New System.Text.StringBuilder()
+        strBuilder.Append("<%" & System.Environment.NewLine)
+        strBuilder.Append("Option Strict off" & System.Environment.NewLine)
+        strBuilder.Append("Public Class Output" & System.Environment.NewLine)
+        strBuilder.Append("Public Sub Go(Document as object, OutputData as object)" & System.Environment.NewLine)
+        strBuilder.Append("%>" & System.Environment.NewLine)
+        strBuilder.Append("<PRE><%=ctype(OutputData,string)%></PRE></body></html>" & System.Environment.NewLine)
+        strBuilder.Append("<%" & System.Environment.NewLine) 'need an open to match the close in the pre.
+        strBuilder.Append("end sub" & System.Environment.NewLine)
+        strBuilder.Append("end class" & System.Environment.NewLine)
+        strBuilder.Append("%>" & System.Environment.NewLine)
+        Return New IO.StringReader(strBuilder.ToString)
     End Function
 
     ''' <summary>
@@ -388,7 +388,7 @@ Public Class QUALEZA_model
         secondaryCode = CInt(Math.Floor(errorCode / 10) * 10 - thirdCode)
         ' With 2253: 2253 - 2000 - 250 = 3. A units digit of 0 on a nonzero code, such as 1250,
         ' still reaches the "Success" text below.
-        initCode = CInt(errorCode - thirdCode - secondaryCode)
+        initCode = errorCode - thirdCode - secondaryCode
 
         Dim errorString As String
         Select Case thirdCode
@@ -822,8 +822,7 @@ Public Class QUALEZA_model
             Dim element As TELRORIA.FSAGUIElement = Target_NudsSystem.Elements.Item(orderedKeys(idx))
             If element IsNot Nothing Then
                 Dim manholesewer As QUALEZASystem.ManholeSewer = CType(element, QUALEZASystem.ManholeSewer)
-                Dim HTMLCode As String = QUALEZASystem.ManholeSewer.getManholeInputHTML(manholesewer)
-                stringWriter.WriteLine(HTMLCode)
+                stringWriter.WriteLine(QUALEZASystem.ManholeSewer.getManholeInputHTML(manholesewer))
             End If
         Next
         stringWriter.WriteLine("</table>")
@@ -860,8 +859,7 @@ Public Class QUALEZA_model
             Dim element As TELRORIA.FSAGUIElement = Target_NudsSystem.Elements.Item(orderedKeys(idx))
             If element IsNot Nothing Then
                 Dim manholesewer As QUALEZASystem.ManholeSewer = CType(element, QUALEZASystem.ManholeSewer)
-                Dim HTMLCode As String = QUALEZASystem.ManholeSewer.getManholeOutputHTML(manholesewer)
-                stringWriter.WriteLine(HTMLCode)
+                stringWriter.WriteLine(QUALEZASystem.ManholeSewer.getManholeOutputHTML(manholesewer))
             End If
         Next
         stringWriter.WriteLine("</table>")
@@ -920,8 +918,7 @@ Public Class QUALEZA_model
                 ' the manhole tables but in none of the sewer tables.
                 If Not manholesewer.Parent Is Nothing Then
 
-                    Dim HTMLCode As String = QUALEZASystem.ManholeSewer.getSewerInputHTML(manholesewer)
-                    stringWriter.WriteLine(HTMLCode)
+                    stringWriter.WriteLine(QUALEZASystem.ManholeSewer.getSewerInputHTML(manholesewer))
                 End If
             End If
         Next
@@ -966,8 +963,7 @@ Public Class QUALEZA_model
                 'Don't put the virtual "sewer" at the outfall. Downstream invert is enough.
                 If Not manholesewer.Parent Is Nothing Then
 
-                    Dim HTMLCode As String = QUALEZASystem.ManholeSewer.getSewerFlowHTML(manholesewer)
-                    stringWriter.WriteLine(HTMLCode)
+                    stringWriter.WriteLine(QUALEZASystem.ManholeSewer.getSewerFlowHTML(manholesewer))
                 End If
             End If
         Next
@@ -1016,8 +1012,7 @@ Public Class QUALEZA_model
                 'Don't put the virtual "sewer" at the outfall.
                 If Not manholesewer.Parent Is Nothing Then
 
-                    Dim HTMLCode As String = QUALEZASystem.ManholeSewer.getSewerSizingHTML(manholesewer)
-                    stringWriter.WriteLine(HTMLCode)
+                    stringWriter.WriteLine(QUALEZASystem.ManholeSewer.getSewerSizingHTML(manholesewer))
                 End If
             End If
         Next
@@ -1071,8 +1066,7 @@ Public Class QUALEZA_model
                 'Don't put the virtual "sewer" at the outfall.
                 If Not manholesewer.Parent Is Nothing Then
 
-                    Dim HTMLCode As String = QUALEZASystem.ManholeSewer.getEGL_HTML(manholesewer)
-                    stringWriter.WriteLine(HTMLCode)
+                    stringWriter.WriteLine(QUALEZASystem.ManholeSewer.getEGL_HTML(manholesewer))
                 End If
             End If
         Next
@@ -1128,8 +1122,7 @@ Public Class QUALEZA_model
                 'Don't put the virtual "sewer" at the outfall.
                 If Not manholesewer.Parent Is Nothing Then
 
-                    Dim HTMLCode As String = QUALEZASystem.ManholeSewer.getExcavationHTML(manholesewer)
-                    stringWriter.WriteLine(HTMLCode)
+                    stringWriter.WriteLine(QUALEZASystem.ManholeSewer.getExcavationHTML(manholesewer))
                 End If
             End If
         Next
@@ -1138,7 +1131,7 @@ Public Class QUALEZA_model
         stringWriter.Write("<span style=""font-weight:bold;"">Total earth volume for sewer trenches = </span>")
         ' Dividing by 27 turns cubic feet into cubic yards, since 1 yd³ = 27 ft³. For example,
         ' 5400 becomes 200. Format "0" rounds to a whole number.
-        stringWriter.Write((CDbl(Target_NudsSystem.exInfo_Vol) / 27).ToString("0"))
+        stringWriter.Write((Target_NudsSystem.exInfo_Vol / 27).ToString("0"))
         stringWriter.Write(" cubic yards.")
         stringWriter.WriteLine("</p>")
         stringWriter.WriteLine("<ul>")
