@@ -60,14 +60,14 @@ Public Module CustomAttributes
     ''' Returns the first matching attribute, or Nothing when the property has none.
     ''' </summary>
     Public Function getSystemAttribute(ByRef prop As PropertyDescriptor) As CustomSystemIndices
-        Dim aattribute As System.Attribute
+        Dim attr As System.Attribute
         Dim ctrlIndex As CustomSystemIndices
         With prop
-            For Each aattribute In .Attributes
+            For Each attr In .Attributes
                 ' Only an exact type match counts, so a subclass of the attribute is not picked
                 ' up.
-                If aattribute.GetType() Is GetType(CustomSystemIndices) Then
-                    ctrlIndex = aattribute
+                If attr.GetType() Is GetType(CustomSystemIndices) Then
+                    ctrlIndex = attr
                     Exit For
                 End If
             Next
@@ -168,12 +168,12 @@ Public Module CustomAttributes
     End Class
 
     Public Function getElementAttribute(ByRef prop As PropertyDescriptor) As CustomElementIndices
-        Dim aattribute As System.Attribute
+        Dim attr As System.Attribute
         Dim ctrlIndex As CustomElementIndices
         With prop
-            For Each aattribute In .Attributes
-                If aattribute.GetType() Is GetType(CustomElementIndices) Then
-                    ctrlIndex = aattribute
+            For Each attr In .Attributes
+                If attr.GetType() Is GetType(CustomElementIndices) Then
+                    ctrlIndex = attr
                     Exit For
                 End If
             Next

@@ -25,9 +25,8 @@ Friend Module CustomUIs
                 End If
                 Dim myDlg As New dlgManning
                 myDlg.import(iValue)
-                Dim dlgRslt As DialogResult = myDlg.ShowDialog
                 ' Cancelling returns the original object unchanged.
-                If dlgRslt <> DialogResult.OK Then Return value
+                If myDlg.ShowDialog <> DialogResult.OK Then Return value
                 iValue = myDlg.export
                 Return iValue.ToString
             Catch ex As Exception
@@ -47,8 +46,7 @@ Friend Module CustomUIs
                 If value.ToString <> "" Then iValue = CType(value, Single) Else iValue = 0
                 Dim myDlg As New dlgBendEditor
                 myDlg.import(iValue)
-                Dim dlgRslt As DialogResult = myDlg.ShowDialog
-                If dlgRslt <> DialogResult.OK Then Return value
+                If myDlg.ShowDialog <> DialogResult.OK Then Return value
                 iValue = myDlg.export
                 Return iValue.ToString
             Catch ex As Exception
@@ -67,8 +65,7 @@ Friend Module CustomUIs
                 If value.ToString <> "" Then iValue = CType(value, Single) Else iValue = 0
                 Dim myDlg As New dlgLateralEditor
                 myDlg.import(iValue)
-                Dim dlgRslt As DialogResult = myDlg.ShowDialog
-                If dlgRslt <> DialogResult.OK Then Return value
+                If myDlg.ShowDialog <> DialogResult.OK Then Return value
                 iValue = myDlg.export
                 Return iValue.ToString
             Catch ex As Exception
@@ -100,8 +97,7 @@ Friend Module CustomUIs
                 End If
                 Dim myDlg As New dlgVelEditor
                 myDlg.import(current_vel, basin_slope)
-                Dim dlgRslt As DialogResult = myDlg.ShowDialog
-                If dlgRslt <> DialogResult.OK Then Return value
+                If myDlg.ShowDialog <> DialogResult.OK Then Return value
                 ' Only the velocity is returned; a slope changed in the dialog is not written
                 ' back to the manhole.
                 myDlg.export(current_vel, basin_slope)

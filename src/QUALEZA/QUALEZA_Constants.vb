@@ -84,8 +84,8 @@ Public Module QUALEZA_Constants
         Dim ms As New MemoryStream
         formatter.Serialize(ms, value)
         Dim temp As Byte() = ms.ToArray
-        Dim g1 As System.Security.Cryptography.MD5 = System.Security.Cryptography.MD5.Create()
-        temp = g1.ComputeHash(temp)
+        Dim hasher As System.Security.Cryptography.MD5 = System.Security.Cryptography.MD5.Create()
+        temp = hasher.ComputeHash(temp)
         Return temp
     End Function
     ''' <summary>

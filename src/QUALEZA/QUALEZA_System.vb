@@ -216,14 +216,14 @@ End Class
         Next i
     End Sub
 
-    Public Sub New(ByVal a As Integer)
-        If a > 0 Then
-            ReDim root_nodes(a)
+    Public Sub New(ByVal upper_bound As Integer)
+        If upper_bound > 0 Then
+            ReDim root_nodes(upper_bound)
         Else
             ' A zero or negative size still allocates two slots.
             ReDim root_nodes(1)
         End If
-        For i As Integer = 0 To a
+        For i As Integer = 0 To upper_bound
             root_nodes(i) = New parent_child(4)
         Next
     End Sub

@@ -53,7 +53,7 @@ Public Class dlgBendEditor
         'This will import the last value of the bend coefficent
         'then prepare and the display
         Dim bSquared As Double = 0.00000196
-        Dim fourAC As Double = 0.000578 * (0.025 - oldBendLoss)
+        Dim fourAC As Double = 0.000578 * (C - oldBendLoss)
 
         ' A negative discriminant means no angle reaches that coefficient, so the angle falls to
         ' 0.
@@ -179,11 +179,11 @@ Public Class dlgBendEditor
         If rdoFlat.Checked Then
             ' K = A*theta^2 + B*theta + 0.025. At 90 degrees this is 1.17045 + 0.126 + 0.025 =
             ' 1.32145, shown as 1.32.
-            bloss = CSng(A * theta ^ 2 + B * theta + 0.025)
+            bloss = CSng(A * theta ^ 2 + B * theta + C)
         Else
             ' The smaller A2 and B2 apply here. At 90 degrees this is 0.8748 + 0.099 + 0.025 =
             ' 0.9988, shown as 1.00.
-            bloss = CSng(A2 * theta ^ 2 + B2 * theta + 0.025)
+            bloss = CSng(A2 * theta ^ 2 + B2 * theta + C2)
 
         End If
 

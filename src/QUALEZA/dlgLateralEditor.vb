@@ -32,10 +32,10 @@ Public Class dlgLateralEditor
     ''' coefficient from the angle, so export returns that rounded value, not the one passed in.
     ''' </summary>
     Public Overloads Sub import(ByVal oldLateralLoss As Double)
-        ' These locals shadow the class constants. A here is B squared, and B here is 4*A*(1 -
-        ' coefficient). Together they are the discriminant terms of the quadratic in calcCoeff.
-        Dim A As Double = 0.000277788889
-        Dim B As Double = 0.0003704 * (1.0# - oldLateralLoss)
+        ' bSquared is B squared, and fourAC is 4*A*(1 - coefficient). Together they are the
+        ' discriminant terms of the quadratic in calcCoeff.
+        Dim bSquared As Double = 0.000277788889
+        Dim fourAC As Double = 0.0003704 * (1.0# - oldLateralLoss)
 
         ' A coefficient of about zero is what calcCoeff gives for a lateral line.
         If oldLateralLoss < 0.00000001 Then
@@ -45,18 +45,18 @@ Public Class dlgLateralEditor
             Me.rdoMainLine.Checked = True
 
             ' A negative discriminant means no angle gives this coefficient.
-            If A < B Then
+            If bSquared < fourAC Then
                 Me.numAngle.Value = 0
             Else
                 ' This takes the smaller root, (-B - sqrt)/(2*A), with 2*A = 0.0001852. For 0.4375
                 ' it gives (0.016667 - 0.008333)/0.0001852, about 45.
-                Dim temp As Double = CSng((0.016667 - Math.Sqrt(A - B)) / 0.0001852)
-                If temp < 0 Then
+                Dim angle As Double = CSng((0.016667 - Math.Sqrt(bSquared - fourAC)) / 0.0001852)
+                If angle < 0 Then
                     Me.numAngle.Value = 0
-                ElseIf temp > 180 Then
+                ElseIf angle > 180 Then
                     Me.numAngle.Value = 180
                 Else
-                    Me.numAngle.Value = temp
+                    Me.numAngle.Value = angle
                 End If
             End If
         End If
@@ -141,24 +141,24 @@ Public Class dlgLateralEditor
     End Sub
 
     Private Sub calcCoeff()
-        Dim tempX, tempY As Double
-        tempX = Convert.ToSingle(numAngle.Value)
+        Dim angle, coeff As Double
+        angle = Convert.ToSingle(numAngle.Value)
 
         If Me.rdoMainLine.Checked Then
-            If Math.Abs(tempX) < 0.00000001 Then
-                tempY = 1.0#
+            If Math.Abs(angle) < 0.00000001 Then
+                coeff = 1.0#
             Else
-                tempY = CSng(A * tempX ^ 2 + B * tempX + C)
+                coeff = CSng(A * angle ^ 2 + B * angle + C)
             End If
-            If tempY > 1.0# Then tempY = 1.0#
-            If tempY < 0.25 Then tempY = 0.25
+            If coeff > 1.0# Then coeff = 1.0#
+            If coeff < 0.25 Then coeff = 0.25
         Else
-            tempY = 0.0#
+            coeff = 0.0#
         End If
 
         ' Rounding keeps the stored value equal to the two-decimal label.
-        tempY = CSng(Math.Round(tempY, 2))
-        m_LatLossCoeff = tempY
+        coeff = CSng(Math.Round(coeff, 2))
+        m_LatLossCoeff = coeff
         Me.lblBL.Text = m_LatLossCoeff.ToString("0.00")
         ' This redraws the junction for the new angle or line type.
         Me.pbViewer.Invalidate()

@@ -66,7 +66,7 @@ Public Class BSDLoader
         Dim XMLBlockIdent() As Char
         Dim connection_dictionary As New Sewer_Connection.Sewer_Connection_Dictionary
         Dim tmpQUALEZASystem As QUALEZASystem = Nothing
-        Dim valid As Boolean
+        Dim has_errors As Boolean
         Try
             ' Only a file starting with "JMBF" (binary) or "<QUA" (the XML root element with
             ' nothing before it) is loaded; anything else leaves the system Nothing and is
@@ -97,17 +97,17 @@ Public Class BSDLoader
                     Dim validator As New QUALEZA.Validator.QUALEZAValidator()
                     validator.reduce_output = Not QUALEZA_Constants.ManageSaveOpts(QUALEZA_Constants.blk_option_index.VerboseValidate)
                     Dim results() As TELRORIA.Validator.ValidationError = validator.Validate(tmpQUALEZASystem)
-                    valid = False
+                    has_errors = False
                     If results IsNot Nothing Then
                         For Each onError As TELRORIA.Validator.ValidationError In results
-                            ' This parses as (Priority = Fatal) = True, so valid becomes True once
+                            ' This parses as (Priority = Fatal) = True, so has_errors becomes True once
                             ' any result is Fatal; the dialog appears only then, listing every
                             ' result including non-fatal ones.
-                            If onError.Priority = TELRORIA.Validator.ValidationError.PriorityLevels.Error = True AndAlso valid = False Then
-                                valid = True
+                            If onError.Priority = TELRORIA.Validator.ValidationError.PriorityLevels.Error = True AndAlso has_errors = False Then
+                                has_errors = True
                             End If
                         Next
-                        If valid Then
+                        If has_errors Then
                             With New dlgValidatorResults
                                 .import(results)
                                 .setPrompt("The following is a list of errors you need to correct before you run the model.")
@@ -349,10 +349,9 @@ Public Class BSDLoader
     ''' </summary>
     Private Sub readIPOS(ByRef open_file_reader As BinaryReader, ByRef tmp_System As QUALEZASystem) 'IPOS
         Dim view_clip_rect As RectangleF = RectangleF.FromLTRB(Single.MaxValue, Single.MaxValue, Single.MinValue, Single.MinValue)
-        Dim max_w As Integer
-        Dim max_s As Integer
+        Dim manhole_count As Integer
+        Dim sewer_count As Integer
         Dim tmp_sewer As QUALEZASystem.ManholeSewer
-        Dim tmp_sewer_s As QUALEZASystem.ManholeSewer
         Dim block_length As Integer
         Dim tmp_point As PointF
 
@@ -363,10 +362,10 @@ Public Class BSDLoader
             open_file_reader.BaseStream.Position = open_file_reader.BaseStream.Position + 8
             tmp_id = 0
             block_length = open_file_reader.ReadInt16()
-            max_w = block_length
+            manhole_count = block_length
             block_length = open_file_reader.ReadInt16()
-            max_s = block_length
-            For i As Integer = 1 To max_w
+            sewer_count = block_length
+            For i As Integer = 1 To manhole_count
                 ' All three values are read before the lookup, so an unknown id is skipped without
                 ' misaligning the records that follow.
                 tmp_id = open_file_reader.ReadInt16()
@@ -385,7 +384,7 @@ Public Class BSDLoader
             Next
             ' Only the record with id 0 is used; other sewer records are read and discarded, and
             ' the loop stops at the first id 0 without reading the rest.
-            For i As Integer = 1 To max_s
+            For i As Integer = 1 To sewer_count
                 tmp_id = open_file_reader.ReadInt16
                 tmp_y = open_file_reader.ReadInt16()
                 tmp_x = open_file_reader.ReadInt16()
@@ -395,8 +394,7 @@ Public Class BSDLoader
                 If tmp_id = 0 Then
                     tmp_sewer = tmp_System.find_element(QUALEZASystem.ElementTypes.Sewer, 0)
                     If tmp_sewer IsNot Nothing Then
-                        tmp_sewer_s = tmp_sewer
-                        tmp_sewer_s.ParentConnectPoint = New PointF(tmp_x, tmp_y)
+                        tmp_sewer.ParentConnectPoint = New PointF(tmp_x, tmp_y)
                     End If
                     Exit For
                 End If
@@ -440,32 +438,32 @@ Public Class BSDLoader
         'It is widely understood that manhole and sewer have a 1:1 relationship. It is conceivable that elements 
         'may be arranged in such a manner that they have a multiple relationship. This block will id the manhole
         'element and multiple sewer elements to which related sesrialized data exists.
-        Dim datalength As Integer
+        Dim sewer_id As Integer
         Dim tmp_sewer As QUALEZASystem.ManholeSewer
         Dim tmp_string As String
-        Dim tmp_id As Integer
+        Dim record_count As Integer
 
         Dim bracket_test() As Byte
-        Dim crown_ref As Boolean = False
+        Dim invert_ref As Boolean = False
         If find_block("CRIV", open_file_reader) Then
             open_file_reader.BaseStream.Position = open_file_reader.BaseStream.Position + 8
-            tmp_id = open_file_reader.ReadInt32() 'number of sewers to modify
+            record_count = open_file_reader.ReadInt32() 'number of sewers to modify
             bracket_test = New Byte() {0, 0}
-            For i As Integer = 1 To tmp_id
-                datalength = open_file_reader.ReadInt16()
+            For i As Integer = 1 To record_count
+                sewer_id = open_file_reader.ReadInt16()
                 bracket_test = open_file_reader.ReadBytes(2)
-                tmp_sewer = tmp_System.find_element(QUALEZASystem.ElementTypes.Sewer, datalength)
+                tmp_sewer = tmp_System.find_element(QUALEZASystem.ElementTypes.Sewer, sewer_id)
                 If tmp_sewer Is Nothing Then
-                    tmp_string = "Sewer " & datalength.ToString & " could not be found!"
+                    tmp_string = "Sewer " & sewer_id.ToString & " could not be found!"
                     Throw New Exception(tmp_string)
                 End If
                 ' Only the pair FF FF selects the Invert datum; any other pair gives Crown.
                 If bracket_test(0) = &HFF And bracket_test(1) = &HFF Then
-                    crown_ref = True
+                    invert_ref = True
                 Else
-                    crown_ref = False
+                    invert_ref = False
                 End If
-                If crown_ref = True Then
+                If invert_ref = True Then
                     tmp_sewer.Sewer_ElevType = QUALEZASystem.ManholeSewer.ElevDatum.Invert
                 Else
                     tmp_sewer.Sewer_ElevType = QUALEZASystem.ManholeSewer.ElevDatum.Crown
@@ -729,7 +727,7 @@ Public Class BSDLoader
         Dim newImage As New TELRORIA.tagged_image
         Dim loc_x As Integer = 0
         Dim loc_y As Integer = 0
-        Dim tmp_outcome As Boolean
+        Dim lighten As Boolean
 
         newImage.filename = xmlIterator.GetAttribute("FILENAME", "")
         newImage.Caption = xmlIterator.GetAttribute("CAPTION", "")
@@ -770,11 +768,11 @@ Public Class BSDLoader
             ' Update_Image needs to size it.
             newImage.Aspect = CSng(newImage.Screen_Height / newImage.Screen_Width)
         End If
-        tmp_outcome = Boolean.Parse(xmlIterator.GetAttribute("LIGHTEN", ""))
+        lighten = Boolean.Parse(xmlIterator.GetAttribute("LIGHTEN", ""))
         newImage.opacity = CInt(xmlIterator.GetAttribute("OPACITY", ""))
         ' LIGHTEN must be True exactly when opacity is not 100: 100 with False, or 60 with True,
         ' passes; 100 with True, or 60 with False, throws.
-        If (newImage.opacity = 100) = tmp_outcome Then
+        If (newImage.opacity = 100) = lighten Then
             Throw New Exception("Error Loading Images: Opacity is recorded incorrectly for " & newImage.Caption)
         End If
         ' Only enabled images go through Update_Image; disabled ones are added to the list as

@@ -71,7 +71,7 @@ Public Class BSDSaver
     Public Overrides Function SaveFSASystem(ByVal FileName As String, ByVal TargetSystem As TELRORIA.FSASystem) As Boolean
         Dim tmpQualeZaSystem As QUALEZASystem = DirectCast(TargetSystem, QUALEZASystem)
         Dim tmpValidator As New QUALEZA.Validator.QUALEZAValidator
-        Dim sStr As Boolean = False
+        Dim saved As Boolean = False
         Dim flag_nonsaveable As Boolean = False
         Dim SaveFile As System.IO.FileStream = Nothing
         Dim Warnings As dlgValidatorResults
@@ -93,7 +93,7 @@ Public Class BSDSaver
                 ' FileMode.Create truncates any existing file of this name.
                 SaveFile = New FileStream(FileName, FileMode.Create)
                 SaveFile.Seek(0L, SeekOrigin.Begin)
-                sStr = Partial_Save(SaveFile, tmpQualeZaSystem)
+                saved = Partial_Save(SaveFile, tmpQualeZaSystem)
                 SaveFile.Close()
                 SaveFile.Dispose()
                 SaveFile = Nothing
@@ -116,12 +116,12 @@ Public Class BSDSaver
             ' stream itself, returning False.
             SaveFile = New FileStream(FileName, FileMode.Create)
             SaveFile.Seek(0L, SeekOrigin.Begin)
-            sStr = Full_Save(SaveFile, tmpQualeZaSystem)
+            saved = Full_Save(SaveFile, tmpQualeZaSystem)
             SaveFile.Close()
             SaveFile.Dispose()
             SaveFile = Nothing
         End If
-        Return sStr
+        Return saved
     End Function
 
     ''' <summary>
@@ -141,7 +141,7 @@ Public Class BSDSaver
         index(1) = CInt(save_file_writer.Seek(0I, SeekOrigin.Current)) ' End of current block
         index(2) = index(1) - index(0) ' length of block
         save_file_writer.Seek(index(0) + 4I, SeekOrigin.Begin)
-        save_file_writer.Write(CInt(index(2)))
+        save_file_writer.Write(index(2))
         save_file_writer.Seek(index(1), SeekOrigin.Begin) ' Go back to end of block
         index(0) = index(1) ' set beginning of next block to end of previous block
     End Sub

@@ -334,22 +334,22 @@ Public Class QUALEZALoader : Inherits Loader
 
             ' Becomes True once the header line is written, which marks that at least one
             ' validation entry exists.
-            Dim all_ok As Boolean = False
+            Dim header_written As Boolean = False
 
             ' Validation entries are only shown; the system is still returned.
             If Not val_results Is Nothing Then
                 Dim stw As StringWriter = Nothing
                 Dim sb As StringBuilder = Nothing
                 For Each error_line As TELRORIA.Validator.ValidationError In val_results
-                    If all_ok = False Then
+                    If header_written = False Then
                         sb = New StringBuilder
                         stw = New StringWriter(sb)
                         stw.WriteLine("Validation results:")
-                        all_ok = True
+                        header_written = True
                     End If
                     stw.WriteLine(error_line.ToString)
                 Next
-                If all_ok = True Then
+                If header_written = True Then
                     stw.Flush()
                     MsgBox(sb.ToString)
                     stw.Close()

@@ -35,7 +35,7 @@ Public Class QUALEZASaver
         Dim validator As QUALEZAValidator
         Dim errors() As ValidationError
         Dim target As QUALEZASystem
-        Dim errorCount As Integer
+        Dim entryCount As Integer
 
         ' Implicit narrowing. Any other FSASystem throws InvalidCastException to the caller rather
         ' than returning False.
@@ -43,7 +43,7 @@ Public Class QUALEZASaver
         validator = New QUALEZAValidator
         errors = validator.Validate(target)
 
-        errorCount = 0
+        entryCount = 0
 
         ' A False result from check_and_display ends the save before the file is opened, so an
         ' existing file is left untouched.
@@ -138,8 +138,8 @@ Public Class QUALEZASaver
             SW.WriteLine(str)
             ' This counts every element, but the loop writes lines only for elements whose type is
             ' exactly ManholeSewer. Subclasses and other types are skipped.
-            errorCount = target.Elements.Count
-            SW.WriteLine(errorCount)
+            entryCount = target.Elements.Count
+            SW.WriteLine(entryCount)
             For Each element In target.Elements.Values
                 'if the element is a sewer, export it
                 If element.GetType() Is GetType(QUALEZASystem.ManholeSewer) Then
@@ -208,9 +208,9 @@ Public Class QUALEZASaver
 
 
             'Second, determine how many entries to the manhole list there will be
-            errorCount = target.Elements.Count - 1
+            entryCount = target.Elements.Count - 1
             'Write this to the file
-            str = errorCount.ToString
+            str = entryCount.ToString
             SW.WriteLine(str)
 
             'now write the sewers and junctions

@@ -43,7 +43,7 @@ Public Class QUALEZAValidator
         Try
             Dim S As QUALEZASystem = ObjectGraph
             Dim ErrorString As String
-            Dim elevs As ValidationError()
+            Dim system_errors As ValidationError()
             Dim e As FSAGUIElement
             Dim ME_count As Integer = 0
 
@@ -57,11 +57,11 @@ Public Class QUALEZAValidator
             ' Get the root of the node
             ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
-            elevs = S.Validate(reduce_output)
+            system_errors = S.Validate(reduce_output)
             ' S.Validate may return Nothing when the system has nothing to report.
-            If elevs IsNot Nothing Then
-                For i As Integer = 0 To elevs.Length - 1
-                    AddValidationError(elevs(i))
+            If system_errors IsNot Nothing Then
+                For i As Integer = 0 To system_errors.Length - 1
+                    AddValidationError(system_errors(i))
                 Next
             End If
 
@@ -218,7 +218,7 @@ Public Class QUALEZAValidator
     ''' </summary>
     Public Shared Function check_and_display(ByRef error_array As ValidationError(), Optional ByVal only_error As Boolean = False) As Boolean
         Dim out As Boolean = True
-        Dim output As Boolean = True
+        Dim entry_ok As Boolean = True
         If error_array IsNot Nothing Then
 
 
@@ -234,16 +234,16 @@ Public Class QUALEZAValidator
 
             For Each VE In error_array
                 If VE.Priority = ValidationError.PriorityLevels.Error Then
-                    output = False
+                    entry_ok = False
                 Else
-                    output = True
+                    entry_ok = True
                 End If
 
                 ' Once an Error entry is seen, the result stays False.
-                out = out And output
+                out = out And entry_ok
 
                 If only_error Then
-                    If Not output Then
+                    If Not entry_ok Then
                         SW.WriteLine(VE.ToString)
                     End If
                 Else
