@@ -70,7 +70,7 @@ Module Autosave
                 BinaryReaderStream.Close()
 
 
-                If CInt(HashLen * 8) <> SHA1Manager.HashSize Then
+                If HashLen * 8 <> SHA1Manager.HashSize Then
                     Return Nothing
                 End If
                 'Compare the stored hash with the computed one.

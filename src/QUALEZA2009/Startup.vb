@@ -245,7 +245,7 @@ Module Startup
     ''' ms until both flags are set.
     ''' </summary>
     Public Sub ShowSplashForm()
-        Dim TimerTh As Thread = Thread.CurrentThread
+        Dim SplashThread As Thread = Thread.CurrentThread
 
         Dim MySplash As New frmSplash
         ' System.Timers.Timer raises Elapsed on a pool thread, so DoneWaiting can be set while
@@ -263,7 +263,7 @@ Module Startup
             SplashShown = True
             ' The priority is lowered after the splash is painted so the polling loop yields to
             ' the loading on the main thread.
-            TimerTh.Priority = ThreadPriority.BelowNormal
+            SplashThread.Priority = ThreadPriority.BelowNormal
             While Not (DoneWaiting And DoneLoading)
                 System.Threading.Thread.Sleep(100)
             End While
@@ -271,14 +271,14 @@ Module Startup
         Finally
             ' The Finally block also runs when the main thread aborts this thread, so the splash
             ' and the timer are released in both cases.
-            TimerTh.Priority = ThreadPriority.Normal
+            SplashThread.Priority = ThreadPriority.Normal
             MySplash.Hide()
             MySplash.Dispose()
             MySplash = Nothing
             ASyncTimer.Stop()
             RemoveHandler ASyncTimer.Elapsed, AddressOf ASyncTimerTick
             ASyncTimer = Nothing
-            TimerTh = Nothing
+            SplashThread = Nothing
         End Try
     End Sub
     ''' <summary>
@@ -286,8 +286,7 @@ Module Startup
     ''' </summary>
     Public Sub ASyncTimerTick(ByVal s As Object, ByVal e As System.Timers.ElapsedEventArgs)
         DoneWaiting = True
-        Dim MyTimer As System.Timers.Timer = CType(s, System.Timers.Timer)
-        MyTimer.Stop()
+        CType(s, System.Timers.Timer).Stop()
     End Sub
 
     ''' <summary>

@@ -18,10 +18,9 @@ Partial Friend Class frmVIS
     ''' </summary>
     Friend Sub BeginMultiMove(Optional ByVal DisconnectAndMove As Boolean = False)
         DuringMoveDrag = True
-        Dim target As ClickTarget = CurrentMouseState.TargetClicked
 
         ' A grabbed element that is not selected is selected first, so it takes part in the move.
-        If target.TargetElement.Selected = False Then
+        If CurrentMouseState.TargetClicked.TargetElement.Selected = False Then
             SelectElement(CurrentMouseState.TargetClicked.TargetElement, False, True)
         End If
 
@@ -482,22 +481,22 @@ Partial Friend Class frmVIS
         newElement.ApplyDefaults()
 
         ' Names are FriendlyName plus the lowest free number from 1 up: if X1 and X2 exist the new
-        ' element gets X3. uniquename is True while the candidate is already taken.
+        ' element gets X3. NameTaken is True while the candidate is already taken.
         Dim t As Integer = 1
         Dim s As String = newElement.FriendlyName
         Dim newname As String
-        Dim uniquename As Boolean
+        Dim NameTaken As Boolean
         Do
-            uniquename = False
+            NameTaken = False
             newname = s + t.ToString
             For Each t_element As FSAGUIElement In CurrentSystem.Elements.Values()
                 If t_element.Name = newname Then
-                    uniquename = True
+                    NameTaken = True
                     Exit For
                 End If
             Next
             t += 1
-        Loop While uniquename = True
+        Loop While NameTaken = True
         newElement.Name = newname
         SetUndoState()
         Dirty = True
@@ -625,7 +624,7 @@ Partial Friend Class frmVIS
         Dim newmult As Single
         ' One wheel notch reports a Delta of 120, so each notch doubles or halves the scale: 1
         ' becomes 2 going up and 0.5 going down.
-        newmult = CurrentSystem.ScaleMultiplier * (2.0 ^ (e.Delta / 120))
+        newmult = CurrentSystem.ScaleMultiplier * (ZoomFactorBase ^ (e.Delta / WheelDelta))
 
         ' The drawing point under the pointer is taken before the scale changes, so it is measured
         ' at the old zoom.
@@ -678,9 +677,7 @@ Partial Friend Class frmVIS
                 t_zoomcenter.X = t_zoomcenter.X * CurrentSystem.ScaleMultiplier
                 t_zoomcenter.Y = t_zoomcenter.Y * CurrentSystem.ScaleMultiplier
 
-                Dim t_point As Point = New Point(t_zoomcenter.X, t_zoomcenter.Y)
-
-                System.Windows.Forms.Cursor.Position = pbPalette.PointToScreen(t_point)
+                System.Windows.Forms.Cursor.Position = pbPalette.PointToScreen(New Point(t_zoomcenter.X, t_zoomcenter.Y))
 
 
                 pbPalette.Invalidate()
@@ -705,12 +702,12 @@ Partial Friend Class frmVIS
                 ' steps of 10 and 100, at 2 all three double. Math.Ceiling keeps the steps at
                 ' least 1: at 0.0625 the maximum is 6250, the small change 1 and the large change
                 ' 7.
-                .Maximum = CInt(Math.Ceiling(100000 * t_mult))
+                .Maximum = CInt(Math.Ceiling(MaximumYExtent * t_mult))
                 .SmallChange = CInt(Math.Ceiling(10 * t_mult))
                 .LargeChange = CInt(Math.Ceiling(100 * t_mult))
             End With
             With hscrPan
-                .Maximum = CInt(Math.Ceiling(100000 * t_mult))
+                .Maximum = CInt(Math.Ceiling(MaximumXExtent * t_mult))
                 .SmallChange = CInt(Math.Ceiling(10 * t_mult))
                 .LargeChange = CInt(Math.Ceiling(100 * t_mult))
             End With

@@ -110,16 +110,16 @@ Partial Friend Class frmVIS
 
 
       Try
-        Dim Val As IFSAModuleClass()
-        Dim ValEL As FSASystem
-        Val = MyModuleManager.GetClassesFromModules(GetType(FSASystem))
-        If Val Is Nothing Then
-        ElseIf Val.Length = 0 Then
+        Dim SystemClasses As IFSAModuleClass()
+        Dim SystemClass As FSASystem
+        SystemClasses = MyModuleManager.GetClassesFromModules(GetType(FSASystem))
+        If SystemClasses Is Nothing Then
+        ElseIf SystemClasses.Length = 0 Then
         Else
 
-          For Each I As IFSAModuleClass In Val
-            ValEL = CType(I, FSASystem)
-            LoaderType = ValEL.PreferedLoader
+          For Each I As IFSAModuleClass In SystemClasses
+            SystemClass = CType(I, FSASystem)
+            LoaderType = SystemClass.PreferedLoader
             If LoaderType Is Nothing Then
             Else
               ' Several system classes may share a loader, and each loader type is listed once.
@@ -299,16 +299,16 @@ Finished:
           SelectElement(Nothing, True, True)
 
           'Get all the savers
-          Dim SaverType() As IFSAModuleClass
+          Dim AllSavers() As IFSAModuleClass
           ' Nothing stops the export here. An empty result falls through to the X = 0 check
           ' below.
-          SaverType = MyModuleManager.GetClassesFromModules(GetType(Saver))
-          If SaverType Is Nothing Then
+          AllSavers = MyModuleManager.GetClassesFromModules(GetType(Saver))
+          If AllSavers Is Nothing Then
             MsgBox("No valid file output filters where found.")
             Return False
           End If
 
-          For Each SV As Saver In SaverType
+          For Each SV As Saver In AllSavers
             ' Only savers that can write the current system's type are offered, and the system's
             ' preferred saver is left out.
             If SV.CanSaveType(CurrentSystem.GetType) AndAlso SV.GetType IsNot CurrentSystem.PreferedSaver Then
@@ -329,10 +329,10 @@ Finished:
           Array.Sort(SAVERS2)
 
 
-          Dim Saver As Integer
+          Dim SaverIndex As Integer
           'Use SAVERS2 to build the output file filter
-          For Saver = 0 To SAVERS2.GetUpperBound(0)
-            MenuDeclaration.Append(SAVERS2(Saver).Filter)
+          For SaverIndex = 0 To SAVERS2.GetUpperBound(0)
+            MenuDeclaration.Append(SAVERS2(SaverIndex).Filter)
             MenuDeclaration.Append("|"c)
           Next
 
@@ -362,8 +362,8 @@ Finished:
             If SAVETHIS IsNot Nothing Then
               ' On a repeated pass the saver picked last time is preselected. FilterIndex is
               ' 1-based, and -1 from IndexOf leaves the dialog's index alone.
-              Saver = Array.IndexOf(Of SWMMIO.Saver)(SAVERS2, SAVETHIS)
-              If Saver <> -1 Then csdSave.FilterIndex = Saver + 1
+              SaverIndex = Array.IndexOf(Of SWMMIO.Saver)(SAVERS2, SAVETHIS)
+              If SaverIndex <> -1 Then csdSave.FilterIndex = SaverIndex + 1
 
             End If
             Select Case csdSave.ShowDialog(Me)
@@ -399,12 +399,12 @@ Finished:
               Exit Do
             End If
           Loop
-          Dim Val As Boolean
-          Val = SAVETHIS.SaveFSASystem(ChoosenFile, CurrentSystem)
+          Dim Saved As Boolean
+          Saved = SAVETHIS.SaveFSASystem(ChoosenFile, CurrentSystem)
           ' The selection is cleared both before and after saving, so nothing is left selected
           ' whichever way the save goes.
           SelectElement(Nothing, True, True)
-          Return Val
+          Return Saved
         Catch ex As Exception
           MsgBox("An error occured while saving your file. You data was not saved.")
           Return False
@@ -452,18 +452,18 @@ Finished:
 
 
         'Find the loaders
-        Dim LoaderType() As IFSAModuleClass
+        Dim AllLoaders() As IFSAModuleClass
 
-        LoaderType = MyModuleManager.GetClassesFromModules(GetType(Loader))
-        If LoaderType Is Nothing Then
+        AllLoaders = MyModuleManager.GetClassesFromModules(GetType(Loader))
+        If AllLoaders Is Nothing Then
           MsgBox("There are no valid file input filters availible.")
           GoTo Finished
-        ElseIf LoaderType.Length = 0 Then
+        ElseIf AllLoaders.Length = 0 Then
           MsgBox("There are no valid file input filters availible.")
           GoTo Finished
         End If
 
-        For Each LD As Loader In LoaderType
+        For Each LD As Loader In AllLoaders
           ' The system's own preferred loader is left out, so Import offers only other formats.
           ' The instances returned by the module manager are used directly.
           If LD.GetType IsNot CurrentSystem.PreferedLoader Then
@@ -626,9 +626,9 @@ Finished:
   Public Sub SetToolMenus()
 
     'These are all the tools
-    Dim Val As Tool.ToolCollection
+    Dim ProviderTools As Tool.ToolCollection
     Dim SelectedTool As Tool
-    Dim Val2() As IFSAModuleClass
+    Dim ToolProviders() As IFSAModuleClass
 
     Dim Tools As New Tool.ToolCollection
     Dim OrginizedMenus As New Hashtable
@@ -643,22 +643,22 @@ Finished:
 
     'Get the tool proivders
     Try
-      Val2 = MyModuleManager.GetClassesFromModules(GetType(ToolProvider))
+      ToolProviders = MyModuleManager.GetClassesFromModules(GetType(ToolProvider))
     Catch ex As Exception
       Exit Sub
     End Try
-    If Val2 Is Nothing Then
+    If ToolProviders Is Nothing Then
       Exit Sub
-    ElseIf Val2.Length < 1 Then
+    ElseIf ToolProviders.Length < 1 Then
       Exit Sub
     End If
 
-    For Each Cl As ToolProvider In Val2
+    For Each Cl As ToolProvider In ToolProviders
       Try
         ' A provider that throws is skipped so that the other providers still contribute tools.
-        Val = Cl.GetTools(CurrentSystem.GetType)
-        If Val IsNot Nothing Then
-          For Each SelectedTool In Val
+        ProviderTools = Cl.GetTools(CurrentSystem.GetType)
+        If ProviderTools IsNot Nothing Then
+          For Each SelectedTool In ProviderTools
             Tools.Add(SelectedTool)
           Next
         End If
@@ -744,9 +744,9 @@ Finished:
     Dim ToUpdate As Stack
     Dim ToRemove As Stack
     Dim TGType As Type, ToolMenuType As Type, CurrentItem As MenuItem
-    Dim Convert As ToolGroupMenu
+    Dim GroupMenuItem As ToolGroupMenu
     Dim ListItem As MenuItem
-    Dim Convert2 As ToolMenu
+    Dim ToolMenuItem As ToolMenu
 
     ToUpdate = New Stack
     ToRemove = New Stack
@@ -781,18 +781,18 @@ Finished:
 
       'Remove event handelers
       If ToolMenuType.IsAssignableFrom(CurrentItem.GetType) Then
-        Convert2 = CType(CurrentItem, ToolMenu)
+        ToolMenuItem = CType(CurrentItem, ToolMenu)
         Try
           ' Unhooking releases the handlers added in SetToolMenus. Failures here are ignored so
           ' the remaining items are still detached.
-          RemoveHandler Convert2.Click, AddressOf ToolMenu_Click
+          RemoveHandler ToolMenuItem.Click, AddressOf ToolMenu_Click
         Catch ex As Exception
         End Try
       End If
       If TGType.IsAssignableFrom(CurrentItem.GetType) Then
-        Convert = CType(CurrentItem, ToolGroupMenu)
+        GroupMenuItem = CType(CurrentItem, ToolGroupMenu)
         Try
-          RemoveHandler Convert.Popup, AddressOf ToolGroupMenu_Popup
+          RemoveHandler GroupMenuItem.Popup, AddressOf ToolGroupMenu_Popup
         Catch ex As Exception
         End Try
       End If

@@ -84,14 +84,14 @@ Partial Friend Class frmVIS
     End Sub
 
     Private Sub mnuSelectLikeCurrent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSelectLikeCurrent.Click
-        Dim ti As New ArrayList()
+        Dim SelectedTypes As New ArrayList()
         Dim Elements() As FSAGUIElement
         Dim index As Integer
         For Each o As FSAGUIElement In Me.CurrentSystem.Elements.Values()
             If o.Selected Then
                 Dim t As Type = o.GetType
-                If Not ti.Contains(t) Then
-                    ti.Add(t)
+                If Not SelectedTypes.Contains(t) Then
+                    SelectedTypes.Add(t)
                 End If
             End If
         Next
@@ -100,7 +100,7 @@ Partial Friend Class frmVIS
         For Each o As FSAGUIElement In Me.CurrentSystem.Elements.Values
             ' The types are matched exactly, so a subclass of a selected element's type is not
             ' picked up. With nothing selected, Elements stays Nothing when it is passed on.
-            If ti.Contains(o.GetType) Then
+            If SelectedTypes.Contains(o.GetType) Then
                 ReDim Preserve Elements(index)
                 Elements(index) = o
                 index += 1
@@ -233,10 +233,10 @@ Partial Friend Class frmVIS
                 Windows.Forms.Application.DoEvents()
 
                 AddHandler Model.StateChanged, AddressOf Me.ModelStateChanged
-                Dim SMR As Model.ModelStateReturn = Model.BeginRunModel(Me.CurrentSystem, Me.SystemFileName)
+                Dim RunResult As Model.ModelStateReturn = Model.BeginRunModel(Me.CurrentSystem, Me.SystemFileName)
 
-                If Not SMR.Success AndAlso SMR.ErrorMessage IsNot Nothing AndAlso SMR.ErrorMessage.Trim.Length > 0 Then
-                    MsgBox(SMR.ErrorMessage)
+                If Not RunResult.Success AndAlso RunResult.ErrorMessage IsNot Nothing AndAlso RunResult.ErrorMessage.Trim.Length > 0 Then
+                    MsgBox(RunResult.ErrorMessage)
                 End If
 
                 ' The status form is closed as soon as BeginRunModel returns. The model is treated

@@ -33,10 +33,10 @@ Partial Friend Class frmVIS
         CreateNewSystem()
 
         'Initialize our scroll bars 
-        vscrPan.Maximum = 100000
-        vscrPan.Minimum = 1
-        hscrPan.Maximum = 100000
-        hscrPan.Minimum = 1
+        vscrPan.Maximum = MaximumYExtent
+        vscrPan.Minimum = MinimumYExtent
+        hscrPan.Maximum = MaximumXExtent
+        hscrPan.Minimum = MinimumXExtent
         vscrPan.SmallChange = 10
         vscrPan.LargeChange = 100
         hscrPan.SmallChange = 10
@@ -295,8 +295,7 @@ Partial Friend Class frmVIS
     End Sub
 
     Friend Sub SelectElement(ByVal TargetElement As FSAGUIElement, Optional ByVal ClearSelected As Boolean = True, Optional ByVal UpdateGrid As Boolean = True)
-        Dim SingleElementArray As FSAGUIElement() = New FSAGUIElement() {TargetElement}
-        SelectElements(SingleElementArray, ClearSelected, UpdateGrid)
+        SelectElements(New FSAGUIElement() {TargetElement}, ClearSelected, UpdateGrid)
     End Sub
 
     Friend Sub SelectNextElement()
@@ -311,7 +310,7 @@ Partial Friend Class frmVIS
             CurrentSelection = getSelectedElements()
             If CurrentSelection Is Nothing Then
                 'Nothing was selected so make them select something
-                If DirectCast(CurrentSystem.Elements, DictionaryBase).Count < 1 Then
+                If CurrentSystem.Elements.Count < 1 Then
                     Me.pnMainStatus.Text = ("No Elements to Select!")
                     Exit Sub
                 End If
@@ -366,7 +365,7 @@ Partial Friend Class frmVIS
             CurrentSelection = getSelectedElements()
             If CurrentSelection Is Nothing Then
                 'Nothing was selected so make them select something
-                If DirectCast(CurrentSystem.Elements, DictionaryBase).Count < 1 Then
+                If CurrentSystem.Elements.Count < 1 Then
                     Me.pnMainStatus.Text = ("No Elements to Select!")
                     Exit Sub
                 End If
@@ -874,8 +873,8 @@ Partial Friend Class frmVIS
             If FullRegion.Height = 0 Then Exit Try
             ' The smaller ratio keeps the whole region on the page. A 700x900 margin area and a
             ' 1400x1200 region give 0.5 and 0.75, so 0.5 is used.
-            WidthScale = CSng(PrintBounds.Width / FullRegion.Width)
-            HeightScale = CSng(PrintBounds.Height / FullRegion.Height)
+            WidthScale = PrintBounds.Width / FullRegion.Width
+            HeightScale = PrintBounds.Height / FullRegion.Height
 
             OldScale = CurrentSystem.ScaleMultiplier
             If WidthScale < HeightScale Then
