@@ -1,14 +1,7 @@
 using System;
-using System.Drawing;
-using System.Collections.Generic;
 using System.ComponentModel;
 using System.Windows.Forms;
-using System.Xml;
 using System.Windows.Forms.Design;
-using System.Xml.XPath;
-using System.Drawing.Design;
-using System.Security.Permissions;
-using System.Reflection;
 
 namespace OpenPGrid {
     /// <summary>
