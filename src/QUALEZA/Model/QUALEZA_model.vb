@@ -477,12 +477,12 @@ Public Class QUALEZA_model
             'Create the StringWriter from the template
             stringWriter = loadTemplate(System.Windows.Forms.Application.StartupPath & "/template.html")
             'Document Title
-            Dim HTMLCode As String = getHTMLTitle(tmpSystem, orderedKeys)
+            Dim docTitle As String = getHTMLTitle(tmpSystem, orderedKeys)
             ' StringBuilder.Replace changes every occurrence of the marker. A marker missing from
             ' the template drops that section without an error.
-            stringWriter.GetStringBuilder.Replace("<!-- UDS2010:DOCTITLE -->", HTMLCode)
+            stringWriter.GetStringBuilder.Replace("<!-- UDS2010:DOCTITLE -->", docTitle)
 
-            HTMLCode = getModelHeaderInfo(tmpSystem, orderedKeys)
+            Dim HTMLCode As String = getModelHeaderInfo(tmpSystem, orderedKeys)
             stringWriter.GetStringBuilder.Replace("<!-- UDS2010:INFO -->", HTMLCode)
 
             HTMLCode = getSystemHeaderInfo(tmpSystem, orderedKeys)
@@ -524,7 +524,7 @@ Public Class QUALEZA_model
             For page As Integer = 1 To lastPage
                 pageNames(page) = IO.Path.ChangeExtension(filename, Nothing) & "_" & (page + 1) & IO.Path.GetExtension(filename)
                 pages(page) = loadTemplate(System.Windows.Forms.Application.StartupPath & "/template.html")
-                pages(page).GetStringBuilder.Replace("<!-- UDS2010:DOCTITLE -->", getHTMLTitle(tmpSystem, orderedKeys))
+                pages(page).GetStringBuilder.Replace("<!-- UDS2010:DOCTITLE -->", docTitle)
                 stringWriter.GetStringBuilder.Replace("<!-- UDS2010:TOC -->", "<a href=""" & IO.Path.GetFileName(pageNames(page)) & """>Pg. " & (page + 1) & "</a><br/>" & vbCrLf & "<!-- UDS2010:TOC -->")
             Next
 
