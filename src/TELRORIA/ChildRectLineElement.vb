@@ -44,8 +44,8 @@ Public MustInherit Class ChildRectLineElement
         m_ChildConnectPoint.Y + Math.Sin(Angle) * 40)
 
         Dim ParentClickPoint As New PointF( _
-        m_ChildConnectPoint.X + Math.Cos(-Angle) * 8, _
-        m_ChildConnectPoint.Y + Math.Sin(-Angle) * 8)
+        m_ChildConnectPoint.X + Math.Cos(Angle) * 8, _
+        m_ChildConnectPoint.Y + Math.Sin(Angle) * 8)
 
         ChildDist = GraphicsTools.GetDistanceToLineEdge(ChildClickPoint, ParentClickPoint, Target)
         ChildDist -= MaxExtent
@@ -145,7 +145,11 @@ Public MustInherit Class ChildRectLineElement
 
         ' A shared bit means both endpoints lie beyond the same edge. For example, both left of
         ' the rectangle gives 8 And 8, so drawing is skipped.
-        If (ParentZone And ChildZone) <> 0 Then Exit Sub
+        If (ParentZone And ChildZone) <> 0 Then
+            ChildPen.Dispose()
+            Brush.Dispose()
+            Exit Sub
+        End If
 
         Dim Angle As Double = Math.Atan2(m_ParentConnectPoint.Y - m_ChildConnectPoint.Y, m_ParentConnectPoint.X - m_ChildConnectPoint.X)
         ' Box corners: c1 and c4 sit 16 units either side of the child point, and c2 and c3 sit 32
