@@ -420,7 +420,9 @@ Imports System.ComponentModel
         Dim DrawTime As Long
         Dim BoolSelected As Boolean
         DrawTime = Date.Now.Ticks
-        g.FillRectangle(New SolidBrush(m_BackgroundColor), TargetRect)
+        Using bgBrush As New SolidBrush(m_BackgroundColor)
+            g.FillRectangle(bgBrush, TargetRect)
+        End Using
         Dim FSAGUIElement As FSAGUIElement
         ' Turns the screen rectangle into the visible area in system units. Example: an
         ' 800x600 target at (0,0) with scale 2 and pan (100,50) gives a 400x300 area starting
@@ -520,6 +522,7 @@ Imports System.ComponentModel
                 End If
             Next
         End If
+        Outline.Dispose()
         ' If nothing contributed, an empty RectangleF at (0,0) is returned instead of the
         ' sentinel extremes.
         If Not (MinX = Single.MaxValue Or MaxX = Single.MinValue Or MinY = Single.MaxValue Or MaxY = Single.MinValue) Then
@@ -754,9 +757,9 @@ End Class
         If m_images Is Nothing Then
             m_images = New Serial_Collection(Of tagged_image)
         End If
-        ' Because of the +1, at most max_imgs - 1 images are held. Example: with max_imgs 5,
-        ' adding succeeds while Count is 3 or less, so the list tops out at 4.
-        If m_images.Count + 1 < m_max_images Then
+        ' At most max_imgs images are held. Example: with max_imgs 5,
+        ' adding succeeds while Count is 4 or less, so the list tops out at 5.
+        If m_images.Count < m_max_images Then
             Dim new_key As String = image.Key
             Dim key_number As Long
             ' The key must be at least 5 characters with a numeric remainder, or Remove or
