@@ -139,6 +139,11 @@ Public Module GraphicsTools
             p.Transform(m)
 
             g.FillPath(LabelBrush, p)
+
+            m.Dispose()
+            p.Dispose()
+            LabelFont.Dispose()
+            sf.Dispose()
         End With
     End Sub
 
