@@ -169,8 +169,8 @@ Public Class Image_Manager
 
         dlg_SelectImage.InitialDirectory = System.Environment.GetFolderPath(Environment.SpecialFolder.Personal)
 
-        ' Cancel is not told apart from OK; only the File.Exists test below decides.
-        dlg_SelectImage.ShowDialog()
+        ' Cancel leaves the current file and settings untouched.
+        If dlg_SelectImage.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
         ' CheckFileExists is off, so a name that does not exist can come back; it is cleared here.
         If System.IO.File.Exists(dlg_SelectImage.FileName) Then
             Try
