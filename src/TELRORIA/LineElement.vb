@@ -290,7 +290,12 @@ Public MustInherit Class DualLineElement
         If m_ChildConnectPoint.X > TargetRect.Right Then ChildViewportPosition = ChildViewportPosition Or GraphicsTools.ViewportPoints.right
         If m_ChildConnectPoint.Y < TargetRect.Top Then ChildViewportPosition = ChildViewportPosition Or GraphicsTools.ViewportPoints.top
         If m_ChildConnectPoint.Y > TargetRect.Bottom Then ChildViewportPosition = ChildViewportPosition Or GraphicsTools.ViewportPoints.bottom
-        If (ParentViewportPosition And ChildViewportPosition) <> 0 Then Exit Sub
+        If (ParentViewportPosition And ChildViewportPosition) <> 0 Then
+            MainLine.Dispose()
+            SecondaryLine.Dispose()
+            my_brush.Dispose()
+            Exit Sub
+        End If
 
         ' The line's direction plus a quarter turn gives the perpendicular for the offset. A
         ' left-to-right horizontal line has angle 0, turned to pi/2, giving deltaX 0 and deltaY 4.
