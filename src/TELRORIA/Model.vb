@@ -97,6 +97,8 @@ Public Function BeginRunModel(ByRef TargetSystem As FSASystem, ByVal Filename As
         Return ReturnValue
     End If
 
+    ReturnValue.ResultString = GenerateOutput(TargetSystem, Filename, ModelResult)
+    ReturnValue.Success = True
     Return ReturnValue
 End Function
 Protected Function GenerateOutput(ByVal TargetSystem As FSASystem, ByVal SourceFilename As String, ByVal ReturnedData As Object) As String
