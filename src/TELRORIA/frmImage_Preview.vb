@@ -69,6 +69,10 @@ Public Class frmImage_Preview
                     End If
                     pic_width_px = scale
                     pic_height_px = CInt(temp_image.Screen_Height * (scale / temp_image.Screen_Width))
+                    If pic_height_px > Me.pbPreview.Height Then
+                        pic_height_px = Me.pbPreview.Height
+                        pic_width_px = CInt(temp_image.Screen_Width * (pic_height_px / temp_image.Screen_Height))
+                    End If
                     pic_margin = CInt((Me.pbPreview.Width - pic_width_px) / 2)
                     e.Graphics.DrawImage(temp_image.Image, pic_margin, CInt((Me.pbPreview.Height - pic_height_px) / 2), pic_width_px, pic_height_px)
                 Else
