@@ -86,6 +86,7 @@ Public Module MelnedorStringExtension
     Public Function is_single(ByVal m_string As String, ByVal name As String, Optional ByVal min_extent As Single = Single.MinValue, Optional ByVal max_extent As Single = Single.MaxValue) As Boolean
         Try
             Dim my_single As Single = Single.Parse(m_string)
+            If Single.IsNaN(my_single) Then Return False
 
             If my_single < min_extent Or my_single > max_extent Then
                 Dim msg As String = name & " must be less than " & max_extent & " and greater than " & min_extent
