@@ -369,7 +369,9 @@ Public Class QUALEZATools
             frmElevations.import(CType(current_system, QUALEZA.QUALEZASystem))
             ' The profiles are edited in place, so when the dialog is not confirmed this returns
             ' Failure and the host rolls the edits back.
-            If frmElevations.ShowDialog = Windows.Forms.DialogResult.OK Then
+            Dim dlgResult As DialogResult = frmElevations.ShowDialog
+            frmElevations.Dispose()
+            If dlgResult = Windows.Forms.DialogResult.OK Then
                 Return Tool.ToolResponseFlags.Success Or Tool.ToolResponseFlags.ChangedData
             Else
                 Return Tool.ToolResponseFlags.Failure
