@@ -94,16 +94,14 @@ Public Class dlgNewProfile
                     mSystem.Profile_Data.remove(tmp)
                 End If
             Else 'If the profile already exists the data just need to be modified
-                ' The name is written to the edited profile before the duplicate check, so a
-                ' rejected name stays on it. Cancel restores only the ends.
-                profile.Name = txtProfileName.Text
+                ' The name is written to the edited profile only after the checks below pass.
                 Dim tmp As QUALEZA.QUALEZASystem.Profile
                 ' ensure non-duplicate profile names
                 For Each tmp In mSystem.Profile_Data.Values
                     ' if the profile being tested is NOT the profile
                     '  that we are editing and its name matches the name
                     '  of the entered profile...
-                    If tmp IsNot profile AndAlso tmp.Name.ToUpper.Trim = profile.Name.ToUpper.Trim Then
+                    If tmp IsNot profile AndAlso tmp.Name.ToUpper.Trim = txtProfileName.Text.ToUpper.Trim Then
                         ' ... notify user and return false
                         MsgBox("A profile with the name '" & txtProfileName.Text & "' already exists! Select a different name.", MsgBoxStyle.OkOnly, "Invalid Profile")
                         Return False
@@ -116,6 +114,7 @@ Public Class dlgNewProfile
                     MsgBox("Could not edit profile! Check to make sure the name is unique and the start and end elements are in the same branch.", MsgBoxStyle.OkOnly, "Invalid Profile")
                     Return False
                 End If
+                profile.Name = txtProfileName.Text
             End If
 
         Catch ex As Exception
