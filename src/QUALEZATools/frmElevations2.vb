@@ -71,6 +71,7 @@ Public Class frmElevations2
             ' returned profile is not in the list, nothing is selected.
             Me.lstProfiles.SelectedItem = new_profile
         End If
+        frm_new.Dispose()
         Me.ResumeLayout()
     End Sub
 
@@ -88,6 +89,7 @@ Public Class frmElevations2
             populateProfiles()
             Me.lstProfiles.SelectedItem = ret_profile
         End If
+        frm_new.Dispose()
         Me.ResumeLayout()
         pbViewport.Invalidate()
     End Sub
@@ -147,12 +149,12 @@ Public Class frmElevations2
 
             'Check if the combo index change was not cleared
             If Me.lstProfiles.SelectedItem Is Nothing Then
-                Dim replaceSize As SizeF = system_graphics.MeasureString("Nothing Selected.", _
-                                                                New Font(FontFamily.GenericSansSerif, 12, FontStyle.Bold))
-                system_graphics.DrawString("Nothing Selected.", _
-                                            New Font(FontFamily.GenericSansSerif, 12, FontStyle.Bold), _
-                                            Brushes.Black, (TargetRect.Width / 2) - (replaceSize.Width / 2), _
-                                            (TargetRect.Height / 2) - (replaceSize.Height / 2))
+                Using fnt As New Font(FontFamily.GenericSansSerif, 12, FontStyle.Bold)
+                    Dim replaceSize As SizeF = system_graphics.MeasureString("Nothing Selected.", fnt)
+                    system_graphics.DrawString("Nothing Selected.", fnt, _
+                                                Brushes.Black, (TargetRect.Width / 2) - (replaceSize.Width / 2), _
+                                                (TargetRect.Height / 2) - (replaceSize.Height / 2))
+                End Using
                 Draw = False
                 Exit Function
             End If
@@ -170,8 +172,8 @@ Public Class frmElevations2
 
                 'Check is values could be drawn
                 If penpath_data_array Is Nothing Then
-                    ' Both throws end in the Catch below, which shows a message box and returns
-                    ' False instead of drawing.
+                    ' Both throws end in the Catch below, which writes the message on the view and
+                    ' returns False.
                     Throw New Exception("Could Not Generate Graphics.")
                 End If
 
@@ -212,19 +214,21 @@ Public Class frmElevations2
 
                 Draw = True
             Else
-                Dim replaceSize As SizeF = system_graphics.MeasureString("Could not Draw Profile." & ControlChars.NewLine & _
-                                                                            "Are the selected elements in the same branch?", _
-                                                                New Font(FontFamily.GenericSansSerif, 12, FontStyle.Bold))
-                system_graphics.DrawString("Could not Draw Profile." & ControlChars.NewLine & _
-                                            "Are the selected elements in the same branch?", _
-                                            New Font(FontFamily.GenericSansSerif, 12, FontStyle.Bold), _
-                                            Brushes.Black, (TargetRect.Width / 2) - (replaceSize.Width / 2), _
-                                            (TargetRect.Height / 2) - (replaceSize.Height / 2))
+                Using fnt As New Font(FontFamily.GenericSansSerif, 12, FontStyle.Bold)
+                    Dim replaceSize As SizeF = system_graphics.MeasureString("Could not Draw Profile." & ControlChars.NewLine & _
+                                                                                "Are the selected elements in the same branch?", fnt)
+                    system_graphics.DrawString("Could not Draw Profile." & ControlChars.NewLine & _
+                                                "Are the selected elements in the same branch?", fnt, _
+                                                Brushes.Black, (TargetRect.Width / 2) - (replaceSize.Width / 2), _
+                                                (TargetRect.Height / 2) - (replaceSize.Height / 2))
+                End Using
                 Draw = False
             End If
         Catch ex As Exception
             'Clear missing elements and alert 
-            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Drawing Error")
+            Using fnt As New Font(FontFamily.GenericSansSerif, 12, FontStyle.Bold)
+                system_graphics.DrawString(ex.Message, fnt, Brushes.Black, TargetRect.X, TargetRect.Y)
+            End Using
             Draw = False
         End Try
     End Function
@@ -318,9 +322,8 @@ Public Class frmElevations2
             Draw(exportG, screenRect)
 
             ' Draw catches its own errors, so the file is still saved when the profile could not
-            ' be drawn. Save without an ImageFormat takes the encoder from the bitmap, not from
-            ' the chosen extension.
-            exportB.Save(filename)
+            ' be drawn. The format follows the chosen extension, and PNG is used for the others.
+            exportB.Save(filename, TELRORIA.GraphicsTools.ExportFormat(filename))
             MsgBox("Sucessfully Saved " & filename)
         Catch ex As Exception
             'Display Error Message

@@ -358,4 +358,17 @@ Public Module GraphicsTools
 
 #End Region
 
+    ''' <summary>
+    ''' The image format that a saved picture's extension names; PNG for any other extension.
+    ''' </summary>
+    Public Function ExportFormat(ByVal filename As String) As System.Drawing.Imaging.ImageFormat
+        Select Case IO.Path.GetExtension(filename).ToLower()
+            Case ".bmp" : Return System.Drawing.Imaging.ImageFormat.Bmp
+            Case ".jpg" : Return System.Drawing.Imaging.ImageFormat.Jpeg
+            Case ".gif" : Return System.Drawing.Imaging.ImageFormat.Gif
+            Case ".tif" : Return System.Drawing.Imaging.ImageFormat.Tiff
+            Case Else : Return System.Drawing.Imaging.ImageFormat.Png
+        End Select
+    End Function
+
 End Module
