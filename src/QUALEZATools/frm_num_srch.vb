@@ -12,7 +12,7 @@ Public Class frm_num_srch
 
         Me.SuspendLayout()
 
-        Me.Name = _name
+        Me.Text = _name
 
         ' Any type other than Sewer or Manhole checks Both, replacing the designer's Manholes
         ' default.
