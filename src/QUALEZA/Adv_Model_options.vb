@@ -43,7 +43,7 @@ Public Class Adv_Model_options
             Pnl_Manholes.Enabled = False
             Pnl_Sewers.Enabled = False
             Pnl_Summary.Enabled = False
-        Else
+        ElseIf Not Rdo_RptOff.Checked Then
             Pnl_Manholes.Enabled = True
             Pnl_Sewers.Enabled = True
             Pnl_Summary.Enabled = True
