@@ -90,7 +90,7 @@ Public Class Dynamic_Validator
 
             ' don't bother with stuff that isn't selected AND
             ' is supposed to be significant to us
-            If (element.Selected Or chk_only_sel.Checked = False) AndAlso element.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) Then
+            If (element.Selected Or chk_only_sel.Checked = False) AndAlso TypeOf element Is QUALEZASystem.ManholeSewer Then
 
                 ' make the current element into an MS
                 Dim ms_elem As QUALEZASystem.ManholeSewer
