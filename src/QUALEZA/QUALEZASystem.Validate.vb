@@ -73,7 +73,7 @@ Partial Public Class QUALEZASystem
             err_count = err_count + 1
         End If
 
-        If retPd.as_integer < 0 Then
+        If retPd.as_integer <= 0 Then
             st = "Rainfall return period must be greater than 0! Expected values are 2, 5, 10, 25, 50, and 100."
             ReDim Preserve outvals(err_count)
             outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
@@ -128,14 +128,14 @@ Partial Public Class QUALEZASystem
             End If
 
         Else
-            ' Only negative intensities are reported, so a value of zero passes this check.
-            If ITable_005.as_single < 0 Then
+            ' Intensities of zero or less are reported by this check.
+            If ITable_005.as_single <= 0 Then
                 st = "Rainfall intensity at 5 minutes must be greater than 0!"
                 ReDim Preserve outvals(err_count)
                 outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
                 err_count = err_count + 1
             End If
-            If ITable_010.as_single < 0 Then
+            If ITable_010.as_single <= 0 Then
                 st = "Rainfall intensity at 10 minutes must be greater than 0!"
                 ReDim Preserve outvals(err_count)
                 outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
@@ -147,7 +147,7 @@ Partial Public Class QUALEZASystem
                 err_count = err_count + 1
             End If
 
-            If ITable_020.as_single < 0 Then
+            If ITable_020.as_single <= 0 Then
                 st = "Rainfall intensity at 20 minutes must be greater than 0!"
                 ReDim Preserve outvals(err_count)
                 outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
@@ -159,7 +159,7 @@ Partial Public Class QUALEZASystem
                 err_count = err_count + 1
             End If
 
-            If ITable_030.as_single < 0 Then
+            If ITable_030.as_single <= 0 Then
                 st = "Rainfall intensity at 30 minutes must be greater than 0!"
                 ReDim Preserve outvals(err_count)
                 outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
@@ -171,7 +171,7 @@ Partial Public Class QUALEZASystem
                 err_count = err_count + 1
             End If
 
-            If ITable_040.as_single < 0 Then
+            If ITable_040.as_single <= 0 Then
                 st = "Rainfall intensity at 40 minutes must be greater than 0!"
                 ReDim Preserve outvals(err_count)
                 outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
@@ -183,7 +183,7 @@ Partial Public Class QUALEZASystem
                 err_count = err_count + 1
             End If
 
-            If ITable_060.as_single < 0 Then
+            If ITable_060.as_single <= 0 Then
                 st = "Rainfall intensity at 60 minutes must be greater than 0!"
                 ReDim Preserve outvals(err_count)
                 outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
@@ -195,7 +195,7 @@ Partial Public Class QUALEZASystem
                 err_count = err_count + 1
             End If
 
-            If ITable_120.as_single < 0 Then
+            If ITable_120.as_single <= 0 Then
                 st = "Rainfall intensity at 120 minutes must be greater than 0!"
                 ReDim Preserve outvals(err_count)
                 outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
