@@ -168,7 +168,8 @@ Partial Public Class QUALEZASystem : Inherits TELRORIA.FSASystem
             If Value = "" Then
                 systemParam.retPd = Short.MinValue
             ElseIf Value.is_single() Then
-                systemParam.retPd = Short.Parse(Value)
+                Dim parsedRetPd As Short
+                If Short.TryParse(Value, parsedRetPd) Then systemParam.retPd = parsedRetPd
             End If
         End Set
     End Property
@@ -262,6 +263,7 @@ Partial Public Class QUALEZASystem : Inherits TELRORIA.FSASystem
         Protected manhole As UDSManhole
         Protected sewer As UDSSewer
         Protected exInfo As SwrExcavationInfo
+        Private Shared m_associatedIcon As Icon
 
 #End Region
 
@@ -351,8 +353,9 @@ Partial Public Class QUALEZASystem : Inherits TELRORIA.FSASystem
                     ' A number already used by another manhole in the same system is rejected with
                     ' an exception, and the stored number is not changed.
                     If CType(Container, QUALEZASystem).find_element(ElementTypes.Manhole, Value) IsNot Nothing Then
+                        Dim usedManholeNumber As Short = Value
                         Value = find_available_ID(ElementTypes.Manhole)
-                        Throw New ArgumentException("There is already a manhole " & Value.ToString)
+                        Throw New ArgumentException("There is already a manhole " & usedManholeNumber.ToString)
                     End If
 
                 End If
@@ -379,8 +382,9 @@ Partial Public Class QUALEZASystem : Inherits TELRORIA.FSASystem
                     End If
 
                     If CType(Container, QUALEZASystem).find_element(ElementTypes.Sewer, Value) IsNot Nothing Then
+                        Dim usedSewerNumber As Short = Value
                         Value = find_available_ID(ElementTypes.Sewer)
-                        Throw New ArgumentException("There is already a sewer " & Value.ToString)
+                        Throw New ArgumentException("There is already a sewer " & usedSewerNumber.ToString)
                     End If
 
                 End If
@@ -399,7 +403,7 @@ Partial Public Class QUALEZASystem : Inherits TELRORIA.FSASystem
                 MyBase.Container = Value
 
                 If MyBase.Container Is Nothing Then Exit Property
-                If Not MyBase.Container.GetType.IsAssignableFrom(GetType(QUALEZASystem)) Then Exit Property
+                If Not GetType(QUALEZASystem).IsAssignableFrom(MyBase.Container.GetType) Then Exit Property
 
                 Dim parentSystem = CType(Container, QUALEZASystem)
 
@@ -438,7 +442,8 @@ Partial Public Class QUALEZASystem : Inherits TELRORIA.FSASystem
         End Property
         <ComponentModel.Browsable(False)> Public Overrides ReadOnly Property AssociatedIcon() As Icon
             Get
-                Return Icon.FromHandle(ManholeIcon.GetHicon)
+                If m_associatedIcon Is Nothing Then m_associatedIcon = Icon.FromHandle(ManholeIcon.GetHicon)
+                Return CType(m_associatedIcon.Clone(), Icon)
             End Get
         End Property
         <ComponentModel.Browsable(False)> Protected Overrides ReadOnly Property DashType() As Drawing.Drawing2D.DashStyle
