@@ -421,13 +421,13 @@ Partial Public Class QUALEZASystem
                     new_element.SewerNumber = CType(myElement.GetAttribute("SEWER"), Int16)
 
                     'extended properties
-                    If QUALEZA_Constants.ManageSaveOpts(QUALEZA_Constants.blk_option_index.LoadEDSP) Then new_element.Print = Boolean.Parse(myElement.GetAttribute("PRINT"))
+                    If QUALEZA_Constants.ManageSaveOpts(QUALEZA_Constants.blk_option_index.LoadEDSP) Then If myElement.HasAttribute("PRINT") Then new_element.Print = Boolean.Parse(myElement.GetAttribute("PRINT"))
                     If QUALEZA_Constants.ManageSaveOpts(QUALEZA_Constants.blk_option_index.LoadEDSP) Then new_element.Notes = myElement.GetAttribute("NOTES")
                     ' myColorCode is reused for the line weight text below, so its value depends
                     ' on the order of these lines.
                     If QUALEZA_Constants.ManageSaveOpts(QUALEZA_Constants.blk_option_index.LoadEDSP) Then myColorCode = myElement.GetAttribute("COLOR")
-                    If QUALEZA_Constants.ManageSaveOpts(QUALEZA_Constants.blk_option_index.LoadEDSP) Then sewerProfileColor = System.Drawing.Color.FromArgb(Int32.Parse(myColorCode))
-                    If QUALEZA_Constants.ManageSaveOpts(QUALEZA_Constants.blk_option_index.LoadEDSP) Then new_element.Color = sewerProfileColor
+                    If QUALEZA_Constants.ManageSaveOpts(QUALEZA_Constants.blk_option_index.LoadEDSP) Then If myElement.HasAttribute("COLOR") Then sewerProfileColor = System.Drawing.Color.FromArgb(Int32.Parse(myColorCode))
+                    If QUALEZA_Constants.ManageSaveOpts(QUALEZA_Constants.blk_option_index.LoadEDSP) Then If myElement.HasAttribute("COLOR") Then new_element.Color = sewerProfileColor
                     If QUALEZA_Constants.ManageSaveOpts(QUALEZA_Constants.blk_option_index.LoadEDSP) Then If myElement.HasAttribute("LINEWEIGHT") Then myColorCode = myElement.GetAttribute("LINEWEIGHT")
                     If QUALEZA_Constants.ManageSaveOpts(QUALEZA_Constants.blk_option_index.LoadEDSP) Then If myElement.HasAttribute("LINEWEIGHT") Then new_element.LineWeight = CInt(myColorCode)
 
