@@ -405,6 +405,8 @@ Public Class BSDLoader
             ' Comparing with Nothing compares with an all-zero RectangleF, so an empty bounds
             ' rectangle leaves every position unshifted.
             If view_clip_rect <> Nothing Then
+                tmp_x = 0
+                tmp_y = 0
                 If view_clip_rect.Left <= 0 Then
                     ' Shift so the leftmost point lands xAdjust pixels from the edge: Left = -40
                     ' gives a shift of 40 + 25 = 65.
