@@ -256,11 +256,20 @@ Public Class QUALEZASaver
             ' SW is Nothing when creating the stream or the writer failed. The partial file stays
             ' on disk, the message is shown and False is returned.
             If SW IsNot Nothing Then
-                SW.Flush()
-                FS.Flush()
+                Try
+                    SW.Flush()
+                    FS.Flush()
+                Catch
+                End Try
 
-                SW.Close()
-                FS.Close()
+                Try
+                    SW.Close()
+                Catch
+                End Try
+                Try
+                    FS.Close()
+                Catch
+                End Try
                 SW = Nothing
                 FS = Nothing
             End If
