@@ -100,19 +100,21 @@ Public Class dlgBendEditor
         Dim armPen As Pen
 
         'get the size of the drawing area
-        centerX = e.ClipRectangle.X + e.ClipRectangle.Width / 2
-        centerY = e.ClipRectangle.Y + e.ClipRectangle.Height / 2
+        centerX = pbViewer.ClientRectangle.X + pbViewer.ClientRectangle.Width / 2
+        centerY = pbViewer.ClientRectangle.Y + pbViewer.ClientRectangle.Height / 2
 
-        nodeWidth = e.ClipRectangle.Width / 10
-        nodeHeight = e.ClipRectangle.Height / 10
+        nodeWidth = pbViewer.ClientRectangle.Width / 10
+        nodeHeight = pbViewer.ClientRectangle.Height / 10
 
         dmRect = New Rectangle(centerX - (nodeWidth / 2), centerY - (nodeHeight / 2), nodeWidth, nodeHeight)
 
         ' The arm is 40% of the width, so the full 213-pixel box gives 85.
-        armR = e.ClipRectangle.Width * 4 / 10
+        armR = pbViewer.ClientRectangle.Width * 4 / 10
 
         'draw arm
         armPen = New Pen(Color.Black, 2)
+        Dim measureFont As New Font(FontFamily.GenericSerif, 12, FontStyle.Regular, GraphicsUnit.Point)
+        Dim drawFont As New Font(FontFamily.GenericSerif, 14, FontStyle.Regular, GraphicsUnit.Point)
 
         firstPoint = New Point(centerX + armR, centerY)
 
@@ -122,10 +124,10 @@ Public Class dlgBendEditor
         Dim str As String = "Outgoing"
 
         'determine the length of the string
-        Dim strSz As SizeF = e.Graphics.MeasureString(str, New Font(FontFamily.GenericSerif, 12, FontStyle.Regular, GraphicsUnit.Point))
+        Dim strSz As SizeF = e.Graphics.MeasureString(str, measureFont)
 
         firstPoint = New Point(centerX + (armR / 2) - (strSz.Width / 2), centerY - strSz.Height - 5)
-        e.Graphics.DrawString(str, New Font(FontFamily.GenericSerif, 14, FontStyle.Regular, GraphicsUnit.Point), Brushes.Black, firstPoint.X, firstPoint.Y)
+        e.Graphics.DrawString(str, drawFont, Brushes.Black, firstPoint.X, firstPoint.Y)
 
         ' The incoming arm sits at 180 minus the angle from the outgoing arm, which points right.
         ' Screen y grows downward, so 0 degrees points straight left and 90 points straight down.
@@ -140,7 +142,7 @@ Public Class dlgBendEditor
         str = "Incoming"
 
         'determine the length of the string
-        strSz = e.Graphics.MeasureString(str, New Font(FontFamily.GenericSerif, 12, FontStyle.Regular, GraphicsUnit.Point))
+        strSz = e.Graphics.MeasureString(str, measureFont)
 
         'now calculate the distance from the origin where we have enough room
 
@@ -156,10 +158,14 @@ Public Class dlgBendEditor
 
         secondPoint = New Point(arm2X, arm2Y)
 
-        e.Graphics.DrawString(str, New Font(FontFamily.GenericSerif, 14, FontStyle.Regular, GraphicsUnit.Point), Brushes.Red, secondPoint.X, secondPoint.Y)
+        e.Graphics.DrawString(str, drawFont, Brushes.Red, secondPoint.X, secondPoint.Y)
 
         'draw the node in the center
         e.Graphics.FillEllipse(Brushes.DarkGray, dmRect)
+
+        armPen.Dispose()
+        measureFont.Dispose()
+        drawFont.Dispose()
 
 
     End Sub
