@@ -41,8 +41,8 @@ Public Class dlgManning
     ''' <returns>Mannings N Value as selcted on the dialog.</returns>
     ''' <remarks></remarks>
     Public Function export() As Double
-        ' The value passes through Single before widening to Double.
-        Return CSng(numValue.Value)
+        ' The value converts directly from Decimal to Double.
+        Return CDbl(numValue.Value)
     End Function
 
 #End Region
@@ -54,7 +54,7 @@ Public Class dlgManning
             ' - 0.010" yields " 0.010".
             Dim selString() As String = lstDefaultValues.SelectedItem.ToString.Split("-")
             If Not selString Is Nothing Then
-                numValue.Value = selString(selString.Length - 1)
+                numValue.Value = Decimal.Parse(selString(selString.Length - 1), System.Globalization.CultureInfo.InvariantCulture)
             End If
             changingList = False
         End If
