@@ -28,8 +28,8 @@ Public Class dlgValidatorResults
 
         Dim charWidth As Integer = 6
         Dim charHeight As Integer = 15
-        ' At 6 px per character, 200 characters in a 397 px box give 3 lines, 45 px tall.
-        Dim numNewLines As Integer = prompt.Length * charWidth / txtPrompt.Width
+        ' At 6 px per character, 200 characters in a 397 px box give 4 lines, 60 px tall.
+        Dim numNewLines As Integer = CInt(Math.Ceiling(prompt.Length * charWidth / txtPrompt.Width))
 
         txtPrompt.Height = numNewLines * charHeight
 
