@@ -98,6 +98,7 @@ Partial Class dlgVelEditor
         'numCoeff
         '
         Me.numCoeff.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.numCoeff.DecimalPlaces = 1
         Me.numCoeff.Increment = New Decimal(New Integer() {1, 0, 0, 65536})
         Me.numCoeff.Location = New System.Drawing.Point(187, 183)
         Me.numCoeff.Maximum = New Decimal(New Integer() {1000, 0, 0, 0})
