@@ -19,7 +19,7 @@ Public Class dlgVelEditor
             numSlope.Value = CDec(slope) * 100
             If slope > 0.00000001 Then
                 ' For example, 2 fps at slope 0.04 gives 2 / 0.2 = 10.
-                numCoeff.Value = velocity / (slope ^ 0.5)
+                numCoeff.Value = Math.Min(CDec(velocity / (slope ^ 0.5)), numCoeff.Maximum)
             End If
             updating = False
         End If
