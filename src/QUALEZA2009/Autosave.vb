@@ -17,8 +17,8 @@ Module Autosave
             Dim SHA1Manager As New SHA1Managed()
             Dim SHA1Stream As New CryptoStream(AppStream, SHA1Manager, CryptoStreamMode.Write)
             Dim s = CurrentFilename 'Make a copy of the filename so the Serialize function works properly (this is just stupid, really, why can't you serialize something that's in a nonshared property?)
-            BinaryFormatter.Serialize(AppStream, s)
-            BinaryFormatter.Serialize(AppStream, TargetSystem)
+            BinaryFormatter.Serialize(SHA1Stream, s)
+            BinaryFormatter.Serialize(SHA1Stream, TargetSystem)
 
 
             SHA1Stream.FlushFinalBlock()
@@ -58,8 +58,8 @@ Module Autosave
             Dim HashLen As Integer
             Dim StoredHash(), ComputedHash() As Byte
             Try
-                Filename = CStr(BinaryFormatter.Deserialize(AppStream))
-                TheSystem = CType(BinaryFormatter.Deserialize(AppStream), FSASystem)
+                Filename = CStr(BinaryFormatter.Deserialize(SHA1Stream))
+                TheSystem = CType(BinaryFormatter.Deserialize(SHA1Stream), FSASystem)
 
 
                 'Read the hash length and the stored hash.
