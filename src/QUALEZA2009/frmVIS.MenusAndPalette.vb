@@ -289,7 +289,7 @@ FoundError:
             End If
         End If
 
-        If NewLedState <> Integer.MinValue Then
+        If NewLedState <> Integer.MinValue AndAlso Me.ModelRunningForm IsNot Nothing Then
             Me.ModelRunningForm.SetIndicatorState(NewLedState)
         End If
 
