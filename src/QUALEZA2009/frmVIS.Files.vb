@@ -144,6 +144,8 @@ Partial Friend Class frmVIS
             LoaderType = LoaderTypes.Item(X)
             Loaders(X) = LoaderType.Assembly.CreateInstance(LoaderType.FullName)
           Catch ex As Exception
+            MsgBox("Unable to create the load filter " & LoaderType.FullName & ": " & ex.Message)
+            GoTo Finished
           End Try
         Next
 
