@@ -108,10 +108,10 @@ Partial Friend Class frmVIS
                 Return Me.m_State
             End Get
             Set(ByVal Value As EditStates)
-                RaiseEvent StateChanging(Value, Me.m_State)
-                Me.m_State = Value
                 If Value = EditStates.LineCreateTool Then _
                 Throw New ArgumentException("The state cannot be changed to LineCreateTool by changing the State property. Use ElementType instead.")
+                RaiseEvent StateChanging(Value, Me.m_State)
+                Me.m_State = Value
 
                 ' Leaving line creation drops the element type, so a later switch back must set
                 ' ElementClassType again.
