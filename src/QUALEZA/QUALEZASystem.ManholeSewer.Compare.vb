@@ -15,10 +15,9 @@ Partial Public Class QUALEZASystem
             ' mismatches in the same order as the checks below.
             Dim massTestList As Queue = New Queue
             Dim outList As String() = Nothing
-            ' IsAssignableFrom passes only when target's runtime type is ManholeSewer or one of
-            ' its base types. A target whose type derives from ManholeSewer fails this test and
-            ' gets the type message below.
-            If target.GetType.IsAssignableFrom(GetType(ManholeSewer)) Then
+            ' IsAssignableFrom passes only when target's runtime type is ManholeSewer or derives
+            ' from it. Any other target fails this test and gets the type message below.
+            If GetType(ManholeSewer).IsAssignableFrom(target.GetType) Then
                 With CType(target, ManholeSewer)
                     If Not (.Key = Me.Key) Then massTestList.Enqueue("Key Not Preserved, Expected: " & Me.Key.ToString & ". Found: " & .Key.ToString & ".")
                     ' Colors are compared through ToArgb because Color equality also weighs the
@@ -122,10 +121,9 @@ Partial Public Class QUALEZASystem
             ' With no container, the current parameter sets stay as they are, and no error is
             ' raised.
             If Me.Container IsNot Nothing Then
-                ' The container passes only when its runtime type is QUALEZASystem or one of its
-                ' base types. A container whose type derives from QUALEZASystem is skipped, and
-                ' the current values stay.
-                If Me.Container.GetType.IsAssignableFrom(GetType(QUALEZASystem)) Then
+                ' The container passes only when its runtime type is QUALEZASystem or derives from
+                ' it. Any other container is skipped, and the current values stay.
+                If GetType(QUALEZASystem).IsAssignableFrom(Me.Container.GetType) Then
 
                     ' All three assignments sit inside the same checks, so either all three sets
                     ' are replaced or none is.

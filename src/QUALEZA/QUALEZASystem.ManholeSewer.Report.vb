@@ -756,7 +756,7 @@ Partial Public Class QUALEZASystem
             Dim tempArr(Me.Children.Count) As String
             Dim actionCount As Integer = 0
             For Each thisElement As FSAGUIElement In Me.Children.Values
-                If thisElement.GetType.IsAssignableFrom(GetType(ManholeSewer)) Then
+                If GetType(ManholeSewer).IsAssignableFrom(thisElement.GetType) Then
                     newContainer.AddElement(thisElement)
                     sewerCount += 1
                 Else

@@ -58,7 +58,7 @@ Partial Public Class QUALEZASystem
         Dim elem As ManholeSewer
         For Each fsagui In Me.Elements.Values
             ' Only elements that pass this type test are changed; all others are left as they are.
-            If fsagui.GetType.IsAssignableFrom(GetType(ManholeSewer)) Then
+            If GetType(ManholeSewer).IsAssignableFrom(fsagui.GetType) Then
                 elem = CType(fsagui, ManholeSewer)
                 If sizerResults Then
                     elem.Sewer_Rise = elem.Sewer_UsedH.ToString("0.00")
@@ -80,7 +80,7 @@ Partial Public Class QUALEZASystem
         Dim fsagui As TELRORIA.FSAGUIElement
         Dim elem As ManholeSewer
         For Each fsagui In Me.Elements.Values
-            If fsagui.GetType.IsAssignableFrom(GetType(ManholeSewer)) Then
+            If GetType(ManholeSewer).IsAssignableFrom(fsagui.GetType) Then
                 elem = CType(fsagui, ManholeSewer)
                 If sizerResults Then
                     elem.Sewer_Rise = "0.00"

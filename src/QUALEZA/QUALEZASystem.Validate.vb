@@ -313,7 +313,7 @@ Partial Public Class QUALEZASystem
             ' The test passes when a ManholeSewer can be assigned to the element's runtime type,
             ' as it can for a plain ManholeSewer. Elements that fail are reported as invalid and
             ' are left out of the numbering checks.
-            If element.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) Then
+            If GetType(QUALEZASystem.ManholeSewer).IsAssignableFrom(element.GetType) Then
                 ' The current element is flagged busy so the inner loop skips it and does not
                 ' report it as a duplicate of itself. The flag is cleared afterwards, so a
                 ' duplicate pair is reported once from each side. For example, two manholes both
@@ -323,7 +323,7 @@ Partial Public Class QUALEZASystem
                 For Each other_element In Me.Elements.Values
                     ' AndAlso stops at the first failing test, so the casts that follow only run
                     ' on elements that passed the type test.
-                    If other_element.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) AndAlso Not CType(other_element, QUALEZASystem.ManholeSewer).is_busy AndAlso CType(other_element, QUALEZASystem.ManholeSewer).ManholeNumber = i Then
+                    If GetType(QUALEZASystem.ManholeSewer).IsAssignableFrom(other_element.GetType) AndAlso Not CType(other_element, QUALEZASystem.ManholeSewer).is_busy AndAlso CType(other_element, QUALEZASystem.ManholeSewer).ManholeNumber = i Then
                         st = "Manhole Number " & i.ToString & " (" & CType(other_element, QUALEZASystem.ManholeSewer).Name & ") is a duplicate!"
                         ReDim Preserve outvals(err_count)
                         outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)
@@ -368,11 +368,11 @@ Partial Public Class QUALEZASystem
         For Each element In Me.Elements.Values
             ' This repeats the manhole-number duplicate search for sewer numbers, with the same
             ' busy flag and the same double reporting of each pair.
-            If element.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) Then
+            If GetType(QUALEZASystem.ManholeSewer).IsAssignableFrom(element.GetType) Then
                 CType(element, QUALEZASystem.ManholeSewer).is_busy = True
                 i = CType(element, QUALEZASystem.ManholeSewer).SewerNumber
                 For Each other_element In Me.Elements.Values
-                    If other_element.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) AndAlso Not CType(other_element, QUALEZASystem.ManholeSewer).is_busy AndAlso CType(other_element, QUALEZASystem.ManholeSewer).SewerNumber = i Then
+                    If GetType(QUALEZASystem.ManholeSewer).IsAssignableFrom(other_element.GetType) AndAlso Not CType(other_element, QUALEZASystem.ManholeSewer).is_busy AndAlso CType(other_element, QUALEZASystem.ManholeSewer).SewerNumber = i Then
                         st = "Sewer Number " & i.ToString & " (" & CType(other_element, QUALEZASystem.ManholeSewer).Name & ") is a duplicate!"
                         ReDim Preserve outvals(err_count)
                         outvals(err_count) = New ValidationError(st, TELRORIA.Validator.ValidationError.PriorityLevels.Error)

@@ -18,9 +18,9 @@ Public Class QUALEZA_InputPrinter
     Protected Overrides Sub BeginPrint(ByVal s As Object, ByVal e As System.Drawing.Printing.PrintEventArgs)
         Dim S_QUALEZA As QUALEZASystem
 
-        ' Anything that is not a QUALEZASystem, or a base type of it, stops here with a message
+        ' Anything that is not a QUALEZASystem, or derived from it, stops here with a message
         ' and leaves no reader set for printing.
-        If Me.MyAttachedSystem.GetType.IsAssignableFrom(GetType(QUALEZA.QUALEZASystem)) Then
+        If GetType(QUALEZA.QUALEZASystem).IsAssignableFrom(Me.MyAttachedSystem.GetType) Then
             S_QUALEZA = CType(MyAttachedSystem, QUALEZASystem)
         Else
             MsgBox("Incorrect System Type!")
@@ -217,7 +217,7 @@ Public Class QUALEZA_InputPrinter
                 child_index = 2
 
                 For Each e_child In sewer.Children.Values
-                    If e_child.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) Then
+                    If GetType(QUALEZASystem.ManholeSewer).IsAssignableFrom(e_child.GetType) Then
                         point_strs(child_index) = CType(e_child, QUALEZASystem.ManholeSewer).SewerNumber.ToString
                         child_index += 1
                     End If

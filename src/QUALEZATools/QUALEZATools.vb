@@ -281,7 +281,7 @@ Public Class QUALEZATools
                 End If
             Next
             If any_select = True Then
-                If Current_System.GetType.IsAssignableFrom(GetType(QUALEZA.QUALEZASystem)) Then
+                If GetType(QUALEZA.QUALEZASystem).IsAssignableFrom(Current_System.GetType) Then
                     'scale to fit
                     Dim newframe As New RectangleF(0, 0, Screen.PrimaryScreen.WorkingArea.Height * 0.75, Screen.PrimaryScreen.WorkingArea.Height * 0.75)
                     Dim currentsystem As QUALEZA.QUALEZASystem = Current_System
@@ -292,7 +292,7 @@ Public Class QUALEZATools
         Return Tool.ToolResponseFlags.Success
     End Function
     Public Function Validate_tool(ByVal ActiveModuleManager As ModuleManager, ByRef Current_System As FSASystem, ByVal SystemFilename As String) As Tool.ToolResponseFlags
-        If Not Current_System.GetType.IsAssignableFrom(GetType(QUALEZA.QUALEZASystem)) Then
+        If Not GetType(QUALEZA.QUALEZASystem).IsAssignableFrom(Current_System.GetType) Then
             MsgBox("Not a QualeZa Sytem!")
             Return Tool.ToolResponseFlags.Failure
         End If
@@ -316,7 +316,7 @@ Public Class QUALEZATools
         Return Tool.ToolResponseFlags.Success
     End Function
     Public Function call_dynamic_validator(ByVal activeModulemanager As ModuleManager, ByRef current_system As FSASystem, ByVal systemfilename As String) As Tool.ToolResponseFlags
-        If current_system.GetType.IsAssignableFrom(GetType(QUALEZA.QUALEZASystem)) Then
+        If GetType(QUALEZA.QUALEZASystem).IsAssignableFrom(current_system.GetType) Then
             Dim dv As New Dynamic_Validator()
             dv.Show(CType(current_system, QUALEZA.QUALEZASystem))
         End If
@@ -364,7 +364,7 @@ Public Class QUALEZATools
         Return Tool.ToolResponseFlags.Success
     End Function
     Public Function call_dynamic_profiler(ByVal activeModulemanager As ModuleManager, ByRef current_system As FSASystem, ByVal systemfilename As String) As Tool.ToolResponseFlags
-        If current_system.GetType.IsAssignableFrom(GetType(QUALEZA.QUALEZASystem)) Then
+        If GetType(QUALEZA.QUALEZASystem).IsAssignableFrom(current_system.GetType) Then
             Dim frmElevations As New frmElevations2()
             frmElevations.import(CType(current_system, QUALEZA.QUALEZASystem))
             ' The profiles are edited in place, so when the dialog is not confirmed this returns
@@ -381,7 +381,7 @@ Public Class QUALEZATools
         End If
     End Function
     Public Function call_adv_save(ByVal activeModulemanager As ModuleManager, ByRef current_system As FSASystem, ByVal systemfilename As String) As Tool.ToolResponseFlags
-        If current_system.GetType.IsAssignableFrom(GetType(QUALEZA.QUALEZASystem)) Then
+        If GetType(QUALEZA.QUALEZASystem).IsAssignableFrom(current_system.GetType) Then
             Dim adv As New Adv_File_options
             ' The save options are shared constants. They are replaced only when the dialog
             ' returns OK, so cancelling keeps the old array.
@@ -395,7 +395,7 @@ Public Class QUALEZATools
         Return Tool.ToolResponseFlags.Success
     End Function
     Public Function call_adv_model(ByVal activeModulemanager As ModuleManager, ByRef current_system As FSASystem, ByVal systemfilename As String) As Tool.ToolResponseFlags
-        If current_system.GetType.IsAssignableFrom(GetType(QUALEZA.QUALEZASystem)) Then
+        If GetType(QUALEZA.QUALEZASystem).IsAssignableFrom(current_system.GetType) Then
             Dim advm As New Adv_Model_options
             ' The model options follow the same rule: they are replaced only on OK.
             advm.Import(QUALEZA.QUALEZA_Constants.ModelOptsArray)
@@ -458,7 +458,7 @@ Public Class QUALEZATools
         For Each w As FSAGUIElement In current_system.Elements.Values()
             If w.Selected = True Then
                 ' Selected elements of other types are neither renamed nor counted.
-                If w.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) Then
+                If GetType(QUALEZASystem.ManholeSewer).IsAssignableFrom(w.GetType) Then
                     renamed_count += 1
                     ' Each renamed element gets its FriendlyName plus " 1", for example "X"
                     ' becomes "X 1". Several selected elements with the same FriendlyName

@@ -45,9 +45,8 @@ Public Class QUALEZA_model
     ''' Only process the Nud Target object
     ''' </summary>
     Public Overrides Function CanProcess(ByVal ObjectGraphType As System.Type) As Boolean
-        ' True only when ObjectGraphType is QUALEZASystem or one of its base types or interfaces.
-        ' A type derived from QUALEZASystem gives False.
-        If ObjectGraphType.IsAssignableFrom(GetType(QUALEZASystem)) Then
+        ' True only when ObjectGraphType is QUALEZASystem or a type derived from it.
+        If GetType(QUALEZASystem).IsAssignableFrom(ObjectGraphType) Then
             Return True
         Else
             Return False
@@ -1163,7 +1162,7 @@ Public Class QUALEZA_model
         For Each fsaElement As TELRORIA.FSAGUIElement In tmpSystem.Elements.Values
             If CType(fsaElement, TELRORIA.IFSAGUIChild).Parent Is Nothing Then
                 'Root Element!
-                If fsaElement.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) Then
+                If GetType(QUALEZASystem.ManholeSewer).IsAssignableFrom(fsaElement.GetType) Then
                     If returnString Is Nothing Then
                         ReDim returnString(0)
                         returnString(0) = fsaElement.Key
@@ -1194,7 +1193,7 @@ Public Class QUALEZA_model
         'Depth first search.
         For Each fsaElement As TELRORIA.FSAGUIElement In CType(rootElement, TELRORIA.IFSAGUIParent).Children.Values
             'SubElement!
-            If fsaElement.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) Then
+            If GetType(QUALEZASystem.ManholeSewer).IsAssignableFrom(fsaElement.GetType) Then
                 If returnString Is Nothing Then
                     ReDim returnString(0)
                     returnString(0) = fsaElement.Key

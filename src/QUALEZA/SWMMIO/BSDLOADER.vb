@@ -476,9 +476,7 @@ Public Class BSDLoader
             ' the rise.
             MsgBox("Non-Critical: Crown/Invert Data Block Not Found. Assuming Crown Elevations.")
             For Each tmp_sewer In tmp_System.Elements.Values
-                ' IsAssignableFrom in this direction is True only when the runtime type is
-                ' ManholeSewer itself, so elements of derived types are left unchanged.
-                If tmp_sewer.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) = True Then
+                If GetType(QUALEZASystem.ManholeSewer).IsAssignableFrom(tmp_sewer.GetType) = True Then
                     tmp_sewer.Sewer_ElevType = QUALEZASystem.ManholeSewer.ElevDatum.Crown
                     ' For a box, Sewer_Rise is subtracted as is; for other shapes it is divided by
                     ' 12 first, so Zu 100 with rise 24 becomes 98.

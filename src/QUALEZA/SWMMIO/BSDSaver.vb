@@ -213,9 +213,8 @@ Public Class BSDSaver
         Y_offset = DirectCast(temp_element, IFSAGUITwinPointObject).ParentConnectPoint.Y
 
         For Each temp_element In tmpQualeZaSystem.Elements.Values
-            ' This matches when the element's runtime type is ManholeSewer or a base type of it.
-            ' Types derived from ManholeSewer are not matched.
-            If temp_element.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) Then
+            ' This matches when the element's runtime type is ManholeSewer or derives from it.
+            If GetType(QUALEZASystem.ManholeSewer).IsAssignableFrom(temp_element.GetType) Then
                 save_file_writer.Write(DirectCast(temp_element, QUALEZASystem.ManholeSewer).ManholeNumber)
 
                 ' Y is written before X. CShort rounds, and it throws OverflowException when the
@@ -249,7 +248,7 @@ Public Class BSDSaver
         End If
 
         For Each temp_element In tmpQualeZaSystem.Elements.Values
-            If temp_element.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) Then
+            If GetType(QUALEZASystem.ManholeSewer).IsAssignableFrom(temp_element.GetType) Then
                 If DirectCast(temp_element, QUALEZASystem.ManholeSewer).SewerNumber <> 0 Then
                     save_file_writer.Write(DirectCast(temp_element, QUALEZASystem.ManholeSewer).SewerNumber)
                     ' Sewer icons are placed at the midpoint of their two connect points. Unlike
@@ -307,7 +306,7 @@ Public Class BSDSaver
             ' the count must agree with the records written.
             save_file_writer.Write(CShort(tmpQUALEZASystem.Manholes))
             For Each temp_element In tmpQUALEZASystem.Elements.Values
-                If temp_element.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) Then
+                If GetType(QUALEZASystem.ManholeSewer).IsAssignableFrom(temp_element.GetType) Then
                     ' A failed record aborts the whole save, because a partly written block cannot
                     ' be skipped by length alone.
                     If Not DirectCast(temp_element, QUALEZASystem.ManholeSewer).ManholeToBSD(save_file_writer) Then Throw New Exception("Error Saving Manhole")
@@ -319,7 +318,7 @@ Public Class BSDSaver
             startBlock(save_file_writer, chars)
             save_file_writer.Write(CShort(tmpQUALEZASystem.Sewers))
             For Each temp_element In tmpQUALEZASystem.Elements.Values
-                If temp_element.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) Then
+                If GetType(QUALEZASystem.ManholeSewer).IsAssignableFrom(temp_element.GetType) Then
                     If Not DirectCast(temp_element, QUALEZASystem.ManholeSewer).SewerToBSD(save_file_writer) Then
                         Throw New Exception("Error Saving Sewer")
                     End If
@@ -344,7 +343,7 @@ Public Class BSDSaver
             ' same flag byte twice.
             save_file_writer.Write(tmpQUALEZASystem.Sewers)
             For Each temp_element In tmpQUALEZASystem.Elements.Values
-                If temp_element.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) Then
+                If GetType(QUALEZASystem.ManholeSewer).IsAssignableFrom(temp_element.GetType) Then
                     If DirectCast(temp_element, QUALEZASystem.ManholeSewer).SewerNumber <> 0 Then
                         save_file_writer.Write(DirectCast(temp_element, QUALEZASystem.ManholeSewer).SewerNumber)
                         If DirectCast(temp_element, QUALEZASystem.ManholeSewer).Sewer_ElevType = QUALEZASystem.ManholeSewer.ElevDatum.Invert Then

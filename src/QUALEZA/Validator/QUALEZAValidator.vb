@@ -15,7 +15,7 @@ Public Class QUALEZAValidator
 
 
     ''' <summary>
-    ''' True when the given type is QUALEZASystem or one of its base types. A Nothing type gives
+    ''' True when the given type is QUALEZASystem or derives from it. A Nothing type gives
     ''' False.
     ''' </summary>
     Public Overrides Function CanValidate(ByVal ObjectGraphType As System.Type) As Boolean
@@ -23,7 +23,7 @@ Public Class QUALEZAValidator
         Dim test As New QUALEZA.QUALEZASystem
 
         If ObjectGraphType IsNot Nothing Then
-            If ObjectGraphType.IsAssignableFrom(test.GetType) Then
+            If test.GetType.IsAssignableFrom(ObjectGraphType) Then
                 Return True
             Else
                 Return False
@@ -115,8 +115,8 @@ Public Class QUALEZAValidator
             num_mes_with_errors_O = 0
             For Each e In S.Elements.Values
 
-                ' Only elements whose type is ManholeSewer, or a base of it, are checked here.
-                If e.GetType.IsAssignableFrom(GetType(QUALEZASystem.ManholeSewer)) Then
+                ' Only elements whose type is ManholeSewer, or derives from it, are checked here.
+                If GetType(QUALEZASystem.ManholeSewer).IsAssignableFrom(e.GetType) Then
                     errors = QUALEZASystem.ManholeSewer.Validate(e, reduce_output)
 
                     If errors IsNot Nothing Then
