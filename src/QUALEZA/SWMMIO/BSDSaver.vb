@@ -386,9 +386,18 @@ Public Class BSDSaver
             If saveFileStream.Length <> object_lengths(2) + 4I Then Throw New Exception("Calculated and Actual File Lengths Don't Match!")
 
         Catch ex As Exception
-            save_file_writer.Flush()
-            save_file_writer.Close()
-            saveFileStream.Close()
+            Try
+                save_file_writer.Flush()
+            Catch
+            End Try
+            Try
+                save_file_writer.Close()
+            Catch
+            End Try
+            Try
+                saveFileStream.Close()
+            Catch
+            End Try
             save_file_writer = Nothing
             MsgBox(ex.Message)
             Return False
