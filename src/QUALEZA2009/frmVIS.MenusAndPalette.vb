@@ -383,7 +383,7 @@ FoundError:
                 Me.CurrentSystem.Draw(g, r, True)
                 Me.CurrentSystem.PanFactor = OldPan
                 Me.CurrentSystem.ScaleMultiplier = OldScale
-                c.Save(FolderName)
+                c.Save(FolderName, GraphicsTools.ExportFormat(FolderName))
 
                 MsgBox("Sucessfully Saved " & FolderName)
 
