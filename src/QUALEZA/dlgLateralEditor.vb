@@ -69,12 +69,12 @@ Public Class dlgLateralEditor
 
     Private Sub pbViewer_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pbViewer.Paint
         Dim p1, p2 As Point
-        p1.X = e.ClipRectangle.X + (e.ClipRectangle.Width / 2)
-        p1.Y = e.ClipRectangle.Y + (e.ClipRectangle.Height / 2)
-        Dim width As Integer = e.ClipRectangle.Width / 20
-        Dim height As Integer = e.ClipRectangle.Height / 20
+        p1.X = pbViewer.ClientRectangle.X + (pbViewer.ClientRectangle.Width / 2)
+        p1.Y = pbViewer.ClientRectangle.Y + (pbViewer.ClientRectangle.Height / 2)
+        Dim width As Integer = pbViewer.ClientRectangle.Width / 20
+        Dim height As Integer = pbViewer.ClientRectangle.Height / 20
         Dim pip As New Rectangle(p1.X - width / 2, p1.Y - height / 2, width, height)
-        Dim dist As Integer = e.ClipRectangle.Width * 4 / 10
+        Dim dist As Integer = pbViewer.ClientRectangle.Width * 4 / 10
 
         If Me.rdoLatLine.Checked Then
             'write over angle
@@ -83,7 +83,8 @@ Public Class dlgLateralEditor
             Dim sz As SizeF = e.Graphics.MeasureString(msg, fnt)
             p2.X = p1.X - sz.Width / 2
             p2.Y = p1.Y - sz.Height / 2
-            e.Graphics.DrawString(msg, New Font(FontFamily.GenericSerif, 14, FontStyle.Regular, GraphicsUnit.Point), Brushes.Black, p2.X, p2.Y)
+            e.Graphics.DrawString(msg, fnt, Brushes.Black, p2.X, p2.Y)
+            fnt.Dispose()
         Else
             'Draw lines
             Dim pen1 As New Pen(Color.Black, 2)
@@ -95,10 +96,11 @@ Public Class dlgLateralEditor
 
             msg = "Outgoing"
             Dim fnt As New Font(FontFamily.GenericSerif, 12, FontStyle.Regular, GraphicsUnit.Point)
+            Dim drawFont As New Font(FontFamily.GenericSerif, 14, FontStyle.Regular, GraphicsUnit.Point)
             Dim sz As SizeF = e.Graphics.MeasureString(msg, fnt)
             p2.X = p1.X + dist / 2 - sz.Width / 2
             p2.Y = p1.Y - sz.Height - 5
-            e.Graphics.DrawString(msg, New Font(FontFamily.GenericSerif, 14, FontStyle.Regular, GraphicsUnit.Point), Brushes.Black, p2.X, p2.Y)
+            e.Graphics.DrawString(msg, drawFont, Brushes.Black, p2.X, p2.Y)
 
             'Angle line
             Dim x1, y1 As Integer
@@ -125,9 +127,12 @@ Public Class dlgLateralEditor
 
             p2.X = x1
             p2.Y = y1
-            e.Graphics.DrawString(msg, New Font(FontFamily.GenericSerif, 14, FontStyle.Regular, GraphicsUnit.Point), Brushes.Red, p2.X, p2.Y)
+            e.Graphics.DrawString(msg, drawFont, Brushes.Red, p2.X, p2.Y)
             'Draw pippy
             e.Graphics.FillEllipse(Brushes.DarkGray, pip)
+            pen1.Dispose()
+            fnt.Dispose()
+            drawFont.Dispose()
         End If
 
     End Sub
