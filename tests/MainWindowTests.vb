@@ -102,6 +102,12 @@ Public Class MainWindowTests
             Assert.Equal(4, Restored.Elements.Count)
             Assert.Equal(Color.Blue.ToArgb, Restored.image_list.getImageFromKey(img.Key).Image.GetPixel(15, 5).ToArgb)
 
+            ' One changed byte no longer matches the stored hash.
+            Dim Saved() As Byte = IO.File.ReadAllBytes(AutosaveFile)
+            Saved(Text.Encoding.ASCII.GetString(Saved).IndexOf("storm")) = AscW("S"c)
+            IO.File.WriteAllBytes(AutosaveFile, Saved)
+            Assert.Null(Autosave("LoadAutoSave"))
+
             ' A damaged file is no autosave at all.
             IO.File.WriteAllText(AutosaveFile, "not an autosave")
             Assert.Equal("NONE", Autosave("CheckForValidAutoSaveFile"))
@@ -206,6 +212,11 @@ Public Class MainWindowTests
         Assert.True(sys.image_list.Contains(Green))
         Assert.Same(Blue, sys.image_list.getImageFromKey("tgimg2"))
         Assert.Equal(2, sys.image_list.Count)
+        ' The list takes images up to its maximum and no more.
+        sys.image_list.Max_Images = 3
+        Assert.True(sys.image_list.Add(Third))
+        Assert.False(sys.image_list.Add(Green))
+        Assert.True(sys.image_list.Remove(Third))
 
         Dim Drawn As Func(Of Bitmap) = Function()
                                           Dim bmp As New Bitmap(200, 120)

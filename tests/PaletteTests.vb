@@ -219,6 +219,14 @@ Public Class PaletteTests
         Dialog.Dispose()
     End Sub
 
+    <Fact>
+    Public Sub ManningEditorGivesTheChosenMaterialsValueAsShown()
+        Dim Dialog As New dlgManning
+        CType(Dialog.Controls.Find("lstDefaultValues", True)(0), ListBox).SelectedItem = "Brickwork: Glazed - 0.013"
+        Assert.Equal(0.013, Dialog.export)
+        Dialog.Dispose()
+    End Sub
+
     ' A colour editor's drop-down opened while another editor's still waits (a second "..." clicked)
     ' shows the second editor's control, so the chosen value goes to the second property.
     <Fact>

@@ -46,6 +46,14 @@ Public Class SystemTests
         Assert.Single(found)
         Assert.Contains("Urban Runoff Coeficient must be between 0 and 1", found(0))
         Assert.Contains(branch.Name, found(0))
+
+        ' A return period of 0 is refused, and so is a manhole number that another pair holds.
+        branch.Basin_C = "0.6"
+        sys.retPd = "0"
+        found = Problems(New QUALEZA.Validator.QUALEZAValidator().Validate(sys))
+        Assert.Single(found)
+        Assert.Contains("Rainfall return period must be greater than 0!", found(0))
+        Assert.Equal("There is already a manhole 0", Assert.Throws(Of ArgumentException)(Sub() branch.ManholeNumber = 0).Message)
     End Sub
 
     <Fact>
