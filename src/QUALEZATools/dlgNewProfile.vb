@@ -94,7 +94,7 @@ Public Class dlgNewProfile
                     mSystem.Profile_Data.remove(tmp)
                 End If
             Else 'If the profile already exists the data just need to be modified
-                ' The name is written to the edited profile only after the checks below pass.
+                ' The name is written to the edited profile by updateProfile, once OK is accepted.
                 Dim tmp As QUALEZA.QUALEZASystem.Profile
                 ' ensure non-duplicate profile names
                 For Each tmp In mSystem.Profile_Data.Values
@@ -114,7 +114,6 @@ Public Class dlgNewProfile
                     MsgBox("Could not edit profile! Check to make sure the name is unique and the start and end elements are in the same branch.", MsgBoxStyle.OkOnly, "Invalid Profile")
                     Return False
                 End If
-                profile.Name = txtProfileName.Text
             End If
 
         Catch ex As Exception

@@ -92,12 +92,7 @@ Public Function BeginRunModel(ByRef TargetSystem As FSASystem, ByVal Filename As
     End Try
 
 
-    If ModelResult Is Nothing Then
-        ReturnValue.Success = True
-        Return ReturnValue
-    End If
-
-    ReturnValue.ResultString = GenerateOutput(TargetSystem, Filename, ModelResult)
+    If ModelResult IsNot Nothing Then ReturnValue.ResultString = GenerateOutput(TargetSystem, Filename, ModelResult)
     ReturnValue.Success = True
     Return ReturnValue
 End Function
