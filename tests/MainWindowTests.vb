@@ -232,6 +232,10 @@ Public Class MainWindowTests
         Assert.Equal(Color.Lime.ToArgb, Shows.GetPixel(75, 52).ToArgb)
         Assert.True(Shows.GetPixel(55, 55).GetBrightness < 0.5)
         Assert.Equal(Color.Blue.ToArgb, Shows.GetPixel(120, 10).ToArgb)
+        ' Hidden and shown again, blue is loaded anew.
+        Blue.Enabled = False
+        Blue.Enabled = True
+        Assert.Equal(Color.Blue.ToArgb, Drawn().GetPixel(120, 10).ToArgb)
 
         ' Panned so that green has gone and blue starts at the left edge.
         sys.PanFactor = New PointF(100, 0)

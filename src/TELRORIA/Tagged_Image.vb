@@ -2,8 +2,8 @@ Imports System.Drawing.Drawing2D
 
 ''' <summary>
 ''' Image overlay drawn onto the map canvas. Setters for drawing inputs stamp last_change, and
-''' Draw_Image reloads the bitmap whenever last_update is not newer than it. Key, Enabled,
-''' Use_Custom_Ratio and Aspect do not stamp it.
+''' Draw_Image reloads the bitmap whenever last_update is not newer than it. Disabling stamps it,
+''' since it frees the bitmap; Key, enabling, Use_Custom_Ratio and Aspect do not.
 ''' </summary>
 <SerializableAttribute()> Public Class tagged_image
 
@@ -65,7 +65,7 @@ Imports System.Drawing.Drawing2D
         End Get
         Set(ByVal value As Boolean)
             ' Disabling always frees the bitmap, and the reference is dropped even if Dispose
-            ' throws. Enabling loads nothing until the next Update_Image.
+            ' throws. Enabling loads nothing until the next Update_Image, which the stamp asks for.
             If value = False Then
                 Try
                     If m_loaded_image IsNot Nothing Then
@@ -75,6 +75,7 @@ Imports System.Drawing.Drawing2D
                 Catch ex As Exception
                     m_loaded_image = Nothing
                 End Try
+                last_change = DateTime.Now.Ticks
                 m_enabled = value
             Else
                 m_enabled = value
