@@ -111,13 +111,28 @@ Public Class PaletteTests
             Assert.False(Items.Cast(Of MenuItem).First(Function(m) m.Text = "&Redo").Enabled)
             EditMenu(MainForm, "&Undo")
             Assert.Equal(Name, Elements(MainForm).Single.Name)
+            ' The system is still changed, so closing it asks to save.
+            Dim Dirty As Reflection.FieldInfo = MainForm.GetType.GetField("Dirty", Hidden)
+            Assert.True(CBool(Dirty.GetValue(MainForm)))
 
             Assert.True(EditMenu(MainForm).Cast(Of MenuItem).First(Function(m) m.Text = "&Redo").Enabled)
             EditMenu(MainForm, "&Redo")
             Assert.Empty(Elements(MainForm))
 
+            ' Restoring the checkpoint changes a system just saved.
+            Dirty.SetValue(MainForm, False)
             EditMenu(MainForm, "R&estore From Checkpoint")
             Assert.Equal(Name, Elements(MainForm).Single.Name)
+            Assert.True(CBool(Dirty.GetValue(MainForm)))
+
+            ' A sewer moved after an undo is a new change: it is undone, not redone.
+            ChooseManholeSewerTool(MainForm)
+            Drag(MainForm, 300, 100, 400, 140)
+            EditMenu(MainForm, "&Undo")
+            Drag(MainForm, 150, 120, 150, 220)
+            Items = EditMenu(MainForm)
+            Assert.True(Items.Cast(Of MenuItem).First(Function(m) m.Text = "&Undo").Enabled)
+            Assert.False(Items.Cast(Of MenuItem).First(Function(m) m.Text = "&Redo").Enabled)
         Finally
             MainForm.Dispose()
         End Try

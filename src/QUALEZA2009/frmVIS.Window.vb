@@ -495,12 +495,15 @@ Partial Friend Class frmVIS
     End Sub
 
     'This commits the temporary change and makes it the new real
-    'state.
+    'state. As in SetUndoState, any pending redo is discarded.
     Friend Sub CommitSecondaryUndoState()
         If Not SecondaryUndoBuffer Is Nothing Then
             UndoBuffer = Nothing
             UndoBuffer = SecondaryUndoBuffer
             SecondaryUndoBuffer = Nothing
+            tbbUndo.Enabled = True
+            tbbRedo.Enabled = False
+            BufferHoldsRedo = False
         End If
     End Sub
 
@@ -514,6 +517,7 @@ Partial Friend Class frmVIS
         Dim KeepUndo As New MemoryStream
         Dim Formatter As BinaryFormatter
         Dim LastFileName As String
+        Dim WasDirty As Boolean = Dirty
 
         'Create a memory stream to actually hold the value for our current undo buffer.
         Formatter = New BinaryFormatter
@@ -526,6 +530,7 @@ Partial Friend Class frmVIS
         CreateNewSystem(False, False)
         CurrentSystem = CType(Formatter.Deserialize(SourceBuffer), FSASystem)
         SystemFileName = LastFileName
+        Dirty = WasDirty
 
         ' The deserialized system can be a different type from the default one CreateNewSystem
         ' built, so the GUI is rebuilt for it.
@@ -553,6 +558,7 @@ Partial Friend Class frmVIS
             ' BufferHoldsRedo. Setting the flag afterwards marks that single buffer as holding
             ' redo state. Calling Undo again swaps the two states back, which is how Redo works.
             RestoreFromBuffer(UndoBuffer, True)
+            Dirty = True
             BufferHoldsRedo = True
             tbbRedo.Enabled = True
             tbbUndo.Enabled = False
@@ -588,6 +594,7 @@ Partial Friend Class frmVIS
         CheckpointBuffer.Seek(0, SeekOrigin.Begin)
 
         RestoreFromBuffer(CheckpointBuffer, True)
+        Dirty = True
     End Sub
 
     Friend Sub SetAutoSave()
