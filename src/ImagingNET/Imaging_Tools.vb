@@ -92,9 +92,16 @@ Public Module Imaging_Tools
                 pnt = New PointF(0, 0)
             End If
             mtrx.RotateAt(theta, pnt)
+            ' The picture is drawn back onto its own bitmap through the rotation, and what it
+            ' leaves uncovered is cleared.
+            Dim unrotated As New Bitmap(tmp_bmp)
+            g.Clear(Color.Transparent)
             g.Transform = mtrx
+            g.DrawImage(unrotated, 0, 0)
+            unrotated.Dispose()
             g.Flush()
             g.Dispose()
+            Return True
         Catch ex As Exception
             Return False
         End Try
@@ -108,19 +115,23 @@ Public Module Imaging_Tools
             If Style = Mirror_Style.None Then
                 Return True
             ElseIf Style = Mirror_Style.Horizontal Then 'flip the image horizontally
-                'slow, sure bet
+                'slow, sure bet; pixels are read from a copy, so none is overwritten before it is read
+                Dim unmirrored As New Bitmap(source_bmp)
                 For h = 0 To source_bmp.Width - 1
                     For v = 0 To source_bmp.Height - 1
-                        source_bmp.SetPixel(h, v, source_bmp.GetPixel(source_bmp.Width - 1 - h, v))
+                        source_bmp.SetPixel(h, v, unmirrored.GetPixel(source_bmp.Width - 1 - h, v))
                     Next
                 Next
+                unmirrored.Dispose()
             ElseIf Style = Mirror_Style.Vertical Then 'flip the image vertically
-                'slow, sure bet
+                'slow, sure bet; pixels are read from a copy, so none is overwritten before it is read
+                Dim unmirrored As New Bitmap(source_bmp)
                 For v = 0 To source_bmp.Height - 1
                     For h = 0 To source_bmp.Width - 1
-                        source_bmp.SetPixel(v, h, source_bmp.GetPixel(v, source_bmp.Height - 1 - h))
+                        source_bmp.SetPixel(h, v, unmirrored.GetPixel(h, source_bmp.Height - 1 - v))
                     Next
                 Next
+                unmirrored.Dispose()
             ElseIf Style = Mirror_Style.Angle Then 'flip the image at an angle
                 'source_bmp is too small to hold the entire image now
                 'Create a new bmp, fill in the mirror, then rotate it back to source's orientation
@@ -172,15 +183,17 @@ Public Module Imaging_Tools
     ''' </summary>
     ''' <param name="tmp_bmp">Image to alter</param>
     ''' <param name="percent">Percentage of gamma removal</param>
-    ''' <param name="bg_ARGB">Alpha-Red-Green-Blue value with which to alter the images contrast</param>
+    ''' <param name="bg_ARGB">Alpha-Red-Green-Blue value with which to alter the images contrast; Darken mixes towards black at its alpha</param>
     ''' <param name="method">Style of change, as set by Contrast_Style</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function Contrast(ByRef tmp_bmp As Bitmap, ByVal percent As Integer, Optional ByVal bg_ARGB As Integer = &HFFFFFFFF, Optional ByVal method As Contrast_Style = Contrast_Style.Lighten) As Boolean
         Try
             ' A percent outside 0 to 100 leaves the image unchanged but still returns True.
+            If method = Contrast_Style.None Then Return True
             If 0 <= percent And percent <= 100 Then
                 Dim bg As Color = Color.FromArgb(bg_ARGB)
+                If method = Contrast_Style.Darken Then bg = Color.FromArgb(bg.A, Color.Black)
                 Dim tmp_color As Color
                 Dim alpha As Double = (100 - percent) / 100
                 For x = 0 To tmp_bmp.Width - 1
@@ -216,7 +229,7 @@ Public Module Imaging_Tools
                 tmp_bmp.SetPixel(x, y, tmp_color)
             Next
         Next
-
+        Return True
     End Function
 
     ''' <summary>
@@ -684,7 +697,7 @@ Public Module Imaging_Tools
                 ' padded with blank margins.
                 Dim bmp3 As New Bitmap(bitmap1, x_new_port, y_new_port)
 
-                For y As Integer = 0 To bitmap2.Height Step x_per_sample
+                For y As Integer = 0 To bitmap2.Height - 1
                     ' Each row skips its first 0 to 2 hidden pixels using CInt(1.618 * y) Mod 3.
                     ' Both Extract functions use the same formula, so it must stay identical in
                     ' all three.
@@ -723,9 +736,9 @@ Public Module Imaging_Tools
 
                 Dim bmp3 As New Bitmap(original_width, original_height)
 
-                For y As Integer = 0 To original_height Step x_per_sample
+                For y As Integer = 0 To original_height - 1
                     Dim offset As Integer = (CInt(1.618 * y) Mod 3)
-                    For x As Integer = offset To original_width
+                    For x As Integer = offset To original_width - 1
                         bmp3.SetPixel(x, y, bitmap1.GetPixel(x * x_per_sample, y * y_per_sample))
                     Next x
                 Next y
@@ -794,17 +807,17 @@ Public Module Imaging_Tools
         'http://www.codeproject.com/KB/graphics/smthsprites.aspx
 
         Dim sc, ds, bl As Integer
-        For x As Integer = 0 To bitmap2.Width
-            If location.X + x <= bitmap1.Width Then
-                For y As Integer = 0 To bitmap2.Height
-                    If location.Y + y <= bitmap1.Height Then
+        For x As Integer = 0 To bitmap2.Width - 1
+            If location.X + x < bitmap1.Width Then
+                For y As Integer = 0 To bitmap2.Height - 1
+                    If location.Y + y < bitmap1.Height Then
                         ' Fully opaque sprite pixels replace the background at the offset
                         ' location, and fully transparent ones are left untouched.
                         If bitmap2.GetPixel(x, y).A = 255 Then
                             bitmap1.SetPixel(x + location.X, y + location.Y, bitmap2.GetPixel(x, y))
                         ElseIf bitmap2.GetPixel(x, y).A <> 0 Then
                             sc = bitmap2.GetPixel(x, y).ToArgb
-                            ds = bitmap2.GetPixel(x, y).ToArgb
+                            ds = bitmap1.GetPixel(x + location.X, y + location.Y).ToArgb
 
                             ' get the difference between the two colors and multiply it by the alpha
                             ' and divide by 255. This is the amount that color
@@ -814,7 +827,7 @@ Public Module Imaging_Tools
                             bl = CDbl(bl) * bitmap2.GetPixel(x, y).A / 255
                             bl = ds + bl
 
-                            bitmap1.SetPixel(x, y, Color.FromArgb(bl))
+                            bitmap1.SetPixel(x + location.X, y + location.Y, Color.FromArgb(bl))
                         End If 'If alpha = 255
                     End If
                 Next y
