@@ -51,6 +51,10 @@ namespace OpenPGrid
 		/// <c>true</c> if disposed; otherwise, <c>false</c>.
 		/// </summary>
 		private Boolean mDisposed;
+		/// <summary>
+		/// The edited objects whose changes this item follows.
+		/// </summary>
+		private object[] owners;
 
 		/// <summary>
 		/// Default Constructor
@@ -430,6 +434,7 @@ namespace OpenPGrid
 			}
 			if (this.prop != null)
 			{
+				if (owners != null) foreach (object owner in owners) prop.RemoveValueChanged(owner, new EventHandler(propertyChanged));
 				this.prop = null;
 			}
 		}
@@ -623,8 +628,10 @@ namespace OpenPGrid
 				{
 					propValue.Enabled = false;
 				}
-				// Changes made to the object outside the grid update this control.
-				prop.AddValueChanged(this, new EventHandler(propertyChanged));
+				// Changes made to the edited objects outside the grid update this control.
+				object instance = ((ITypeDescriptorContext)this.GetService(typeof(OpenPGrid))).Instance;
+				owners = instance as object[] ?? new object[] { instance };
+				foreach (object owner in owners) prop.AddValueChanged(owner, new EventHandler(propertyChanged));
 			}
 			catch (Exception e)
 			{
@@ -684,7 +691,7 @@ namespace OpenPGrid
 		}
 		private void propertyChanged(object sender, EventArgs e)
 		{
-			getPropertyValue(prop);
+			if (!refreshing) getPropertyValue(prop);
 		}
 		private void checkKey(object sender, KeyEventArgs e)
 		{
@@ -706,8 +713,9 @@ namespace OpenPGrid
 		}
 		private void UpdatePropHandler(object sender, EventArgs a)
 		{
-			// Text set by Refresh only shows the value; only the user's edits are written back.
-			if (!refreshing) this.setPropertyValue(prop);
+			// Text set by Refresh only shows the value; only the user's edits are written back, and
+			// the change that they make leaves the text as typed.
+			if (!refreshing) { refreshing = true; this.setPropertyValue(prop); refreshing = false; }
 		}
 	}  // end class SingleItem
 }  // end namespace
