@@ -21,12 +21,14 @@ Public Class Adv_File_options
                     ' False means required data and selected options.
                     If data_array(blk_option_index.UsesXML) Then
                         ' Checking this radio fires Handle_Save_Radio, which sets every save box
-                        ' True. Only the four values below are then taken from the array.
+                        ' True. The values below are then taken from the array.
                         rdo_UseXML.Checked = True
 
                         chk_SaveFSAP.Checked = data_array(blk_option_index.SaveFSAP)
                         chk_SaveGDSP.Checked = data_array(blk_option_index.SaveGDSP)
                         chk_SaveEDSP.Checked = data_array(blk_option_index.SaveEDSP)
+                        chk_SaveFMOD.Checked = data_array(blk_option_index.SaveFMOD)
+                        chk_SavePROF.Checked = data_array(blk_option_index.SavePROF)
                         chk_SaveIMGL.Checked = data_array(blk_option_index.SaveIMGL)
                     ElseIf data_array(blk_option_index.SaveReqdOnly) Then
                         ' The handler fired by this radio clears every save option and disables
