@@ -223,7 +223,7 @@ End Class
             ' A zero or negative size still allocates two slots.
             ReDim root_nodes(1)
         End If
-        For i As Integer = 0 To upper_bound
+        For i As Integer = 0 To UBound(root_nodes)
             root_nodes(i) = New parent_child(4)
         Next
     End Sub
@@ -467,8 +467,9 @@ End Class
         Goto_Head()
         Do
             ' Elements match by their ToString text, not by reference. The cursor is left on the
-            ' match or on the tail.
-            If value.ToString = current_node.get_obj(m_collection).ToString Then
+            ' match or on the tail. A node whose key no longer resolves matches nothing.
+            Dim element As TELRORIA.FSAGUIElement = current_node.get_obj(m_collection)
+            If element IsNot Nothing AndAlso value.ToString = element.ToString Then
                 Return True
             Else
                 If at_End() = False Then
