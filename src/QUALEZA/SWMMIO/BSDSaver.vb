@@ -207,10 +207,13 @@ Public Class BSDSaver
         Dim Iconpos As Int16 = 0I
         Dim flag_foundzerosewer As Boolean = False
 
-        ' Every icon position below is relative to the parent connect point of sewer 0.
+        ' Every icon position below is relative to the parent connect point of sewer 0. Without
+        ' a sewer 0 no offset is taken, and the branch further down stands in for its entry.
         temp_element = tmpQualeZaSystem.find_element(QUALEZASystem.ElementTypes.Sewer, 0)
-        X_offset = DirectCast(temp_element, IFSAGUITwinPointObject).ParentConnectPoint.X
-        Y_offset = DirectCast(temp_element, IFSAGUITwinPointObject).ParentConnectPoint.Y
+        If temp_element IsNot Nothing Then
+            X_offset = DirectCast(temp_element, IFSAGUITwinPointObject).ParentConnectPoint.X
+            Y_offset = DirectCast(temp_element, IFSAGUITwinPointObject).ParentConnectPoint.Y
+        End If
 
         For Each temp_element In tmpQualeZaSystem.Elements.Values
             ' This matches when the element's runtime type is ManholeSewer or derives from it.
