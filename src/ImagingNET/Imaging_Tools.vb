@@ -772,13 +772,15 @@ Public Module Imaging_Tools
                 Dim bmp3 As New Bitmap(bitmap1)
 
 
-                For y As Integer = 0 To y_new_port Step x_per_sample
+                ' Each embedded sample takes the colour of its right-hand neighbour, or of its left
+                ' one at the end of a row.
+                For y As Integer = 0 To y_new_port - 1
                     Dim semi_offset As Integer = (CInt(1.618 * y) Mod 3)
-                    For x As Integer = semi_offset To x_new_port
+                    For x As Integer = semi_offset To x_new_port - 1
                         If x < x_new_port - 1 Then
-                            bmp3.SetPixel(x, y, bitmap1.GetPixel(x * x_per_sample + 1, y * y_per_sample))
+                            bmp3.SetPixel(x * x_per_sample, y * y_per_sample, bitmap1.GetPixel(x * x_per_sample + 1, y * y_per_sample))
                         ElseIf x > 1 Then
-                            bmp3.SetPixel(x, y, bitmap1.GetPixel(x * x_per_sample - 1, y * y_per_sample))
+                            bmp3.SetPixel(x * x_per_sample, y * y_per_sample, bitmap1.GetPixel(x * x_per_sample - 1, y * y_per_sample))
                         End If
                     Next x
                 Next y
